@@ -1,0 +1,4 @@
+Partial Class RDbFormatDialog
+    Inherits System.Windows.Forms.UserControl
+
+End Class
