@@ -30,6 +30,8 @@ Public Interface IRD_Element
     Property Format() As com.sap.bi.et.ReportDesigner.RDFormat
 
     ReadOnly Property FormatForToolbarCommands() As RDFormat
+    ReadOnly Property ToolbarFormat(Optional ByVal iWithEventing As Boolean = True) As RDFormat
+    ReadOnly Property GetTypeofMe() As System.Type
     ReadOnly Property MasterFormat() As RDFormat
     ReadOnly Property MergedFormat() As RDFormat
     ReadOnly Property VisibleFormat() As RDFormat

@@ -1157,7 +1157,7 @@ Public Class RDBlock : Inherits RDbElement
         lFormat.CanEditTextStyle = lAxis
         If Not lFormat Is Nothing Then
             Dim lFormatContextMenu As Syncfusion.Windows.Forms.Tools.XPMenus.PopupMenu
-            lFormatContextMenu = lFormat.ContextMenu(True, lAxis, True)
+            lFormatContextMenu = lFormat.getContextMenuRestricted(True, lAxis, True)
             ' Items are moved from the front one at a time, which keeps their order, until the
             ' format menu is empty.
             While lFormatContextMenu.ParentBarItem.Items.Count > 0

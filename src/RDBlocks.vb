@@ -8,7 +8,7 @@ Public Class RDBlocks
     ''' <summary>
     ''' returns the header/body/footer block of the given type
     ''' </summary>
-    Default Public Overloads ReadOnly Property GetBlocks(ByVal iType As RDConstants.RDBlocktypes) As RDBlocks
+    Public Overloads ReadOnly Property GetBlocks(ByVal iType As RDConstants.RDBlocktypes) As RDBlocks
         Get
             ' The result holds at most one block, the first match in Values order.
             Dim htmlColl As New RDBlocks

@@ -333,7 +333,7 @@ Public Class RDCell
     ''' it fits only in a non-static block with a query, with the same query ID and a level no
     ''' deeper than this cell.
     ''' </summary>
-    Public Overrides ReadOnly Property [CanPasteInto](ByVal iElement As IRD_Element) As Boolean
+    Default Public Overrides ReadOnly Property [CanPasteInto](ByVal iElement As IRD_Element) As Boolean
         Get
             Dim DoAllowTextComponent As Boolean
             Dim iStaticBlock As Boolean
@@ -417,7 +417,7 @@ Public Class RDCell
     End Property
 
 
-    Public ReadOnly Property GetTypeofMe() As Type
+    Public Overrides ReadOnly Property GetTypeofMe() As Type
         Get
             Return GetType(RDCell)
         End Get
@@ -972,7 +972,7 @@ Public Class RDCell
         ltb.CanEditTextStyle = lCanEditTextStyle
 
         If Not ltb Is Nothing Then
-            lhmenu = ltb.GetContextMenu(True, lCanEditTextStyle, True)
+            lhmenu = ltb.getContextMenuRestricted(True, lCanEditTextStyle, True)
 
             ' Items are taken from the front one at a time, because each BarItem is removed
             ' from the format menu before it is added here. A For Each over a collection that

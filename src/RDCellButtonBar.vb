@@ -129,7 +129,7 @@ Partial Public Class RDCellButtonBar
 
     Private Function GenerateFieldAsLabel(ByVal lComp As RDCellComponent, ByVal lNumExpander As Int32) As System.Windows.Forms.Control
         Dim bcButton As New System.Windows.Forms.Label
-        bcButton.Font = lComp.VisibleFormat.TextStyle(RDConstants.eFormatPriority.CellField_Final)
+        bcButton.Font = lComp.VisibleFormat.TextStyle.Font
         bcButton.BackColor = cFieldBackColor
         bcButton.Text = lComp.DisplayString
         ' The space between the side panels is split over the components, less the expanders met
@@ -162,7 +162,7 @@ Partial Public Class RDCellButtonBar
     End Function
     Private Function GenerateFieldAsButton(ByVal lComp As RDCellComponent, ByVal lNumExpander As Int32) As System.Windows.Forms.Control
         Dim bcButton As New System.Windows.Forms.Button
-        bcButton.Font = lComp.VisibleFormat.TextStyle(RDConstants.eFormatPriority.CellField_Final)
+        bcButton.Font = lComp.VisibleFormat.TextStyle.Font
         bcButton.BackColor = cFieldBackColor
         bcButton.Text = lComp.DisplayString
         ' Same width rule as the label path.

@@ -686,6 +686,15 @@ Public Class RDCellComponent
         End Set
     End Property
 
+    ''' <summary>
+    ''' The font of the component's visible text style.
+    ''' </summary>
+    Public ReadOnly Property Font() As System.Drawing.Font
+        Get
+            Return Me.VisibleFormat.TextStyle.Font
+        End Get
+    End Property
+
     Public Property Link() As String
         Get
             Return Me.pLink
@@ -2434,7 +2443,7 @@ Public Class RDCellComponent
         ' Format menu: the parent's cell style and this component's text style go into one
         ' temporary RDFormat. The format carries both guids, with the cell style owned by the
         ' parent and the text style owned by this component.
-        lFormat.CellStyle = Me.Parent(False).CellStyle
+        lFormat.CellStyle = Me.Parent.ToolbarFormat(False).CellStyle
 
         lFormat.TextStyle = Me.ToolbarFormat(False).TextStyle
         lFormat.OwnerElement = Me

@@ -334,7 +334,7 @@ Public Class RDColumn
         End Get
     End Property
 
-    Public ReadOnly Property GetTypeofMe() As System.Type
+    Public Overrides ReadOnly Property GetTypeofMe() As System.Type
         Get
             Return Me.GetType
         End Get
@@ -576,7 +576,7 @@ Public Class RDColumn
         lFormat.CanEditTextStyle = lCanFormat
 
         If Not lFormat Is Nothing Then
-            Dim lFormatMenu As Syncfusion.Windows.Forms.Tools.XPMenus.PopupMenu = lFormat.Item(TRUE_, lCanFormat)
+            Dim lFormatMenu As Syncfusion.Windows.Forms.Tools.XPMenus.PopupMenu = lFormat.getContextMenuRestricted(TRUE_, lCanFormat, TRUE_)
 
             ' The first item is taken each time because removing it shifts the rest forward.
             ' This moves every format entry into this menu without enumerating a collection

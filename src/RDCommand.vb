@@ -264,7 +264,7 @@ Public Class RDCommand
     Public Class SetFormat
         Inherits RDCommand
 
-        Public Sub New(ByVal iOldValue As BExGeneratedAll.IRD_Format, ByVal iNewValue As BExGeneratedAll.IRD_Format)
+        Public Sub New(ByVal iOldValue As IRD_Format, ByVal iNewValue As IRD_Format)
             ' Undo and Redo parameters list
             Dim lUndoParams As New SortedList
             Dim lRedoParams As New SortedList

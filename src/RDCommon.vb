@@ -98,6 +98,11 @@ End Class
 Partial Public Class RDMerges
     Inherits SortedList
 
+    ''' <summary>
+    ''' row pattern whose cells the merges cover
+    ''' </summary>
+    Private pRowPattern As RDRowpattern
+
     Sub New(ByVal iRowPattern As RDRowpattern)
         pRowPattern = iRowPattern
     End Sub

@@ -2625,7 +2625,7 @@ Public Class RDControl
     Dim lSelection As RDSelection = Me.mMainDocument.CurrentSelection
     If lSelection Is Nothing Then Exit Sub
 
-    Dim lCurrentFormat As RDFormat = lSelection(True)
+    Dim lCurrentFormat As RDFormat = lSelection.ToolbarFormat(True)
     If lCurrentFormat Is Nothing Then Exit Sub
 
     Log.Debug.Assert(Not lCurrentFormat.OwnerElement Is Nothing, "Must have Owner Element", "")

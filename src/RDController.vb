@@ -153,7 +153,7 @@ Public Class RDController
         Log.Push(Log.Level.Info, "Init Report")
 
         ClearCommon()
-        Version = 31        'Use the newest Version of the Formatting Report.
+        RDReportCommon.Version = 31        'Use the newest Version of the Formatting Report.
         RDGridRepository.Clear()
 
         PageSetup()
@@ -273,9 +273,9 @@ Public Class RDController
             lDefaultHeadTextStyle.SwitchTheme(Nothing, userSelectedTheme.Styles(BExTheme.BExStyle.O_Style))
         End If
         DefaultHeadCellStyle = lDefaultHeadCellStyle
-        RDFormats.AddFormat(DefaultHeadCellStyle)
+        RDReportCommon.RDFormats.AddFormat(DefaultHeadCellStyle)
         DefaultHeadTextStyle = lDefaultHeadTextStyle
-        RDFormats.AddFormat(DefaultHeadTextStyle)
+        RDReportCommon.RDFormats.AddFormat(DefaultHeadTextStyle)
 
         lDefaultFootCellStyle = New RDCellStyle(True, RDbFormat.eStyleContext.Foot, "DefaultFootCell")
         lDefaultFootTextStyle = New RDTextStyle(True, RDbFormat.eStyleContext.Foot, "DefaultFootText")
@@ -288,9 +288,9 @@ Public Class RDController
         End If
 
         DefaultFootCellStyle = lDefaultFootCellStyle
-        RDFormats.AddFormat(DefaultFootCellStyle)
+        RDReportCommon.RDFormats.AddFormat(DefaultFootCellStyle)
         DefaultFootTextStyle = lDefaultFootTextStyle
-        RDFormats.AddFormat(DefaultFootTextStyle)
+        RDReportCommon.RDFormats.AddFormat(DefaultFootTextStyle)
 
         lDefaultDetailCellStyle = New RDCellStyle(True, RDbFormat.eStyleContext.Detail, "DefaultDetailCell")
         lDefaultDetailTextStyle = New RDTextStyle(True, RDbFormat.eStyleContext.Detail, "DefaultDetailText")
@@ -302,9 +302,9 @@ Public Class RDController
             lDefaultDetailTextStyle.SwitchTheme(Nothing, userSelectedTheme.Styles(BExTheme.BExStyle.MR_Left_Style))
         End If
         DefaultDetailCellStyle = lDefaultDetailCellStyle
-        RDFormats.AddFormat(DefaultDetailCellStyle)
+        RDReportCommon.RDFormats.AddFormat(DefaultDetailCellStyle)
         DefaultDetailTextStyle = lDefaultDetailTextStyle
-        RDFormats.AddFormat(DefaultDetailTextStyle)
+        RDReportCommon.RDFormats.AddFormat(DefaultDetailTextStyle)
     End Sub
 
     ''' <summary>
@@ -866,11 +866,11 @@ Public Class RDController
             ' Version holds the save version while the child nodes are built. It is set back to
             ' 31, the newest, before returning.
             pSaveVersion = DetermineVersion()
-            Version = pSaveVersion
+            RDReportCommon.Version = pSaveVersion
             lRDVersion = SerializeXMLDocument.CreateElement("Version")
             lRDVersion.InnerText = CStr(pSaveVersion)
             lFormatsParent.AppendChild(lRDVersion)
-            lFormatsParent.AppendChild(RDFormats.GetSerializedNode)
+            lFormatsParent.AppendChild(RDReportCommon.RDFormats.GetSerializedNode)
             lFormatsParent.AppendChild(RDReportCommon.GetSerializedNode)
             lFormatsParent.AppendChild(mReport.GetSerializedNode) 'Creates the class structure in XML
             SerializeXMLDocument.AppendChild(lFormatsParent)
@@ -883,7 +883,7 @@ Public Class RDController
             For Each lXMLStyleSemantikElement In lStyleSemantiken
                 If lXMLStyleSemantikElement.InnerText <> String.Empty Then
                     Log.Debug.Assert(lXMLStyleSemantikElement.InnerText.Length = 25, "Must be guid", "")
-                    Log.Debug.Assert(RDFormats.ContainsKey(lXMLStyleSemantikElement.InnerText), "No information provided", "")
+                    Log.Debug.Assert(RDReportCommon.RDFormats.ContainsKey(lXMLStyleSemantikElement.InnerText), "No information provided", "")
                     Log.Debug.Assert(lFormatsParent.SelectSingleNode("./Formats/CellStyle/Guid[contains(.,'" & lXMLStyleSemantikElement.InnerText & "')]") IsNot Nothing, "Node must be saved in XML", "")
                 End If
             Next
@@ -892,12 +892,12 @@ Public Class RDController
             For Each lXMLStyleTextSemantikElement In lStyleTextSemantiken
                 If lXMLStyleTextSemantikElement.InnerText <> String.Empty Then
                     Log.Debug.Assert(lXMLStyleTextSemantikElement.InnerText.Length = 25, "Must be guid", "")
-                    Log.Debug.Assert(RDFormats.ContainsKey(lXMLStyleTextSemantikElement.InnerText), "No information provided", "")
+                    Log.Debug.Assert(RDReportCommon.RDFormats.ContainsKey(lXMLStyleTextSemantikElement.InnerText), "No information provided", "")
                     Log.Debug.Assert(lFormatsParent.SelectSingleNode("./Formats/TextStyle/Guid[contains(.,'" & lXMLStyleTextSemantikElement.InnerText & "')]") IsNot Nothing, "Node must be saved in XML", "")
                 End If
             Next
             ' Editing continues with the newest version, as after InitReport.
-            Version = 31
+            RDReportCommon.Version = 31
             Return SerializeXMLDocument
         End Get
     End Property
@@ -908,7 +908,7 @@ Public Class RDController
     Public Function SerializeElement(ByVal iElement As RDbElement) As System.Xml.XmlElement
         Dim lXMLFormatsParent As System.Xml.XmlElement
         lXMLFormatsParent = iElement.GetSerializedNode
-        lXMLFormatsParent.AppendChild(RDFormats.GetSerializedNode)
+        lXMLFormatsParent.AppendChild(RDReportCommon.RDFormats.GetSerializedNode)
         Return lXMLFormatsParent
 
     End Function
@@ -986,12 +986,12 @@ Public Class RDController
         End If
         ' Sub-objects are read against the version the report was stored with. Version returns to
         ' 31 once they are loaded.
-        Version = Report.LoadVersion
+        RDReportCommon.Version = Report.LoadVersion
 
         lLockInitialValue = SuppressEvents
         SuppressEvents = True
 
-        RDFormats.Deserialize(lFormats.SelectSingleNode("Formats"))
+        RDReportCommon.RDFormats.Deserialize(lFormats.SelectSingleNode("Formats"))
         RDReportCommon.Deserialize(DirectCast(lFormats.SelectSingleNode("QueryMetaData"), XmlElement))
 
         Log.Push(Log.Level.Info, "Deserialize Report Start")
@@ -999,7 +999,7 @@ Public Class RDController
         Log.Push(Log.Level.Info, "Deserialize Report End")
         SerializeXMLDocument = Nothing
 
-        Version = 31
+        RDReportCommon.Version = 31
 
         ' Texts are applied after the report elements exist. pErptTexts comes from the last
         ' backend load, and offline loads leave it unchanged.

@@ -280,7 +280,7 @@ Public Class RDDimension
             lMemberEnumerator = pMembers.Values.GetEnumerator
             While lMemberEnumerator.MoveNext
                 lMember = CType(lMemberEnumerator.Current, RDMember)
-                xmlnodeShowDimensionText.AppendChild(lMember.Item(""))
+                xmlnodeShowDimensionText.AppendChild(lMember.GetSerializedNode(""))
             End While
             element.AppendChild(xmlnodeShowDimensionText)
 

@@ -21,6 +21,8 @@ Public Class RDGrid
     Private WithEvents pCellButtonBar As RDCellButtonBar
     Private pCurSelection As RDSelection
     Private pBlock As RDBlock
+    Private mRows As RDRows
+    Private mMerges As RDMerges
     Private mCurRow, mCurCol As Integer
     Private mLastRangeForSelectionChanged As Syncfusion.Windows.Forms.Grid.GridRangeInfo = Nothing
     Private pLastSelection As Syncfusion.Windows.Forms.Grid.GridModelSelections = Nothing
@@ -87,12 +89,30 @@ Public Class RDGrid
         End Set
     End Property
 
-    Public ReadOnly Property Rows() As RDRows
+    ''' <summary>
+    ''' The block's rows, read on every access; without a block, the rows set here (a header or
+    ''' footer row pattern's rows).
+    ''' </summary>
+    Public Property Rows() As RDRows
         Get
-            ' Requires a block to be set. Rows is read from the block on every access, not cached.
-            Log.Trace.Assert(Not pBlock Is Nothing, "No information provided")
+            If pBlock Is Nothing Then Return mRows
             Return pBlock.GetRows
         End Get
+        Set(ByVal Value As RDRows)
+            mRows = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The merges of the row pattern shown without a block.
+    ''' </summary>
+    Public Property Merges() As RDMerges
+        Get
+            Return mMerges
+        End Get
+        Set(ByVal Value As RDMerges)
+            mMerges = Value
+        End Set
     End Property
 
 #Region "Grid Getter"
@@ -563,7 +583,7 @@ Public Class RDGrid
                             Else
                                 Dim lDragComp As RDCellComponent = RDReportCommon.cRDCellComponent(RDDragObj)
 
-                                If lcell.Insert(lDragComp) Then
+                                If lcell.CanPasteInto(lDragComp) Then
                                     'Copy and Move
                                     SetDDEffect(DrgEvent)
                                 Else
@@ -1376,10 +1396,18 @@ Public Class RDGrid
     End Function
 
 
+    ''' <summary>
+    ''' Shows the given rows without a block (header and footer row patterns).
+    ''' </summary>
+    Public Sub UpdateView(ByVal iRows As RDRows)
+        Rows = iRows
+        UpdateView(Nothing, True)
+    End Sub
+
     Public Sub UpdateView(ByVal iBlock As RDBlock, ByVal iInitial As Boolean)
         Log.Push(Log.Level.Moderate, "RDGrid.UpdateView", Nothing)
         Block = iBlock
-        If pBlock Is Nothing Then
+        If pBlock Is Nothing AndAlso mRows Is Nothing Then
             Exit Sub
         End If
         Dim lRow, lCol As Integer
@@ -1388,7 +1416,7 @@ Public Class RDGrid
 
         Dim lFlag As Boolean
 
-        Dim lRows As RDRows = pBlock.GetRows()
+        Dim lRows As RDRows = Rows
         If Rows Is Nothing Then
             Exit Sub
         End If

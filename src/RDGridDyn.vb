@@ -257,7 +257,7 @@ Public Class RDGridDyn
 #Region "Eventhandling"
     '=============================================================================
 
-    Private Sub sgrdGrpLvlVis_RowHeightsChanged(ByVal sender As Object, ByVal e As Syncfusion.Windows.Forms.Grid.GridRowColSizeChangedEventArgs)
+    Private Sub sgrdGrpLvlVis_RowHeightsChanged(ByVal sender As Object, ByVal e As Syncfusion.Windows.Forms.Grid.GridRowColSizeChangedEventArgs) Handles sgrdGrpLvlVis.RowHeightsChanged
         ' A resized side-grid row is copied back to the block grid to keep the rows aligned.
         RdGrid1.GridControl1.RowHeights(e.From) = sgrdGrpLvlVis.RowHeights(e.From)
     End Sub

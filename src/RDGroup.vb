@@ -783,7 +783,7 @@ Public Class RDGroup
 
         If Not lOptions Is Nothing Then
             Dim lFormatMenu As Syncfusion.Windows.Forms.Tools.XPMenus.PopupMenu
-            lFormatMenu = lOptions.PopupMenu(True, lCanEditText)
+            lFormatMenu = lOptions.getContextMenuRestricted(True, lCanEditText, True)
             ' Items are moved, not copied, into the context menu. Index 0 is taken each time
             ' because every Remove shifts the rest down, and the loop ends when the temporary menu
             ' is empty.

@@ -72,7 +72,7 @@ Public Class RDHeaderFooterCtl
         Dim rp As New RDRowpattern(Nothing, True)
         rp.HeaderFooterType = Me.pType
         rp.Name = RDCommon.GetTextFromBW("0xx", "Header / Footer")
-        rp.Format = RDReportCommon.DefaultDetailCellStyle
+        rp.OwnFormat = New RDFormat(RDReportCommon.DefaultDetailCellStyle, RDReportCommon.DefaultDetailTextStyle).Clone
         rp.CreateEmptyRow(1)
         rp.CreateContextMenuHeaderRp()
         RDCommon.SuppressEvents = False
@@ -122,7 +122,7 @@ Public Class RDHeaderFooterCtl
         ' have stored it there, or rp is Nothing here.
         Dim rp As RDRowpattern = Me.GetRowPattern
         Me.RDGrid1.Rows = rp.GetRows
-        Me.RDGrid1.GridControl1.ContextMenu = rp.GetContextMenu
+        RDReportCommon.Controller.RDControl.SetXPContextMenu(Me.RDGrid1.GridControl1, rp.GetContextMenu)
 
         UpdateView()
 

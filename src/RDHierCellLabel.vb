@@ -153,6 +153,7 @@ Public Class RDHierCellLabel
     ''' Rerender is raised before deselection.
     ''' </summary>
     Private Sub DeActivateCell()
+        KillControls()
         MyRaiseEventCellRerender()
         MyRaiseEventCellDeselected()
     End Sub
@@ -179,6 +180,48 @@ Public Class RDHierCellLabel
                     MyRaiseEventCellSelected()
             End Select
         End If
+    End Sub
+
+#End Region
+
+#Region " Rendering and button bar "
+
+    ''' <summary>
+    ''' Shows the cell as its rendered picture. An open button bar is built again, so its fields
+    ''' show the cell as it now is.
+    ''' </summary>
+    Public Sub RenderMe()
+        pctContent.Dock = DockStyle.Fill
+        pctContent.Image = RDReportCommon.RenderImageForCell(pCell)
+        If pCellButtonBar IsNot Nothing Then
+            KillControls()
+            ActivateCellButtonBar()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Lays a button bar for the cell's components over the picture, unless one is open.
+    ''' </summary>
+    Private Sub ActivateCellButtonBar()
+        If pCellButtonBar IsNot Nothing Then Exit Sub
+        pCellButtonBar = New RDCellButtonBar(pCell)
+        AddHandler pCellButtonBar.CellSelected, AddressOf RaiseEventCellSelected
+        AddHandler pCellButtonBar.EditingFinished, AddressOf ProcessEditingFinished
+        pCellButtonBar.Dock = DockStyle.Fill
+        Me.Controls.Add(pCellButtonBar)
+        pCellButtonBar.BringToFront()
+    End Sub
+
+    ''' <summary>
+    ''' Closes the button bar; disposing it saves a pending text edit.
+    ''' </summary>
+    Public Sub KillControls()
+        If pCellButtonBar Is Nothing Then Exit Sub
+        Dim lBar As RDCellButtonBar = pCellButtonBar
+        pCellButtonBar = Nothing
+        RemoveHandler lBar.CellSelected, AddressOf RaiseEventCellSelected
+        RemoveHandler lBar.EditingFinished, AddressOf ProcessEditingFinished
+        lBar.Dispose()
     End Sub
 
 #End Region

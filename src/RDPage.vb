@@ -701,6 +701,20 @@ Public Class RDPage
         Call SetRealSize()
     End Sub
 
+    ''' <summary>
+    ''' Sizes the paper and its shadow to the page setup (pixels) and sets the print margins drawn
+    ''' on the paper.
+    ''' </summary>
+    Public Sub SetupPage(ByVal iPageSetup As RDPageSetup)
+        Panel2.Size = New Size(iPageSetup.WidthPixel, iPageSetup.HeightPixel)
+        Panel1.Size = Panel2.Size
+        pPrintMargin = New Rectangle(iPageSetup.MarginLeft, iPageSetup.MarginTop, _
+            iPageSetup.WidthPixel - iPageSetup.MarginLeft - iPageSetup.MarginRight, _
+            iPageSetup.HeightPixel - iPageSetup.MarginTop - iPageSetup.MarginBottom)
+        AdjustPage()
+        Panel2.Invalidate()
+    End Sub
+
     Private Sub SetRealSize()
         ' The control is at least as large as the page plus its shadow and gaps. For example, page
         ' Left 25 and Width 700 give a minimum width of 25 + 700 + 25 + 4 = 754, and the final

@@ -18,9 +18,16 @@ Partial Public Class RDPrintPreviewDocument
     Private pTop As Integer = 40
     Private pSpaceForFooters As Integer
     Private pSpaceForPageFooter As Integer
-    Private pRows As New RDRows ' collection of rows to be printed
+    Private pRows As New SortedList ' collection of rows to be printed
     Private pCurrentRow As Integer = 1
     Private pPagesettings As PageSettings
+    ''' <summary>
+    ''' Header and footer patterns given to New; any of them may be Nothing.
+    ''' </summary>
+    Private pReportheader As RDRowpattern
+    Private pPageheader As RDRowpattern
+    Private pPageFooter As RDRowpattern
+    Private pReportFooter As RDRowpattern
     ''' <summary>
     ''' Set when a page has just ended on a break. A BreakAfter on one row followed by a
     ''' BreakBefore on the next then ends only one page, not two. Drawing a row clears it.
@@ -348,10 +355,12 @@ Partial Public Class RDPrintPreviewDocument
                     ' Example: a cell at 50 with width 200 and current left 120 leaves 130.
                     lRect1 = New System.Drawing.RectangleF(lCurrentLeft, iTop, (lRect.Width - lCurrentLeft + iLeft), lRect.Height)
                     lSize = pGraphics.MeasureString(lComponent.DisplayString, lComponent.Font, lRect1.Size, sf)
+                    pGraphics.DrawString(lComponent.DisplayString, lComponent.Font, Brushes.Black, lRect1, sf)
                     lCurrentLeft = lCurrentLeft + CInt(lSize.Width)
                 Case RDCellComponent.eComponentType.CustomText
                     lRect1 = New System.Drawing.RectangleF(lCurrentLeft, iTop, (lRect.Width - lCurrentLeft + iLeft), lRect.Height)
                     lSize = pGraphics.MeasureString(lComponent.DisplayString, lComponent.Font, lRect1.Size, sf)
+                    pGraphics.DrawString(lComponent.DisplayString, lComponent.Font, Brushes.Black, lRect1, sf)
                     lCurrentLeft = lCurrentLeft + CInt(lSize.Width)
                 Case RDCellComponent.eComponentType.Image, RDCellComponent.eComponentType.BWChart
                     pGraphics.DrawImage(lComponent.Image, lCurrentLeft, iTop)
@@ -363,7 +372,7 @@ Partial Public Class RDPrintPreviewDocument
     Private Sub RDPrintPreviewDocument_BeginPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles Me.BeginPrint
         ' A fresh collection each run stops a repeated print or preview from adding the rows
         ' twice.
-        pRows = New RDRows
+        pRows = New SortedList
         Me.DrawReport() ' the draw function is called once to gather the rows to be printed
         pSpaceForFooters = Me.CalculateSpaceForFooters()
         pSpaceForPageFooter = Me.CalculateSpaceForPageFooters()

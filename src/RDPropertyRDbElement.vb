@@ -166,8 +166,8 @@ Public Class RDPropertyRDbElement
         Dim tmpFormat As RDFormat = New RDFormat
 
         ' Get the cell style from the component's parent (row or column)
-        tmpFormat.CellStyle = Me.pRDbElement.Parent(False).CellStyle
-        tmpFormat.TextStyle = Me.pRDbElement(False).TextStyle
+        tmpFormat.CellStyle = Me.pRDbElement.Parent.ToolbarFormat(False).CellStyle
+        tmpFormat.TextStyle = Me.pRDbElement.ToolbarFormat(False).TextStyle
         tmpFormat.OwnerElement = Me.pRDbElement
         tmpFormat.CellStyle.OwnerElement = Me.pRDbElement.Parent
         tmpFormat.TextStyle.OwnerElement = Me.pRDbElement
@@ -181,7 +181,7 @@ Public Class RDPropertyRDbElement
 
         formatCatalogCell.Format = tmpFormat
       Else
-        formatCatalogCell.Format = Me.pRDbElement(True)
+        formatCatalogCell.Format = Me.pRDbElement.ToolbarFormat(True)
       End If
       formatCatalogCell.ShowFormatTypeArea = False
       formatCatalogCell.Left = 0

@@ -1453,7 +1453,7 @@ Public Class RDQuery
                         Case eFieldCategory.Sum
                             Me.pMemberNode.Nodes.Add(lNode)
                     End Select
-                    RDReportCommon.SetNodeImage(lNode, , , )
+                    RDReportCommon.SetNodeImage(lNode, lNode.NoChildrenImgIndex, , )
                 Next
 
                 ' Sorting by text orders the two category nodes and, below them, the fields within
@@ -1500,7 +1500,7 @@ Public Class RDQuery
                     ' The node carries the clone, not the shared text element.
                     lNode.Tag = lCatalogComp
 
-                    RDReportCommon.SetNodeImage(lNode, , , )
+                    RDReportCommon.SetNodeImage(lNode, lNode.NoChildrenImgIndex, , )
                     mTreeNodeForTextFields.Nodes.Add(lNode)
                 Next
 
@@ -1529,7 +1529,7 @@ Public Class RDQuery
                             lNode.Text = lCatalogComp.DisplayString
                         End If
 
-                        RDReportCommon.SetNodeImage(lNode, , , )
+                        RDReportCommon.SetNodeImage(lNode, lNode.NoChildrenImgIndex, , )
                         mTreeNodeForFilterElements.Nodes.Add(lNode)
                     Else
                         com.sap.bi.et.common.appl.Log.Debug.Fail("not allowed", "")
@@ -1562,7 +1562,7 @@ Public Class RDQuery
                             lNode.Text = lCatalogComp.DisplayString
                         End If
 
-                        RDReportCommon.SetNodeImage(lNode, , , )
+                        RDReportCommon.SetNodeImage(lNode, lNode.NoChildrenImgIndex, , )
                         mTreeNodeForVariableElements.Nodes.Add(lNode)
                     Else
                         com.sap.bi.et.common.appl.Log.Debug.Fail("not allowed", "")

@@ -291,7 +291,7 @@ Public Class RDRange
         End Get
     End Property
 
-    Default Public Overloads Overrides ReadOnly Property ToolbarFormat(Optional ByVal iWithEventing As Boolean = True) As RDFormat
+    Public Overloads Overrides ReadOnly Property ToolbarFormat(Optional ByVal iWithEventing As Boolean = True) As RDFormat
         Get
             Dim lFormat As New RDFormat
             Dim Entry As DictionaryEntry
@@ -1046,7 +1046,7 @@ Public Class RDRange
 
         If lFormat IsNot Nothing Then
             Dim lpopupmenu1 As Syncfusion.Windows.Forms.Tools.XPMenus.PopupMenu
-            lpopupmenu1 = lFormat.GetContextMenuComponent(True, lCanEditTextstyle)
+            lpopupmenu1 = lFormat.getContextMenuRestricted(True, lCanEditTextstyle, True)
 
             ' Items are taken from the front until the format menu is empty. This keeps their
             ' order and avoids enumerating a collection while it changes.

@@ -238,6 +238,26 @@ Public Class RDReportCommon
             pPageFooter = Value
         End Set
     End Property
+    Private Shared pReportHeader As RDRowpattern
+    Private Shared pReportFooter As RDRowpattern
+    ''' <summary>BEx Report Designer: Report Header row pattern</summary>
+    Public Shared Property ReportHeader() As RDRowpattern
+        Get
+            Return pReportHeader
+        End Get
+        Set(ByVal Value As RDRowpattern)
+            pReportHeader = Value
+        End Set
+    End Property
+    ''' <summary>BEx Report Designer: Report Footer row pattern</summary>
+    Public Shared Property ReportFooter() As RDRowpattern
+        Get
+            Return pReportFooter
+        End Get
+        Set(ByVal Value As RDRowpattern)
+            pReportFooter = Value
+        End Set
+    End Property
 #End Region
 
 #Region "Formats"
@@ -748,6 +768,8 @@ Public Class RDReportCommon
         pDetailTextStyle = Nothing
         pPageFooter = Nothing
         pPageheader = Nothing
+        pReportFooter = Nothing
+        pReportHeader = Nothing
         pCustomFields = New RDCellComponents
         pReportTexts = New RDCellComponents
         pReportFields = New RDCellComponents
@@ -904,6 +926,20 @@ Public Class RDReportCommon
     ''' </summary>
     Public Shared Function ColorFromHTML(ByVal iString As String) As Color
         Return ColorTranslator.FromHtml(iString)
+    End Function
+    ''' <summary>
+    ''' An element named iName of the SerializeXMLDocument holding the colour as HTML text.
+    ''' </summary>
+    Public Shared Function ColorToXmlNode(ByVal iColor As Color, ByVal iName As String) As XmlElement
+        Dim lNode As XmlElement = SerializeXMLDocument.CreateElement(iName)
+        lNode.InnerText = ColorToHTML(iColor)
+        Return lNode
+    End Function
+    ''' <summary>
+    ''' Reads a colour written by ColorToXmlNode.
+    ''' </summary>
+    Public Shared Function ColorFromXmlNode(ByVal iNode As XmlNode) As Color
+        Return ColorFromHTML(iNode.InnerText)
     End Function
 
 
@@ -1478,7 +1514,7 @@ Public Class RDReportCommon
         Else
             lInfo.mBackColor = Color.Firebrick
         End If
-        lInfo.mFont = iTextStyle(-1)
+        lInfo.mFont = iTextStyle.Font(-1)
         lInfo.mForeColor = iTextStyle.TextColor
         Return lInfo
     End Function

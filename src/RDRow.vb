@@ -1013,7 +1013,7 @@ Public Class RDRow
         lFormat.CanEditTextStyle = lCanEditTextStyle
 
         If lFormat IsNot Nothing Then
-            Dim lPopupmenu As Syncfusion.Windows.Forms.Tools.XPMenus.PopupMenu = lFormat.PopupMenu(True, lCanEditTextStyle, True)
+            Dim lPopupmenu As Syncfusion.Windows.Forms.Tools.XPMenus.PopupMenu = lFormat.getContextMenuRestricted(True, lCanEditTextStyle, True)
 
             Dim lItem As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
 

@@ -112,10 +112,13 @@ Partial Public Class RDRowpattern
             Return pIsHeader
         End Get
     End Property
-    Public ReadOnly Property StructMember() As RDMember
+    Public Property StructMember() As RDMember
         Get
             Return pStructMember
         End Get
+        Set(ByVal Value As RDMember)
+            pStructMember = Value
+        End Set
     End Property
     Public ReadOnly Property isHierNode() As Boolean
         Get
@@ -346,7 +349,7 @@ Partial Public Class RDRowpattern
 
     End Property
 
-    Public Overrides Sub Append_XML(ByVal iParentNode As XmlElement)
+    Public Overrides Sub Append_XML(ByVal lVersion As RIVersion, ByVal iParentNode As XmlElement)
 
         Dim boolbindNode As XmlElement
         Dim currentNode As XmlElement
@@ -430,7 +433,7 @@ Partial Public Class RDRowpattern
         rowPatternNode.SetAttribute("name", pGuid)
         gridNode = RIXMLDocument.CreateElement("grid")
         gridNode.SetAttribute("name", "grid_" & pGuid)
-        pRow_Coll.Append_XML(gridNode)
+        pRow_Coll.Append_XML(lVersion, gridNode)
         rowPatternNode.AppendChild(gridNode)
         iParentNode.AppendChild(rowPatternNode)
 
@@ -447,7 +450,7 @@ Partial Public Class RDRowpattern
     ''' <param name="iColor">color to be set</param>
     ''' <remarks>color can be rgb or color Color.Transparent indicating to delete color formatting and use
     ''' color defined in format of section.</remarks>
-    Public Overrides Sub Set_BGColor(ByVal iColor As Color)
+    Public Sub Set_BGColor(ByVal iColor As Color)
 
         Dim actCell As RDCell
         For Each currentRow As RDRow In pRow_Coll.Values
@@ -479,26 +482,28 @@ Partial Public Class RDRowpattern
     End Sub
 
     Friend Overrides Sub CreateContextmenu()
-        Dim newMenuItem As MenuItem
+        Dim newMenuItem As XPMenus.BarItem
         ' Each call replaces the whole context menu, which then holds only Insert Row.
-        pContextmenu = New ContextMenu
+        pContextmenu = New XPMenus.PopupMenu
+        pContextmenu.ParentBarItem = New XPMenus.ParentBarItem("")
 
-        newMenuItem = New MenuItem
+        newMenuItem = New XPMenus.BarItem
         newMenuItem.Text = GetTextFromBW("003", "Insert Row")
         AddHandler newMenuItem.Click, AddressOf Me.ContextMenuInsertRowClick
-        pContextmenu.MenuItems.Add(newMenuItem)
+        pContextmenu.ParentBarItem.Items.Add(newMenuItem)
 
     End Sub
 
     '** create specific contextmenu for Rowpattern
     Public Sub CreateContextMenuHeaderRp()
-        Dim newMenuItem As MenuItem
-        pContextmenu = New ContextMenu
+        Dim newMenuItem As XPMenus.BarItem
+        pContextmenu = New XPMenus.PopupMenu
+        pContextmenu.ParentBarItem = New XPMenus.ParentBarItem("")
 
-        newMenuItem = New MenuItem
+        newMenuItem = New XPMenus.BarItem
         newMenuItem.Text = GetTextFromBW("003", "Insert Row")
         AddHandler newMenuItem.Click, AddressOf Me.ContextMenuInsertRowClickRP
-        pContextmenu.MenuItems.Add(newMenuItem)
+        pContextmenu.ParentBarItem.Items.Add(newMenuItem)
     End Sub
 
     Private Sub ContextMenuInsertRowClickRP(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -519,13 +524,13 @@ Partial Public Class RDRowpattern
         OnOpenReusableElement(Me)
     End Sub
 
-    Public Sub InsertRow(Optional ByVal iRow As RDRow = Nothing, Optional ByVal iLocation As RDReportCommon.InsertDirection = RDReportCommon.InsertDirection.Below, Optional ByVal iPos As Integer = 0)
+    Public Sub InsertRow(Optional ByVal iRow As RDRow = Nothing, Optional ByVal iRowToCopy As RDRow = Nothing, Optional ByVal iLocation As RDReportCommon.InsertDirection = RDReportCommon.InsertDirection.Below, Optional ByVal iPos As Integer = 0)
         Dim row As New RDRow(Me)
         ' A new row gets position Count+1 before it is placed. A positive iPos wins over
         ' iLocation, and Above inserts at key 1.
         If iRow Is Nothing Then
             row.SetPositionInCollection(pRow_Coll.Count + 1)
-            row.CreateFromQuery(True, Nothing)
+            row.CreateFromQuery(True, Nothing, iRowToCopy)
             'default: insert below
             If iPos > 0 Then
                 pRow_Coll.InsertAt(row, iPos)
@@ -631,7 +636,7 @@ Partial Public Class RDRowpattern
         End Get
     End Property
 
-    Public Overrides Sub setName(ByVal iString As String)
+    Public Sub setName(ByVal iString As String)
         MyBase.Name = iString
     End Sub
 
@@ -642,7 +647,7 @@ Partial Public Class RDRowpattern
         End Get
     End Property
 
-    Public Overrides Sub SetFormat(ByVal iFormat As RDbFormat)
+    Public Sub SetFormat(ByVal iFormat As RDbFormat)
         Format = iFormat
     End Sub
 
@@ -666,6 +671,9 @@ Partial Public Class RDRowpattern
             ibaseNode.AppendChild(iNode)
             iNode = SerializeXMLDocument.CreateElement("IsRule")
             iNode.InnerText = pIsRule.ToString
+            ibaseNode.AppendChild(iNode)
+            iNode = SerializeXMLDocument.CreateElement("IsConditionalSum")
+            iNode.InnerText = pIsConditionalSum.ToString
             ibaseNode.AppendChild(iNode)
             iNode = SerializeXMLDocument.CreateElement("IsHierNode")
             iNode.InnerText = pIsHiernode.ToString
@@ -754,6 +762,9 @@ Partial Public Class RDRowpattern
         If iNode.SelectSingleNode("IsRule") IsNot Nothing Then
             pIsRule = iNode.SelectSingleNode("IsRule").InnerText = "True"
         End If
+        If iNode.SelectSingleNode("IsConditionalSum") IsNot Nothing Then
+            pIsConditionalSum = iNode.SelectSingleNode("IsConditionalSum").InnerText = "True"
+        End If
 
         ' PageBreakAfter is read only when PageBreakBefore exists, because both are always written
         ' together.
@@ -840,11 +851,11 @@ Partial Public Class RDRowpattern
         Dim actRdRow, referenceRow As RDRow
         Dim sourceCell, targetCell As RDCell
         actRdRow = New RDRow(Me)
-        actRdRow.Name = actRdRow.GenerateName
+        actRdRow.Name = GetTextFromBW("015", "Row") & " " & pRow_Coll.Count + 1
         actRdRow.CreateHeaderCells(iCols)
-        actRdRow.SetWidth(GetReportWidth())
+        actRdRow.Width = GetReportWidth()
         ' An empty row is 18 high and spans the report width from GetReportWidth.
-        actRdRow.SetHeight(18)
+        actRdRow.Height = 18
         actRdRow.SetPositionInCollection(pRow_Coll.Count + 1)
         pRow_Coll.Add(pRow_Coll.Count + 1, actRdRow)
         'now setting the cell widths according to previous row
@@ -868,7 +879,7 @@ Partial Public Class RDRowpattern
             ' A dynamic block uses its own width; otherwise the widest report width is used.
             ' Errors while reading it leave 0.
             If block.BlockType = "dynamic" Then
-                width = block.GetWidth
+                width = block.Width
             Else
                 Try
                     width = Controller.Report.Blocks.GetMaxReportWidth
@@ -889,12 +900,21 @@ Partial Public Class RDRowpattern
         Return width
     End Function
 
-    Public Sub GetCells(ByRef eCells As RDCells, ByVal iColumn As Integer)
+    ''' <summary>
+    ''' cells of column iColumn in every row, or all cells of the pattern when iColumn is 0
+    ''' </summary>
+    Public Function GetCells(Optional ByVal iColumn As Integer = 0) As RDCells
         Dim currentRow As RDRow
+        Dim eCells As New RDCells
         For Each currentRow In GetRows.Values
-            currentRow.CollectCells(eCells, iColumn)
+            If iColumn > 0 Then
+                currentRow.CollectCells(eCells, iColumn)
+            Else
+                eCells.Add(currentRow.getCells)
+            End If
         Next
-    End Sub
+        Return eCells
+    End Function
     Public Overrides Property PositionInCollection() As Integer
         Get
             Return pPositionInCollection
@@ -916,7 +936,7 @@ Partial Public Class RDRowpattern
     Public Overloads Sub ApplyFormatsFromReusableElement(ByVal iReuseElmt As RDRowpattern)
         Dim referenceRow, targetRow As RDRow
         Dim i As Integer
-        pFormat = iReuseElmt.Format.Guid
+        Format = iReuseElmt.Format
         'create empty rows if existing rowpattern contains less rows than re-usable element
         If pRow_Coll.Count < iReuseElmt.GetRows.Count Then
             For i = 1 To iReuseElmt.GetRows.Count - pRow_Coll.Count
@@ -929,7 +949,7 @@ Partial Public Class RDRowpattern
             ' formats.
             If targetRow.PositionInCollection <= iReuseElmt.GetRows.Count Then
                 referenceRow = cRDRow(iReuseElmt.GetRows.Item(targetRow.PositionInCollection))
-                targetRow.ApplyFormatsFromReusableElement(referenceRow)
+                targetRow.Format = referenceRow.Format
             End If
         Next
         Elements.Remove(pGuid)

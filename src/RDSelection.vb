@@ -124,7 +124,7 @@ Public Class RDSelection
             mType = myType.Singleonly
             ' A single cell is taken from the row at Top by its Left index. mCells holds just that
             ' cell.
-            mElement = cRDCell(cRDRow(lRows(lGridSelection.Top)).getCells(lGridSelection.Left))
+            mElement = cRDCell(cRDRow(lRows(lGridSelection.Top)).getCells.Item(lGridSelection.Left))
             mCells = New RDCells()
             mCells.Add(mElement)
         Else
@@ -1351,7 +1351,7 @@ Public Class RDSelection
 
             ' Builds the format menu from the toolbar format. Text style items are editable only
             ' when the selection holds components.
-            lpopupmenu = .GetCreateContextMenu(True, .CanEditTextStyle, True)
+            lpopupmenu = .getContextMenuRestricted(True, .CanEditTextStyle, True)
             ' Items are taken from index 0 and removed each pass, so they keep their order and the
             ' loop ends when the temporary menu is empty.
             Do While lpopupmenu.ParentBarItem.Items.Count > 0
@@ -1481,7 +1481,7 @@ Public Class RDSelection
             ' content for rows.
             If (mRows IsNot Nothing AndAlso Me.GetRows.Count = mRows.Count) _
              Or (mColumns IsNot Nothing AndAlso Me.GetColumns.Count = mColumns.Count) Then
-                RDReportCommon.OnElementChanged(RDCommon.RedrawMode.TotalRedraw)
+                RDReportCommon.OnElementChanged(RDCommon.RedrawMode.TotalRedraw, Nothing)
             Else
                 Select Case mSubType
                     Case mySubType.NotDefined

@@ -69,7 +69,7 @@ Public MustInherit Class RDbElement
 	''' <summary>
 	''' Always the base type, never the runtime type of the element.
 	''' </summary>
-	Public ReadOnly Property GettypeofMe() As System.Type
+	Public Overridable ReadOnly Property GettypeofMe() As System.Type Implements IRD_Element.GetTypeofMe
 		Get
 			Return GetType(RDbElement)
 		End Get
@@ -135,7 +135,7 @@ Public MustInherit Class RDbElement
 	''' MasterFormat, or from the default detail styles when there is none. With merged
 	''' formatting on it is just VisibleFormat, and iWithEventing has no effect.
 	''' </summary>
-	Public Overridable ReadOnly Property ToolbarFormat(Optional ByVal iWithEventing As Boolean = True) As RDFormat
+	Public Overridable ReadOnly Property ToolbarFormat(Optional ByVal iWithEventing As Boolean = True) As RDFormat Implements IRD_Element.ToolbarFormat
 
 		Get
 			If RDReportCommon.UseMergedFormating Then

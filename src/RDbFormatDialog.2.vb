@@ -162,7 +162,7 @@ Partial Public Class RDbFormatDialog
         Me.lblBorderPaddingLeft = New System.Windows.Forms.Label
         Me.cmbBorderStyleLeft = New System.Windows.Forms.ComboBox
         Me.txtBorderColorLeftName = New System.Windows.Forms.TextBox
-        Me.pnlPreview = New com.sap.bi.et.ReportDesigner.FormatCatalog.RDFormatCatalogCell
+        Me.pnlPreview = New RDFormatCatalogCell
         Me.grpPreview = New System.Windows.Forms.GroupBox
         Me.pnlPreviewContent = New System.Windows.Forms.Panel
         Me.pnlPreviewOuter = New System.Windows.Forms.Panel

@@ -520,10 +520,37 @@ Partial Public Class RDfMain
     ''' </summary>
     Private Sub RDControl_UndoStackChanged() Handles RDControl.UndoStackChanged
         Try
+            ' The undo drop-down lists the undo stack, the most recent action first.
+            ctlUndoListbox.Items.Clear()
+            For Each lOperation As String In RDUndoFrameWork.UndoList
+                ctlUndoListbox.Items.Add(lOperation)
+            Next
             SetCommandStatus(Me.RDControl.MainDocument.CurrentSelection)
         Catch ex As Exception
             appl.Log.Debug.Exception(ex)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Marks the actions from the most recent one down to the one under the pointer and says how
+    ''' many would be undone.
+    ''' </summary>
+    Private Sub ctlUndoListbox_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ctlUndoListbox.MouseMove
+        Dim lIndex As Integer = ctlUndoListbox.IndexFromPoint(e.Location)
+        If lIndex < 0 Then lIndex = ctlUndoListbox.Items.Count - 1
+        For i As Integer = 0 To ctlUndoListbox.Items.Count - 1
+            ctlUndoListbox.SetSelected(i, i <= lIndex)
+        Next
+        ctlLabelUndoAction.Text = RDCommon.GetTextFromBW("962", "Undo &1 Actions", CStr(lIndex + 1), "", "", "")
+    End Sub
+
+    ''' <summary>
+    ''' Undoes the marked actions through RDUndoFrameWork and closes the drop-down.
+    ''' </summary>
+    Private Sub ctlUndoListbox_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ctlUndoListbox.MouseUp
+        Dim lCount As Integer = ctlUndoListbox.SelectedIndices.Count
+        ctlPopUpCont.HidePopup(Syncfusion.Windows.Forms.PopupCloseType.Done)
+        If lCount > 0 Then RDUndoFrameWork.UndoAction(lCount - 1)
     End Sub
 
     Private Sub RDControl_NewReport() Handles RDControl.NewReport
