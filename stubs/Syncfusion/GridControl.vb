@@ -304,8 +304,18 @@ Namespace Syncfusion.Windows.Forms.Grid
 #End Region
 
 #Region "Layout of hosted controls and scroll bar"
+        ''' <summary>True while the size-change events run: a size set by their handlers raises them no second time.</summary>
+        Private mInSizeChanged As Boolean
+
         Protected Overrides Sub OnSizeChanged(ByVal e As EventArgs)
-            MyBase.OnSizeChanged(e)
+            If Not mInSizeChanged Then
+                mInSizeChanged = True
+                Try
+                    MyBase.OnSizeChanged(e)
+                Finally
+                    mInSizeChanged = False
+                End Try
+            End If
             If mUpdateCount = 0 Then ApplyLayout()
         End Sub
 

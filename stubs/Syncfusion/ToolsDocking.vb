@@ -206,6 +206,10 @@ Namespace Syncfusion.Windows.Forms.Tools
             For Each lColumn As DockColumn In mColumns.Values
                 lColumn.AttachTo(mHostControl)
             Next
+            ' Docking works on the host form's window: it is created here, before the form is shown.
+            If TypeOf mHostControl Is Form Then
+                Dim lHostWindow As IntPtr = mHostControl.Handle
+            End If
             UpdateColumns()
         End Sub
 
