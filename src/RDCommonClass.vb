@@ -203,13 +203,13 @@ Public Class RDCommon
 
     ''' <summary>
     ''' Folder of the offline and debug files, ending in a backslash: the app setting RD_TEMPPATH,
-    ''' else the folder Offline beside this assembly.
+    ''' else the folder Offline of the application (where the designer's offline data ships).
     ''' </summary>
     Public Shared ReadOnly Property TempPath() As String
         Get
             Dim lPath As String = ConfigurationManager.AppSettings("RD_TEMPPATH")
             If String.IsNullOrEmpty(lPath) Then
-                lPath = Path.GetDirectoryName(GetType(RDCommon).Assembly.Location) & "\Offline\"
+                lPath = AppDomain.CurrentDomain.BaseDirectory & "\Offline\"
             End If
             If Not lPath.EndsWith("\") AndAlso Not lPath.EndsWith("/") Then lPath &= "\"
             Return lPath

@@ -741,27 +741,38 @@ Namespace Syncfusion.Windows.Forms.Tools
 
 #Region "Input"
         ''' <summary>
-        ''' Toggles a node's plus/minus box, or selects the node under the pointer.
+        ''' Selects the node under the pointer, or toggles the node whose plus/minus box is hit
+        ''' (after the MouseDown handlers, which may rebuild the nodes).
         ''' </summary>
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
             If Not Focused Then Focus()
-            Dim lRow As Integer = RowAt(e.Y)
             mDragNode = Nothing
-            If lRow >= 0 Then
-                Dim lNode As TreeNodeAdv = mRows(lRow)
-                Dim lX As Integer = e.X - AutoScrollPosition.X
-                If e.Button = MouseButtons.Left AndAlso lNode.Nodes.Count > 0 AndAlso lX >= BoxLeft(lRow) - 2 AndAlso lX < BoxLeft(lRow) + 11 Then
-                    lNode.Expanded = Not lNode.Expanded
-                Else
-                    SelectedNode = lNode
-                    If e.Button = MouseButtons.Left Then
-                        mDragNode = lNode
-                        mDragStart = e.Location
-                    End If
+            Dim lNode As TreeNodeAdv = BoxNodeAt(e)
+            If lNode Is Nothing Then
+                lNode = GetNodeAtPoint(e.Location)
+                If lNode IsNot Nothing Then SelectedNode = lNode
+                If lNode IsNot Nothing AndAlso e.Button = MouseButtons.Left Then
+                    mDragNode = lNode
+                    mDragStart = e.Location
                 End If
+                MyBase.OnMouseDown(e)
+                Return
             End If
             MyBase.OnMouseDown(e)
+            lNode = BoxNodeAt(e)
+            If lNode IsNot Nothing Then lNode.Expanded = Not lNode.Expanded
         End Sub
+
+        ''' <summary>
+        ''' The node whose plus/minus box a left click at e hits, or Nothing.
+        ''' </summary>
+        Private Function BoxNodeAt(ByVal e As MouseEventArgs) As TreeNodeAdv
+            Dim lRow As Integer = RowAt(e.Y)
+            If lRow < 0 OrElse e.Button <> MouseButtons.Left OrElse mRows(lRow).Nodes.Count = 0 Then Return Nothing
+            Dim lX As Integer = e.X - AutoScrollPosition.X
+            If lX < BoxLeft(lRow) - 2 OrElse lX >= BoxLeft(lRow) + 11 Then Return Nothing
+            Return mRows(lRow)
+        End Function
 
         ''' <summary>
         ''' Raises ItemDrag once the pointer leaves the drag rectangle with the button held.

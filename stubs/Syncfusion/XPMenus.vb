@@ -398,7 +398,7 @@ Namespace Syncfusion.Windows.Forms.Tools.XPMenus
             Dim lImage As Image = GetImage()
             iView.Enabled = mEnabled
             iView.Available = mVisible
-            iView.ToolTipText = If(mTooltip <> "", mTooltip, mText)
+            iView.ToolTipText = If(mTooltip <> "" OrElse TypeOf iView Is ToolStripMenuItem, mTooltip, mText)
             If mCustomTextFont IsNot Nothing AndAlso Not iView.IsOnDropDown Then iView.Font = mCustomTextFont
             If TypeOf iView Is ToolStripMenuItem Then
                 Dim lMenuItem As ToolStripMenuItem = CType(iView, ToolStripMenuItem)

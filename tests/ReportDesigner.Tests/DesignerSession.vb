@@ -1,0 +1,44 @@
+Imports System.Linq
+Imports com.sap.bi.et.ReportDesigner
+
+' The designer keeps its state in shared members: its tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs the designer the way the launcher does and works in its window while it is shown.
+''' </summary>
+Friend Module DesignerSession
+
+    ''' <summary>
+    ''' Calls iStart (a Run of the designer, which shows its window and returns when it closes) and,
+    ''' once the window is shown, iJob on its thread; then closes the window. A failure of iJob is
+    ''' thrown again after Run returned. With iAnswers, the designer runs in its unit-test mode and
+    ''' its questions take these answers (separated by backslashes) instead of waiting for a user.
+    ''' </summary>
+    Public Sub WhileShown(ByVal iStart As Action, ByVal iJob As Action(Of RDController), Optional ByVal iAnswers As String = Nothing)
+        Dim lError As Exception = Nothing
+        com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = iAnswers IsNot Nothing
+        com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = iAnswers
+        Dim lTimer As New Timer With {.Interval = 200}
+        AddHandler lTimer.Tick, Sub()
+                                    Dim lMain As Form = Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(iForm) TypeOf iForm Is RDfMain AndAlso iForm.Visible)
+                                    If lMain Is Nothing Then Return
+                                    lTimer.Stop()
+                                    Try
+                                        iJob(RDReportCommon.Controller)
+                                    Catch ex As Exception
+                                        lError = ex
+                                    End Try
+                                    lMain.Close()
+                                End Sub
+        lTimer.Start()
+        Try
+            iStart()
+        Finally
+            lTimer.Dispose()
+            com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
+        End Try
+        If lError IsNot Nothing Then Throw New Exception("The job failed in the designer's window", lError)
+    End Sub
+
+End Module
