@@ -16,8 +16,8 @@ Namespace com.sap.bi.et.Communication
 
 #Region "Folder and settings"
         ''' <summary>The folder that holds the server's state: the app setting RD_SERVER_FOLDER, else a folder
-        ''' under the user's temp folder. On first use it is seeded from the Data\Server folder beside this
-        ''' library, without overwriting what is there.</summary>
+        ''' under the user's temp folder. On first use it is seeded from the Data\Server folder of the application (where this
+        ''' library ships it), without overwriting what is there.</summary>
         Public Shared ReadOnly Property Folder() As String
             Get
                 Dim lFolder As String = System.Configuration.ConfigurationManager.AppSettings("RD_SERVER_FOLDER")
@@ -25,7 +25,7 @@ Namespace com.sap.bi.et.Communication
                 Directory.CreateDirectory(lFolder)
                 If Not mSeeded Then
                     mSeeded = True
-                    Dim lSource As String = Path.Combine(Path.Combine(Path.GetDirectoryName(GetType(LocalServer).Assembly.Location), "Data"), "Server")
+                    Dim lSource As String = Path.Combine(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data"), "Server")
                     If Directory.Exists(lSource) Then CopyMissing(lSource, lFolder)
                 End If
                 Return lFolder
