@@ -388,19 +388,62 @@ Public Class RDCommon
 #Region "Trace"
 
     ''' <summary>
-    ''' Recording of the user's steps and their replay.
+    ''' Recording of the user's steps and their replay. A trace file holds one step a line, its
+    ''' fields separated by tabs: "INFO answer", "MENU itemID value" (main menu and toolbars) or
+    ''' "kind p1 p2 p3 itemText" (context menus); then a line "REFERENCE" and the report's designer
+    ''' XML at the end of the recording. The answers of a step stand before it.
     ''' </summary>
     Public Class Trace
 
         ''' <summary>
-        ''' Records, while RecordTrace is on, the context-menu commands chosen and the inputs given.
+        ''' Folder of the trace files and of the query views loaded while recording.
+        ''' </summary>
+        Private Shared ReadOnly Property TraceFolder() As String
+            Get
+                Dim lFolder As String = com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder
+                If lFolder = "" Then lFolder = TempPath & "Trace"
+                Directory.CreateDirectory(lFolder)
+                Return lFolder.TrimEnd("\"c, "/"c)
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The report's designer XML without the parts that change from run to run, indented.
+        ''' </summary>
+        Private Shared Function GetReportXML() As String
+            Dim lController As RDController = RDReportCommon.Controller
+            Dim lXMLDoc As System.Xml.XmlDocument = lController.SerializeReport
+            lController.ZZZRemoveChildren(lXMLDoc, "")
+            lController.ZZZRemoveGeneratedChildren(lXMLDoc, False)
+            Dim lText As New StringWriter
+            Using lWriter As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(lText, New System.Xml.XmlWriterSettings With {.Indent = True, .OmitXmlDeclaration = True})
+                lXMLDoc.Save(lWriter)
+            End Using
+            Return lText.ToString
+        End Function
+
+        ''' <summary>
+        ''' The main window, whose bar manager dispatches the main-menu and toolbar items.
+        ''' </summary>
+        Private Shared Function GetMainWindow() As RDfMain
+            For Each lForm As Form In Application.OpenForms
+                If TypeOf lForm Is RDfMain Then Return CType(lForm, RDfMain)
+            Next
+            Return Nothing
+        End Function
+
+        ''' <summary>
+        ''' Records, while RecordTrace is on, the commands given and the inputs and answers.
         ''' </summary>
         Public Class Recorder
             Private Shared mRecordTrace As Boolean
             Private Shared ReadOnly mSteps As New List(Of String)
+            Private Shared mMainWindow As RDfMain
+            ''' <summary>The latest context menu of each element (kind and descriptors).</summary>
+            Friend Shared ReadOnly mMenus As New Dictionary(Of String, Syncfusion.Windows.Forms.Tools.XPMenus.PopupMenu)
 
             ''' <summary>
-            ''' Recording on or off; off by default.
+            ''' Recording on or off; off by default. On, the main window's commands are recorded too.
             ''' </summary>
             Public Shared Property RecordTrace() As Boolean
                 Get
@@ -408,8 +451,27 @@ Public Class RDCommon
                 End Get
                 Set(ByVal Value As Boolean)
                     mRecordTrace = Value
+                    If mMainWindow IsNot Nothing Then RemoveHandler mMainWindow.ctlMainFrameBarManager.ItemClicked, AddressOf MainItemClicked
+                    mMainWindow = Nothing
+                    If Value Then
+                        ' the query views loaded while recording are kept beside the trace
+                        If com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder = "" Then com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder = TraceFolder
+                        mMainWindow = GetMainWindow()
+                        If mMainWindow IsNot Nothing Then AddHandler mMainWindow.ctlMainFrameBarManager.ItemClicked, AddressOf MainItemClicked
+                    End If
                 End Set
             End Property
+
+            ''' <summary>
+            ''' Records a main-menu or toolbar item after the main window ran it (a combo item with its value).
+            ''' </summary>
+            Private Shared Sub MainItemClicked(ByVal sender As Object, ByVal args As Syncfusion.Windows.Forms.Tools.XPMenus.BarItemClickedEventArgs)
+                Dim lValue As String = ""
+                If TypeOf args.ClickedBarItem Is Syncfusion.Windows.Forms.Tools.XPMenus.ComboBoxBarItem Then
+                    lValue = CType(args.ClickedBarItem, Syncfusion.Windows.Forms.Tools.XPMenus.ComboBoxBarItem).TextBoxValue
+                End If
+                If mRecordTrace Then mSteps.Add("MENU" & vbTab & args.ClickedBarItem.ID & vbTab & lValue)
+            End Sub
 
             ''' <summary>
             ''' Records an input or answer.
@@ -420,11 +482,13 @@ Public Class RDCommon
 
             ''' <summary>
             ''' Makes every item of the menu record, when clicked while recording, the element
-            ''' (iKind and up to three descriptors) and the item's text.
+            ''' (iKind and up to three descriptors) and the item's text; the replay finds the menu again by them.
             ''' </summary>
             Public Shared Sub AddTraceListener(ByVal iMenu As Syncfusion.Windows.Forms.Tools.XPMenus.PopupMenu, ByVal iKind As String, _
                                                ByVal iPar1 As String, Optional ByVal iPar2 As String = "", Optional ByVal iPar3 As String = "")
-                AddListeners(iMenu.ParentBarItem, iKind & vbTab & iPar1 & vbTab & iPar2 & vbTab & iPar3)
+                Dim lElement As String = iKind & vbTab & iPar1 & vbTab & iPar2 & vbTab & iPar3
+                mMenus(lElement) = iMenu
+                AddListeners(iMenu.ParentBarItem, lElement)
             End Sub
 
             Private Shared Sub AddListeners(ByVal iParent As Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem, ByVal iElement As String)
@@ -441,11 +505,16 @@ Public Class RDCommon
             End Sub
 
             ''' <summary>
-            ''' Writes the recorded steps to TempPath\Trace.txt and starts a new recording.
+            ''' Writes the recorded steps and the report's designer XML as the reference to
+            ''' Trace_&lt;time&gt;.trc in the trace folder and starts a new recording.
             ''' </summary>
             Public Shared Sub DumpToFile()
-                File.WriteAllLines(TempPath & "Trace.txt", mSteps.ToArray())
+                Dim lFile As String = TraceFolder & "\Trace_" & Now.ToString("yyyyMMdd_HHmmss") & ".trc"
+                mSteps.Add("REFERENCE")
+                mSteps.Add(GetReportXML())
+                File.WriteAllLines(lFile, mSteps.ToArray())
                 mSteps.Clear()
+                com.sap.bi.et.common.appl.Log.Push(com.sap.bi.et.common.appl.Log.Level.Info, "Trace written to " & lFile)
             End Sub
         End Class
 
@@ -462,11 +531,177 @@ Public Class RDCommon
             End Property
 
             ''' <summary>
-            ''' Replay is not written yet: logs that it was asked for.
+            ''' Lets the user pick a trace file (in unit-test mode its name is the scripted input),
+            ''' runs its steps against the open report, compares the report with the reference
+            ''' (the differences go to OUTPUT\&lt;trace&gt;_diff.txt beside it) and shows the result.
             ''' </summary>
             Public Shared Sub LoadExecuteTrace()
-                com.sap.bi.et.common.appl.Log.Push(com.sap.bi.et.common.appl.Log.Level.Info, "Trace replay is not available.")
+                Dim lUnitTestsMode As Boolean = com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode
+                Dim lQueryFolder As String = com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder
+                Dim lFile As String
+                If lUnitTestsMode Then
+                    lFile = com.sap.bi.et.common.appl.Log.Trace.Unit.InputString
+                    com.sap.bi.et.common.appl.Log.Trace.Unit.NextInput()
+                Else
+                    Using lDialog As New OpenFileDialog
+                        lDialog.InitialDirectory = TraceFolder
+                        lDialog.Filter = "Trace (*.trc)|*.trc|All Files (*.*)|*.*"
+                        If lDialog.ShowDialog() <> DialogResult.OK Then Return
+                        lFile = lDialog.FileName
+                    End Using
+                End If
+
+                Dim lLines() As String = File.ReadAllLines(lFile)
+                Dim lFolder As String = Path.GetDirectoryName(lFile)
+                Dim lName As String = Path.GetFileNameWithoutExtension(lFile)
+                Dim lReport As New frmTraceReport
+                Dim lAnswers As New List(Of String)
+                Dim lResult As Boolean = True
+                Dim lCount As Integer = 0
+                Dim lLine As Integer
+
+                mTraceIsRunning = True
+                com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
+                com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder = lFolder
+                Try
+                    For lLine = 0 To lLines.Length - 1
+                        Dim lStep() As String = lLines(lLine).Split(vbTab.ToCharArray)
+                        If lStep(0) = "REFERENCE" Then Exit For
+                        If lStep(0) = "INFO" Then
+                            lAnswers.Add(lLines(lLine).Substring(5))
+                            Continue For
+                        End If
+                        If lStep(0) = "" Then Continue For
+                        lCount += 1
+                        com.sap.bi.et.common.appl.Log.Trace.Unit.ClearInput()
+                        com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = String.Join("\", lAnswers.ToArray())
+                        lAnswers.Clear()
+                        Dim lDone As Boolean = False
+                        Try
+                            lDone = ExecuteStep(lStep)
+                        Catch ex As Exception
+                            com.sap.bi.et.common.appl.Log.Trace.Exception(ex, "Trace step " & lLines(lLine))
+                        End Try
+                        lResult = lResult And lDone
+                        lReport.AddCall(lCount.ToString, lLines(lLine).Replace(vbTab, " "), lDone)
+                    Next
+
+                    ' The report now against the reference
+                    Dim lReference As String = String.Join(vbCrLf, lLines, Math.Min(lLine + 1, lLines.Length), Math.Max(lLines.Length - lLine - 1, 0))
+                    Dim lOutput As String = GetReportXML()
+                    Directory.CreateDirectory(lFolder & "\OUTPUT")
+                    Dim lDiffFile As String = lFolder & "\OUTPUT\" & lName & "_diff.txt"
+                    File.WriteAllText(lFolder & "\OUTPUT\" & lName & ".xml", lOutput)
+                    Dim lDiff As String = DiffLines(lReference, lOutput)
+                    File.WriteAllText(lDiffFile, lDiff)
+                    lResult = lResult And lDiff = ""
+                    lReport.AddCall("XML", "Report compared with the reference", lDiff = "")
+                    lReport.FinalizeTest(lFolder, lName, lDiffFile, lResult)
+                Finally
+                    mTraceIsRunning = False
+                    com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = lUnitTestsMode
+                    com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder = lQueryFolder
+                    com.sap.bi.et.common.appl.Log.Trace.Unit.ClearInput()
+                End Try
+
+                If lUnitTestsMode Then
+                    lReport.Show(GetMainWindow())
+                Else
+                    lReport.ShowDialog()
+                End If
             End Sub
+
+            ''' <summary>
+            ''' Runs one recorded command: a main-menu item through the main window's dispatch,
+            ''' a context-menu item on the element found again by its kind and descriptors.
+            ''' </summary>
+            Private Shared Function ExecuteStep(ByVal iStep() As String) As Boolean
+                If iStep(0) = "MENU" Then
+                    Dim lMain As RDfMain = GetMainWindow()
+                    If lMain Is Nothing Then Return False
+                    For Each lItem As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem In lMain.ctlMainFrameBarManager.Items
+                        If lItem.ID = iStep(1) Then
+                            If TypeOf lItem Is Syncfusion.Windows.Forms.Tools.XPMenus.ComboBoxBarItem Then
+                                CType(lItem, Syncfusion.Windows.Forms.Tools.XPMenus.ComboBoxBarItem).TextBoxValue = iStep(2)
+                            End If
+                            lItem.PerformClick()
+                            Return True
+                        End If
+                    Next
+                    Return False
+                End If
+                If iStep.Length < 5 Then Return False
+
+                ' The elements' menus are made again, so that each names its element as now
+                Dim lKey As String = String.Join(vbTab, iStep, 0, 4)
+                Dim lOldRecordTrace As Boolean = Recorder.RecordTrace
+                Recorder.mMenus.Remove(lKey)
+                Try
+                    Recorder.RecordTrace = True
+                    For Each lEntry As DictionaryEntry In RDReportCommon.Controller.Report.Blocks
+                        Dim lBlock As RDBlock = CType(lEntry.Value, RDBlock)
+                        MakeMenus(lBlock)
+                        MakeMenus(lBlock.StaticBlockSection)
+                        MakeMenus(lBlock.GetColumns)
+                        MakeMenus(lBlock.Groups)
+                    Next
+                Finally
+                    Recorder.RecordTrace = lOldRecordTrace
+                End Try
+                If Not Recorder.mMenus.ContainsKey(lKey) Then Return False
+                Dim lMenuItem As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem = FindItem(Recorder.mMenus(lKey).ParentBarItem, iStep(4))
+                If lMenuItem Is Nothing Then Return False
+                lMenuItem.PerformClick()
+                Return True
+            End Function
+
+            Private Shared Sub MakeMenus(ByVal iElement As IRD_Element)
+                If iElement Is Nothing Then Return
+                Try
+                    Dim lMenu As Syncfusion.Windows.Forms.Tools.XPMenus.PopupMenu = iElement.getContextMenu
+                Catch ex As Exception
+                    com.sap.bi.et.common.appl.Log.Debug.Exception(ex)
+                End Try
+                MakeMenus(iElement.GetChildCollection)
+            End Sub
+
+            Private Shared Sub MakeMenus(ByVal iElements As IRD_Elements)
+                If iElements Is Nothing Then Return
+                For Each lEntry As DictionaryEntry In CType(iElements, IEnumerable)
+                    MakeMenus(CType(lEntry.Value, IRD_Element))
+                Next
+            End Sub
+
+            Private Shared Function FindItem(ByVal iParent As Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem, ByVal iText As String) As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+                For Each lItem As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem In iParent.Items
+                    If TypeOf lItem Is Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem Then
+                        Dim lFound As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem = FindItem(CType(lItem, Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem), iText)
+                        If lFound IsNot Nothing Then Return lFound
+                    ElseIf lItem.Text = iText Then
+                        Return lItem
+                    End If
+                Next
+                Return Nothing
+            End Function
+
+            ''' <summary>
+            ''' The lines of iOutput that differ from those of iReference ("-" reference, "+" output); empty when equal.
+            ''' </summary>
+            Private Shared Function DiffLines(ByVal iReference As String, ByVal iOutput As String) As String
+                Dim lReference() As String = iReference.Replace(vbCr, "").Split(vbLf.ToCharArray)
+                Dim lOutput() As String = iOutput.Replace(vbCr, "").Split(vbLf.ToCharArray)
+                Dim lDiff As New System.Text.StringBuilder
+                For lIndex As Integer = 0 To Math.Max(lReference.Length, lOutput.Length) - 1
+                    Dim lRef As String = If(lIndex < lReference.Length, lReference(lIndex), Nothing)
+                    Dim lOut As String = If(lIndex < lOutput.Length, lOutput(lIndex), Nothing)
+                    If lRef <> lOut OrElse (lRef Is Nothing) <> (lOut Is Nothing) Then
+                        lDiff.AppendLine((lIndex + 1).ToString & ":")
+                        If lRef IsNot Nothing Then lDiff.AppendLine("- " & lRef)
+                        If lOut IsNot Nothing Then lDiff.AppendLine("+ " & lOut)
+                    End If
+                Next
+                Return lDiff.ToString
+            End Function
         End Class
     End Class
 

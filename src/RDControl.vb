@@ -843,7 +843,6 @@ Public Class RDControl
         ' After Clicking on tree nodes rows-pattern cells are choosen
         ' not so on clicking at grid
         '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-        mMainDocument.CurrentSelection = New RDSelection(lElement)
 
         Dim lRowPattern As RDRowpattern = Nothing
 
@@ -859,6 +858,8 @@ Public Class RDControl
 
 
         mMainDocument.MainPage.SelectElement(lElement)
+        ' Set after SelectElement: clearing the grids' selections there reports an empty selection.
+        mMainDocument.CurrentSelection = New RDSelection(lElement)
 
         ' BlockingThread makes this redraw synchronous even when UseThreads is on, so the grid and
         ' property sheet match the clicked node before the context menu is set.

@@ -1386,10 +1386,12 @@ Public Class RDController
             lOpenFiledialog.InitialDirectory = TempPath & "Reports\"
             lOpenFiledialog.Filter = "XML Doucments (*.xml)|*.xml|All Files (*.*)|*.*"
 
-            If lOpenFiledialog.ShowDialog(RDReportCommon.Controller.RDControl) = Windows.Forms.DialogResult.OK Then
+            ' In unit-test mode (and trace runs) the file name is the scripted input; a recording keeps it.
+            If Log.Trace.UnitTestsMode OrElse lOpenFiledialog.ShowDialog(RDReportCommon.Controller.RDControl) = Windows.Forms.DialogResult.OK Then
                 Dim lXMLDoc As XmlDocument
                 Dim lFileName As String
-                lFileName = lOpenFiledialog.FileName
+                lFileName = If(Log.Trace.UnitTestsMode, Log.Trace.Unit.InputString, lOpenFiledialog.FileName)
+                If RDCommon.Trace.Recorder.RecordTrace Then RDCommon.Trace.Recorder.AddTraceInfo(lFileName)
                 ' A chosen name without ".xml" makes LastIndexOf return -1 and Substring throw;
                 ' the catch logs it.
                 lReportFileName = lFileName.Substring(0, lFileName.LastIndexOf(".xml"))

@@ -354,7 +354,7 @@ Public Class RDGrid
             ' Only a single data cell was activated. It is re-rendered from the model before the
             ' grid selection and current cell are reset. Lookup and render errors are logged and
             ' do not stop the reset.
-            If Not mLastRangeForSelectionChanged Is Nothing AndAlso Not mLastRangeForSelectionChanged.IsEmpty AndAlso mLastRangeForSelectionChanged.Top > 0 And mLastRangeForSelectionChanged.Left > 0 AndAlso (mLastRangeForSelectionChanged.Top = mLastRangeForSelectionChanged.Bottom And mLastRangeForSelectionChanged.Left = mLastRangeForSelectionChanged.Right) Then
+            If Not mLastRangeForSelectionChanged Is Nothing AndAlso Not mLastRangeForSelectionChanged.IsEmpty AndAlso mLastRangeForSelectionChanged.Top > 0 AndAlso mLastRangeForSelectionChanged.Left > 0 AndAlso (mLastRangeForSelectionChanged.Top = mLastRangeForSelectionChanged.Bottom And mLastRangeForSelectionChanged.Left = mLastRangeForSelectionChanged.Right) Then
                 Try
                     RenderCellInGrid(RDReportCommon.cRDCell(RDReportCommon.cRDRow(Rows.Item(mLastRangeForSelectionChanged.Top)).getCells.Item(mLastRangeForSelectionChanged.Left)), mLastRangeForSelectionChanged.Top, mLastRangeForSelectionChanged.Left)
                 Catch eRendercell As Exception

@@ -239,7 +239,7 @@ Partial Public Class RDRowpattern
         '** define and create actual rows
         Dim newRow As New RDRow(Me)
 
-        ' GenericStructMember leaves pIsHiernode as it was; the other three generic types set it
+        ' GenericStructMember leaves pIsHiernode as it was; the other generic types set it
         ' to True.
         Select Case iType
             Case eGenericRowPatternType.GenericTextNode
@@ -252,6 +252,9 @@ Partial Public Class RDRowpattern
                 pIsHiernode = True
             Case eGenericRowPatternType.GenericLeaf
                 pName = "Generic_Leaf"
+                pIsHiernode = True
+            Case eGenericRowPatternType.GenericRest
+                pName = "Generic_Rest"
                 pIsHiernode = True
         End Select
 
@@ -363,7 +366,8 @@ Partial Public Class RDRowpattern
         Dim gridNode As XmlElement
 
         Dim Node As XmlElement
-        If IsRule Then
+        ' The total of level 0 (section without row dimension) is printed once and needs no rule.
+        If IsRule AndAlso RowDimension IsNot Nothing Then
             Node = RIXMLDocument.CreateElement("rule")
             iParentNode.AppendChild(Node)
             ' The rule for a hierarchy node compares the "isnode" presentation of the current

@@ -370,7 +370,7 @@ Namespace RDRulerControl
                         lGraphics.DrawLine(lPen, 0, lAt, lMark, lAt)
                     End If
                     If lIndex Mod mDivisions = 0 Then
-                        Dim lText As String = CStr(lIndex \ mDivisions * lInterval)
+                        Dim lText As String = CStr((lIndex \ mDivisions) * lInterval)
                         If lHorizontal Then
                             lGraphics.DrawString(lText, Me.Font, lBrush, lAt + 1, lDepth - Me.Font.Height, lFormat)
                         Else

@@ -545,12 +545,13 @@ Partial Public Class RDfMain
     End Sub
 
     ''' <summary>
-    ''' Undoes the marked actions through RDUndoFrameWork and closes the drop-down.
+    ''' Undoes the actions from the most recent one down to the one under the pointer through
+    ''' RDUndoFrameWork and closes the drop-down (the click itself toggles the marking of a MultiSimple list).
     ''' </summary>
     Private Sub ctlUndoListbox_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ctlUndoListbox.MouseUp
-        Dim lCount As Integer = ctlUndoListbox.SelectedIndices.Count
+        Dim lIndex As Integer = ctlUndoListbox.IndexFromPoint(e.Location)
         ctlPopUpCont.HidePopup(Syncfusion.Windows.Forms.PopupCloseType.Done)
-        If lCount > 0 Then RDUndoFrameWork.UndoAction(lCount - 1)
+        If lIndex >= 0 Then RDUndoFrameWork.UndoAction(lIndex)
     End Sub
 
     Private Sub RDControl_NewReport() Handles RDControl.NewReport

@@ -168,7 +168,7 @@ Public Class frmTraceReport
             Call BExFileServices.ExecuteBatchFN("p4", "edit """ & mTraceFolder & "\INITIAL_REPORT_RI.xml""", True, 5000)
             Call BExFileServices.ExecuteBatchFN("p4", "add """ & mTraceFolder & "\INITIAL_REPORT_RI.xml""", True, 5000)
 
-            lFileB = "P:\700_SP_COR\com.sap.bi.et.ReportDesigner\_Test\RDTraceRunner\bin\veriexec.bat"
+            lFileB = RDCommon.TempPath & "RDTraceRunner\veriexec.bat"
 
             lFileContR = BExFileServices.FileToStringFN(lFileB)
 
@@ -184,7 +184,7 @@ Public Class frmTraceReport
                 Call BExFileServices.ExecuteBatchFN("p4", "add """ & lFileB & """", True, 5000)
             End If
 
-            lFileRef = "P:\700_SP_COR\com.sap.bi.et.ReportDesigner\_Test\RDTraceRunner\bin\verioutputref\" & mTraceFile & ".txt"
+            lFileRef = RDCommon.TempPath & "RDTraceRunner\verioutputref\" & mTraceFile & ".txt"
             Call BExFileServices.ExecuteBatchFN("p4", "edit """ & lFileRef & """", True, 5000)
             ' The expected-output file holds one line naming the trace, e.g. "OK: C:\T\demo.trc".
             Call BExFileServices.StringToFileFN(lFileRef, "OK: " & mTraceFolder & "\" & mTraceFile & ".trc")

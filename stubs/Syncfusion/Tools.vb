@@ -609,6 +609,11 @@ Namespace Syncfusion.Windows.Forms.Tools
 
         Public Property BorderColor() As Color
         Public Property ThemesEnabled() As Boolean
+
+        ''' <summary>
+        ''' Stored only: Mono draws a right-aligned value of a narrow box outside its field, so the value stays left-aligned.
+        ''' </summary>
+        Public Shadows Property TextAlign() As HorizontalAlignment
     End Class
 #End Region
 

@@ -329,7 +329,7 @@ Namespace Syncfusion.Windows.Forms.Tools.XPMenus
         ''' <summary>
         ''' Raises Click and the manager's ItemClicked.
         ''' </summary>
-        Friend Sub PerformClick()
+        Public Sub PerformClick()
             If Not mEnabled Then Return
             RaiseEvent Click(Me, EventArgs.Empty)
             If mManager IsNot Nothing Then mManager.OnItemClicked(Me)
@@ -414,7 +414,7 @@ Namespace Syncfusion.Windows.Forms.Tools.XPMenus
             Else
                 iView.Text = mText
                 iView.Image = lImage
-                If lImage IsNot Nothing Then
+                If lImage IsNot Nothing AndAlso Not IsBlank(lImage) Then
                     iView.DisplayStyle = ToolStripItemDisplayStyle.Image
                 Else
                     iView.DisplayStyle = ToolStripItemDisplayStyle.Text
@@ -422,6 +422,20 @@ Namespace Syncfusion.Windows.Forms.Tools.XPMenus
                 If TypeOf iView Is ToolStripButton Then CType(iView, ToolStripButton).Checked = mChecked
             End If
         End Sub
+
+        ''' <summary>
+        ''' True when every pixel of iImage is transparent (a placeholder): the button shows its text instead.
+        ''' </summary>
+        Private Shared Function IsBlank(ByVal iImage As Image) As Boolean
+            Dim lBitmap As Bitmap = TryCast(iImage, Bitmap)
+            If lBitmap Is Nothing Then Return False
+            For lX As Integer = 0 To lBitmap.Width - 1
+                For lY As Integer = 0 To lBitmap.Height - 1
+                    If lBitmap.GetPixel(lX, lY).A <> 0 Then Return False
+                Next
+            Next
+            Return True
+        End Function
 
         ''' <summary>
         ''' Fills iTarget with views of iItems, a separator before each index in iSeparators and

@@ -16,6 +16,11 @@ Namespace com.sap.bi.et.common.BExSB
 
         Private mBExStatusBarType As EnumBEXSBType = EnumBEXSBType.application
 
+        ''' <summary>Starts with the bar's message panel (panel 0); the application appends its own panels after it.</summary>
+        Public Sub New()
+            AddPanel(New StatusBarAdvPanel With {.Width = 300})
+        End Sub
+
         ''' <summary>The kind of status bar.</summary>
         Public Property BExStatusBarType() As EnumBEXSBType
             Get
