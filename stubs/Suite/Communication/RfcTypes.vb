@@ -100,17 +100,9 @@ End Namespace
 
 Namespace com.sap.bi.et.Communication.RSBOLAP_BICS_CONSUMER
 
-    ''' <summary>A message of a query-view call.</summary>
+    ''' <summary>A message of a query-view call: the fields of a report call's message.</summary>
     Public Class BICS_PROV_MESSAGE
-        Public CONTEXT_ID As String = ""
-        Public MSGID As String = ""
-        Public MSGNO As String = ""
-        Public MSGTY As String = ""
-        Public MSGV1 As String = ""
-        Public MSGV2 As String = ""
-        Public MSGV3 As String = ""
-        Public MSGV4 As String = ""
-        Public TEXT As String = ""
+        Inherits RS_BEX_REPORT.BICS_PROV_MESSAGE
     End Class
 
     ''' <summary>Table of messages of a query-view call.</summary>
