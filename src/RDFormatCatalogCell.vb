@@ -940,6 +940,7 @@ Partial Public Class RDFormatCatalogCell
         If Not Me.Format Is Nothing AndAlso mMouseDown Then
             ' DoDragDrop does not return until the drop finishes or is cancelled. The Format
             ' object itself is the drag data, and only Copy is offered.
+            mMouseDown = False
             DoDragDrop(Me.Format, DragDropEffects.Copy)
         End If
         ' Cleared on every move, so one left press starts at most one drag and the next drag needs
