@@ -31,14 +31,16 @@ Public Class RDCommon
     ''' What a change needs redrawn. Bits 0 to 12 are the ones the handlers test (RDControl,
     ''' RDReportCommon.OnElementChanged); the other names are those bits under the names the
     ''' callers use, unions of them, or bits of their own. Callers also add flags with "+", so
-    ''' names added that way (Cell, ReportProperties; the four *_CHANGED) stay disjoint.
+    ''' names added that way (Cell, ReportProperties; the four *_CHANGED) stay disjoint. The
+    ''' numbers RDGrid passes (6, 12, 14 and 518 after a drop) fix Grid, ReportStructureTree,
+    ''' Formats and ClearOtherGrids.
     ''' </summary>
     <Flags()> _
     Public Enum RedrawMode
         None = 0
-        Grid = 1
+        Page = 1
         ReportStructureTree = 2
-        Page = 4
+        Grid = 4
         Formats = 8
         NoProperties = 16
         BackgroundThread = 32

@@ -723,7 +723,7 @@ Public Class RDGrid
                     lSingleTargetCell.InsertComponent(lDragComp, True)
                     RDCommon.SuppressEvents = False
                     lSingleTargetCell.RaiseEventCellSelected()
-                    RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Grid Or RDCommon.RedrawMode.ReportStructureTree Or RDCommon.RedrawMode.Formats, lSingleTargetCell, Nothing)
+                    RDReportCommon.OnElementChanged(CType(14, RDCommon.RedrawMode), lSingleTargetCell, Nothing)
                 ElseIf Not lDragComp.Parent Is Nothing AndAlso lSingleTargetCell.Guid <> lDragComp.Parent.Guid Then
 
                     Dim lSourceCell As RDCell = RDReportCommon.cRDCell(lDragComp.Parent)
@@ -740,10 +740,10 @@ Public Class RDGrid
                     RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Formats, Nothing, Nothing)
 
                     lSourceCell.RaiseEventCellDeselected()
-                    RDReportCommon.OnElementChanged(RDCommon.RedrawMode.ClearOtherGrids Or RDCommon.RedrawMode.Grid Or RDCommon.RedrawMode.ReportStructureTree, lSourceCell, Nothing)
+                    RDReportCommon.OnElementChanged(CType(518, RDCommon.RedrawMode), lSourceCell, Nothing)
 
                     lSingleTargetCell.RaiseEventCellSelected()
-                    RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Grid Or RDCommon.RedrawMode.ReportStructureTree, lSingleTargetCell, Nothing)
+                    RDReportCommon.OnElementChanged(CType(6, RDCommon.RedrawMode), lSingleTargetCell, Nothing)
                 End If
 
             ElseIf TypeOf RDDragObj Is RDFormat Then
@@ -757,7 +757,7 @@ Public Class RDGrid
                     pCurSelection = New RDSelection(lTargetElement)
                 End If
                 OnCurrentSelectionChanged()
-                RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Grid Or RDCommon.RedrawMode.Formats, pCurSelection, Nothing)
+                RDReportCommon.OnElementChanged(CType(12, RDCommon.RedrawMode), pCurSelection, Nothing)
             Else
 
                 Log.Debug.Fail("Other Object to drop?", "")
