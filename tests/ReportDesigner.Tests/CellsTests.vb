@@ -24,18 +24,7 @@ Public Class CellsTests
 
     ''' <summary>Clicks the item of iMenu whose text starts with iText (searched in submenus too).</summary>
     Private Shared Sub ClickMenu(ByVal iMenu As PopupMenu, ByVal iText As String)
-        Dim lFind As Func(Of BarItems, BarItem) = Nothing
-        lFind = Function(iItems As BarItems) As BarItem
-                    For lIndex As Integer = 0 To iItems.Count - 1
-                        If iItems(lIndex).Text.Replace("&", "").StartsWith(iText) Then Return iItems(lIndex)
-                        If TypeOf iItems(lIndex) Is ParentBarItem Then
-                            Dim lFound As BarItem = lFind(CType(iItems(lIndex), ParentBarItem).Items)
-                            If lFound IsNot Nothing Then Return lFound
-                        End If
-                    Next
-                    Return Nothing
-                End Function
-        lFind(iMenu.ParentBarItem.Items).PerformClick()
+        DesignerSession.FindMenuItem(iMenu.ParentBarItem, iText).PerformClick()
     End Sub
 
     ''' <summary>Once a dialog shows over the main window, hands it to iAnswer.</summary>

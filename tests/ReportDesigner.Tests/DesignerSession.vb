@@ -1,5 +1,6 @@
 Imports System.Linq
 Imports com.sap.bi.et.ReportDesigner
+Imports Syncfusion.Windows.Forms.Tools.XPMenus
 
 ' The designer keeps its state in shared members: its tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -40,5 +41,19 @@ Friend Module DesignerSession
         End Try
         If lError IsNot Nothing Then Throw New Exception("The job failed in the designer's window", lError)
     End Sub
+
+    ''' <summary>
+    ''' The item of a menu or its sub-menus whose text (without its access-key mark) starts with iText.
+    ''' </summary>
+    Public Function FindMenuItem(ByVal iParent As ParentBarItem, ByVal iText As String) As BarItem
+        For Each lItem As BarItem In iParent.Items
+            If lItem.Text.Replace("&", "").StartsWith(iText) Then Return lItem
+            If TypeOf lItem Is ParentBarItem Then
+                Dim lFound As BarItem = FindMenuItem(CType(lItem, ParentBarItem), iText)
+                If lFound IsNot Nothing Then Return lFound
+            End If
+        Next
+        Return Nothing
+    End Function
 
 End Module

@@ -97,22 +97,12 @@ Public Class ModelTests
     ''' </summary>
     Private Shared Sub ClickMenu(ByVal iElement As IRD_Element, ByVal iText As String, Optional ByVal iAnswer As String = "NO")
         com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = iAnswer
-        Dim lItem As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem = FindItem(iElement.getContextMenu.ParentBarItem, iText)
+        Dim lItem As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem = DesignerSession.FindMenuItem(iElement.getContextMenu.ParentBarItem, iText)
         Assert.True(lItem IsNot Nothing, iText)
         lItem.PerformClick()
         com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
     End Sub
 
-    Private Shared Function FindItem(ByVal iParent As Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem, ByVal iText As String) As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-        For Each lItem As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem In iParent.Items
-            If lItem.Text.StartsWith(iText) Then Return lItem
-            If TypeOf lItem Is Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem Then
-                Dim lFound As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem = FindItem(DirectCast(lItem, Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem), iText)
-                If lFound IsNot Nothing Then Return lFound
-            End If
-        Next
-        Return Nothing
-    End Function
 
     ''' <summary>
     ''' Rows x columns of the block, and the merge masters as "row.column m".

@@ -22,15 +22,9 @@ Public Class TraceTests
     ''' Clicks the item iText of a menu or its sub-menus.
     ''' </summary>
     Private Shared Function ClickMenu(ByVal iParent As ParentBarItem, ByVal iText As String) As Boolean
-        For Each lItem As BarItem In iParent.Items
-            If TypeOf lItem Is ParentBarItem Then
-                If ClickMenu(CType(lItem, ParentBarItem), iText) Then Return True
-            ElseIf lItem.Text = iText Then
-                lItem.PerformClick()
-                Return True
-            End If
-        Next
-        Return False
+        Dim lItem As BarItem = DesignerSession.FindMenuItem(iParent, iText)
+        If lItem IsNot Nothing Then lItem.PerformClick()
+        Return lItem IsNot Nothing
     End Function
 
     Private Shared Function LastCell() As RDCell
