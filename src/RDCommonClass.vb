@@ -32,8 +32,10 @@ Public Class RDCommon
     ''' RDReportCommon.OnElementChanged); the other names are those bits under the names the
     ''' callers use, unions of them, or bits of their own. Callers also add flags with "+", so
     ''' names added that way (Cell, ReportProperties; the four *_CHANGED) stay disjoint. The
-    ''' numbers RDGrid passes (6, 12, 14 and 518 after a drop) fix Grid, ReportStructureTree,
-    ''' Formats and ClearOtherGrids.
+    ''' numbers RDGrid passes fix the bits: 6, 12, 14 and 518 after a drop (Grid,
+    ''' ReportStructureTree, Formats, ClearOtherGrids), 1028 and 1156 after a resize (Grid,
+    ''' NoTreeSelection, RowHeightChanged with the block), 4672 after a selection
+    ''' (OnlySelectionChanged, ClearOtherGrids, BlockingThread).
     ''' </summary>
     <Flags()> _
     Public Enum RedrawMode
@@ -45,13 +47,12 @@ Public Class RDCommon
         NoProperties = 16
         BackgroundThread = 32
         BlockingThread = 64
-        NoTreeSelection = 128
-        RowHeightChanged = 256
+        RowHeightChanged = 128
+        ComponentsTree = 256
         ClearOtherGrids = 512
-        ComponentsTree = 1024
-        OnlySelectionChanged = 2048
-        PasteEventDoNotClearClipboard = 4096
-        Cell = 8192
+        NoTreeSelection = 1024
+        PasteEventDoNotClearClipboard = 2048
+        OnlySelectionChanged = 4096
         Properties = 16384
         Selection = 32768
         SIZE_CHANGED = 65536
@@ -61,7 +62,8 @@ Public Class RDCommon
 
         ' the same bits under other names
         NoRedraw = OnlySelectionChanged
-        GridOnly = Grid
+        ' the cell of the element passed (RDGrid.UpdateGridElement)
+        Cell = Grid
         Data = Grid
         Content = Grid
         ContentChanged = Grid
@@ -96,7 +98,7 @@ Public Class RDCommon
 
         ' unions
         Both = Grid Or ReportStructureTree
-        ActualDataWithBlocks = Grid Or ReportStructureTree
+        ActualDataWithBlocks = Grid Or ReportStructureTree Or ComponentsTree
         RDBufferChangedFull = Grid Or ReportStructureTree
         All = Grid Or ReportStructureTree Or ComponentsTree
         TotalRedraw = All

@@ -1918,6 +1918,9 @@ Public Class RDControl
   Public Sub Init()
     ' Each delegate is assigned before its thread is initialised. Formats stay empty until
     ' initStyles has run, because UpdateFormats exits while StylesNotInitialized is set.
+    ' The threads stay suspended until the main window has loaded (RDfMain_Load): before it has
+    ' a handle, Invoke would run their updates on the worker threads beside the start's own work.
+    RDThreadController.Instance.Suspend()
     RDThreadController.Instance.DelegForUpdateFormats = New RDThreadController.DelegUpdateFormats(AddressOf UpdateFormats)
     RDThreadController.Instance.InitFormatsThread()
 
@@ -2685,7 +2688,7 @@ Public Class RDControl
     ' CheckIfAllowedAndInform runs after the value is set and before the Formats redraw.
     lCurrentFormat.CheckIfAllowedAndInform()
 
-    RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Formats, lSelection, Nothing)
+    RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Formats Or RDCommon.RedrawMode.Grid, lSelection, Nothing)
 
   End Sub
 
@@ -2733,7 +2736,7 @@ Public Class RDControl
 
     lFormat.CheckIfAllowedAndInform()
 
-    RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Formats, lSelection, Nothing)
+    RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Formats Or RDCommon.RedrawMode.Grid, lSelection, Nothing)
   End Sub
 
 
@@ -2777,7 +2780,7 @@ Public Class RDControl
         lCurrentFormat.TextColor = lNewColor
       End If
 
-      RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Formats, lSelection, Nothing)
+      RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Formats Or RDCommon.RedrawMode.Grid, lSelection, Nothing)
     Catch lExc As Exception
       Log.Debug.Exception(lExc, Nothing)
     End Try
@@ -2796,7 +2799,7 @@ Public Class RDControl
       lCurrentFormat.UndoString = "Horizontal Alignment"
       lCurrentFormat.HorizontalAlign = iHorizontalAlignment
 
-      RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Formats, lSelection, Nothing)
+      RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Formats Or RDCommon.RedrawMode.Grid, lSelection, Nothing)
     Catch lExc As Exception
       Log.Debug.Exception(lExc, Nothing)
     End Try
@@ -2811,7 +2814,7 @@ Public Class RDControl
       lCurrentFormat.UndoString = "Vertical Alignment"
       lCurrentFormat.VerticalAlign = iVerticalAlignment
 
-      RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Formats, lSelection, Nothing)
+      RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Formats Or RDCommon.RedrawMode.Grid, lSelection, Nothing)
 
     Catch lExc As Exception
       Log.Debug.Exception(lExc, Nothing)
@@ -2838,7 +2841,7 @@ Public Class RDControl
           0, Drawing.Color.Black, 0, True, True, True, True)
       End If
 
-      RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Formats, lSelection, Nothing)
+      RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Formats Or RDCommon.RedrawMode.Grid, lSelection, Nothing)
 
     Catch lExc As Exception
       Log.Debug.Exception(lExc, Nothing)

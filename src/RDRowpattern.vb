@@ -573,8 +573,8 @@ Partial Public Class RDRowpattern
         'Instantiate Command Pattern
         Dim iCommand As New RDCommand.DeleteRow(iRdRow)
         Dim commandObject As New RDCommandObject(Me, "Delete Row", "DeleteRow", "ContextMenuInsertRowClick", iCommand.GetParams)
-        'compile Event args
-        OnElementChanged(Redrawmode.Both, Me, commandObject)
+        'compile Event args; the block, as the grid re-renders only the cells left in a row pattern
+        OnElementChanged(Redrawmode.Both, GetCorrespondingBlock, commandObject)
     End Sub
 
     Public Overrides Sub setCoordinates(ByVal Top As Integer, ByVal left As Integer)

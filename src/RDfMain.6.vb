@@ -246,6 +246,8 @@ Partial Public Class RDfMain
         ' against a report.
         If report Is Nothing Then RDControl.startNewReport()
         RDReportCommon.OnElementChanged(RDCommon.RedrawMode.ReloadReportStructure, Nothing, Nothing)
+        ' Suspended since RDControl.Init; requests made meanwhile run now.
+        RDThreadController.Instance.Restore()
     End Sub
 
 End Class
