@@ -22,6 +22,19 @@ Public Class CellsTests
         Return lControl
     End Function
 
+    ''' <summary>
+    ''' Whether the page shows iCell as it is now: its label in the grid holds the picture the
+    ''' designer draws (and keeps, one for each look) for the cell's present content and format.
+    ''' </summary>
+    Private Shared Function Shown(ByVal iCell As RDCell) As Boolean
+        Dim lLabel As RDHierCellLabel = Labels(RDReportCommon.Controller.RDControl).First(Function(iLabel) iLabel.Cell Is iCell)
+        Return lLabel.Controls.OfType(Of PictureBox).First.Image Is RDReportCommon.RenderImageForCell(iCell)
+    End Function
+
+    Private Shared Function Labels(ByVal iControl As Control) As IEnumerable(Of RDHierCellLabel)
+        Return iControl.Controls.Cast(Of Control).SelectMany(Function(iChild) If(TypeOf iChild Is RDHierCellLabel, {CType(iChild, RDHierCellLabel)}, Labels(iChild)))
+    End Function
+
     ''' <summary>Clicks the item of iMenu whose text starts with iText (searched in submenus too).</summary>
     Private Shared Sub ClickMenu(ByVal iMenu As PopupMenu, ByVal iText As String)
         DesignerSession.FindMenuItem(iMenu.ParentBarItem, iText).PerformClick()
@@ -45,6 +58,7 @@ Public Class CellsTests
         Dim lCounts As New List(Of Integer)
         Dim lXml As String = Nothing
         Dim lChartXml As String = Nothing
+        Dim lShown As Boolean
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
                                                                  Dim lCell As RDCell = Cell(1, 1, 1)
                                                                  Dim lControl As RDControl = SelectInPage(lCell)
@@ -54,6 +68,10 @@ Public Class CellsTests
                                                                  com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
                                                                  com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "logo_gif\50\40\NO"
                                                                  lControl.InsertIntoCell(RDCellComponent.eComponentType.Image)
+                                                                 ' Edit Image: another picture, 30 x 20, the cell keeps its size
+                                                                 com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "photo_jpeg\30\20\NO"
+                                                                 ClickMenu(RDReportCommon.cRDCellComponent(lCell.Components(lCell.Components.Count)).getContextMenu, "Edit Image")
+                                                                 lShown = Shown(lCell)
                                                                  lControl.InsertIntoCell(RDCellComponent.eComponentType.BWChart)
                                                                  Dim lChart As RDCellComponent = RDReportCommon.cRDCellComponent(lCell.Components(lCell.Components.Count))
                                                                  lChart.LaunchChartEditior()
@@ -69,8 +87,9 @@ Public Class CellsTests
                                                                  com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
                                                              End Sub)
         Assert.Equal({4, 3, 0}, lCounts)
+        Assert.True(lShown)
         Assert.Contains("[Custom Text]", lXml)
-        Assert.Contains("logo_gif", lXml)
+        Assert.Contains("photo_jpeg", lXml)
         Assert.StartsWith("<ChartCustomizing>", lChartXml)
     End Sub
 
@@ -90,11 +109,11 @@ Public Class CellsTests
                                                                  lControl.FormatSetAlignment(RDCellStyle.eHAlignVal.Right)
                                                                  lControl.FormatSetBorder(RDReportCommon.eBorderOrientation.All)
                                                                  Dim lFormat As RDFormat = lCell.FormatForToolbarCommands
-                                                                 lSeen.Add(lFormat.FontFamily & " " & lFormat.FontSize & " " & lFormat.HorizontalAlign.ToString & " " & lFormat.CellStyle.BorderStyleTop.ToString)
+                                                                 lSeen.Add(lFormat.FontFamily & " " & lFormat.FontSize & " " & lFormat.HorizontalAlign.ToString & " " & lFormat.CellStyle.BorderStyleTop.ToString & " " & Shown(lCell))
                                                                  lControl.SwitchTheme("Ocean")
                                                                  lSeen.Add(RDReportCommon.DefaultDetailTextStyle.FontFamily & " " & Cell(1, 1, 2).Components(1).VisibleFormat.TextStyle.FontFamily)
                                                              End Sub)
-        Assert.Equal({"True", "Courier New 14 Right Solid", "Verdana Verdana"}, lSeen)
+        Assert.Equal({"True", "Courier New 14 Right Solid True", "Verdana Verdana"}, lSeen)
     End Sub
 
     <Fact>

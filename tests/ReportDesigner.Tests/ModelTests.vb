@@ -91,6 +91,29 @@ Public Class ModelTests
         Assert.Equal({"", "HeaderFooter/1 static/1 static/1 HeaderFooter/1", "HeaderFooter/1 static/1 static/1 HeaderFooter/1", "HeaderFooter/1 static/1 HeaderFooter/1"}, lSteps)
     End Sub
 
+    <Fact>
+    Public Sub ADataProviderAddedShowsItsQueryInTheFieldCatalog()
+        Dim lDesigner As New RDbReportDesigner
+        Dim lGroups As New List(Of String)
+        DesignerSession.WhileShown(Sub() lDesigner.Run(True),
+                                   Sub(iController)
+                                       ' "Add data provider...": in the unit-test mode the input names the query file of this folder
+                                       com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder = RDCommon.TempPath & "Queries"
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "BICS_KM_ENTERPRISEREPORTING"
+                                       iController.RDControl.InsertSection("dynamic")
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder = ""
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
+                                       Dim lCatalog As Syncfusion.Windows.Forms.Tools.TreeViewAdv = CType(GetType(RDControl).GetProperty("trvwFieldCatalog", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(iController.RDControl, Nothing), Syncfusion.Windows.Forms.Tools.TreeViewAdv)
+                                       For Each lGroup As Syncfusion.Windows.Forms.Tools.TreeNodeAdv In lCatalog.Nodes
+                                           For Each lNode As Syncfusion.Windows.Forms.Tools.TreeNodeAdv In lGroup.Nodes
+                                               If lNode.Text.StartsWith("KM_ENTERPRISEREPORTING") Then lGroups.Add(lGroup.Text)
+                                           Next
+                                       Next
+                                   End Sub)
+        Assert.Equal({"Query Fields", "Text Elements", "Filters", "Variables"}, lGroups)
+    End Sub
+
     ''' <summary>
     ''' Clicks the item of an element's context menu whose text starts with iText, with iAnswer as
     ''' the scripted input of the dialog or question it brings.
@@ -105,10 +128,12 @@ Public Class ModelTests
 
 
     ''' <summary>
-    ''' Rows x columns of the block, and the merge masters as "row.column m".
+    ''' Rows x columns of the block / the rows its grid on the page shows, and the merge masters
+    ''' as "row.column m".
     ''' </summary>
     Private Shared Function Grid(ByVal iBlock As RDBlock) As String
-        Dim lText As String = iBlock.GetRows.Count & "x" & RDReportCommon.cRDRow(iBlock.GetRows(1)).getCells.Count
+        Dim lView As RDGrid = RDReportCommon.Controller.RDControl.MainDocument.MainPage.Controls.Cast(Of Control).SelectMany(Function(iPane) iPane.Controls.OfType(Of RDGrid)).First(Function(iGrid) iGrid.Block Is iBlock)
+        Dim lText As String = iBlock.GetRows.Count & "x" & RDReportCommon.cRDRow(iBlock.GetRows(1)).getCells.Count & "/" & lView.GridControl1.RowCount
         For Each lRow As RDRow In iBlock.GetRows.Values
             For Each lCell As RDCell In lRow.getCells.Values
                 If lCell.isMergedMaster Then lText &= " " & lRow.PositionInCollection & "." & lCell.PositionInCollection & "m"
@@ -138,10 +163,11 @@ Public Class ModelTests
                                        Dim lMaster As RDCell = RDReportCommon.cRDCell(RDReportCommon.cRDRow(lBlock.GetRows(2)).getCells(1))
                                        ClickMenu(lMaster, "Unmerge")
                                        ClickMenu(RDReportCommon.cRDRow(lBlock.GetRows(2)), "Delete Row")
+                                       lSteps.Add(Grid(lBlock))
                                        ClickMenu(New RDColumn(lBlock.GetRows, 2), "Delete Column")
                                        lSteps.Add(Grid(lBlock))
                                    End Sub, "NO")
-        Assert.Equal({"1x1", "4x3", "4x3 2.1m", "4x3 2.1m", "3x2"}, lSteps)
+        Assert.Equal({"1x1/1", "4x3/4", "4x3/4 2.1m", "4x3/4 2.1m", "3x3/3", "3x2/3"}, lSteps)
     End Sub
 
     <Fact>
