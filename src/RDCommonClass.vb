@@ -290,24 +290,15 @@ Public Class RDCommon
 #Region "Texts"
 
     ''' <summary>
-    ''' The texts of the ids that are passed without a default text.
-    ''' </summary>
-    Private Shared ReadOnly mTexts As New Dictionary(Of String, String) From { _
-        {"003", "Insert Row"}, {"007", "Delete Row"}, {"041", "(above)"}, {"042", "(below)"}, _
-        {"229", "Insert Rows"}, {"250", "Insert"}, {"266", "Merge Cells"}, {"406", "Height"}, _
-        {"456", "Delete Contents"}, {"800", "Fit Width to Page"}}
-
-    ''' <summary>
-    ''' The text of an id: the default text the caller passes, with &amp;1 to &amp;4 replaced by
-    ''' the parameters; without a default, the text of the id.
+    ''' The text of an id from the server's text pool (the designer's texts, RDTEXTS) in the language
+    ''' set up for it, else the default text the caller passes, else the id; &amp;1 to &amp;4 in it
+    ''' replaced by the parameters.
     ''' </summary>
     Public Shared Function GetTextFromBW(ByVal iID As String, Optional ByVal iDefault As String = Nothing, _
                                          Optional ByVal iPar1 As String = "", Optional ByVal iPar2 As String = "", _
                                          Optional ByVal iPar3 As String = "", Optional ByVal iPar4 As String = "") As String
-        If iDefault Is Nothing Then
-            If Not mTexts.TryGetValue(iID, iDefault) Then Return iID
-        End If
-        Return iDefault.Replace("&1", iPar1).Replace("&2", iPar2).Replace("&3", iPar3).Replace("&4", iPar4)
+        If iDefault Is Nothing Then iDefault = iID
+        Return com.sap.bi.et.Communication.BExTextPool.BWTextReport("RDTEXTS", iID, iDefault, New String() {iPar1, iPar2, iPar3, iPar4})
     End Function
 
     ''' <summary>

@@ -148,6 +148,7 @@ Public Class ModelTests
     Public Sub PageSetupSetsLetterLandscapeOnTheReport()
         Dim lDesigner As New RDbReportDesigner
         Dim lSetup As RDReportCommon.RDPageSetup = Nothing
+        Dim lTopLabel As String = Nothing
         DesignerSession.WhileShown(Sub() lDesigner.Run(True),
                                    Sub(iController)
                                        ' The dialog is modal: a timer fills it in and presses OK.
@@ -156,6 +157,7 @@ Public Class ModelTests
                                                                    Dim lForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of RDfPageSetup).FirstOrDefault
                                                                    If lForm Is Nothing Then Return
                                                                    lTimer.Stop()
+                                                                   lTopLabel = lForm.Controls.Find("lblTop", True)(0).Text
                                                                    Dim lPaper As ComboBox = DirectCast(lForm.Controls.Find("cmbPaperSize", True)(0), ComboBox)
                                                                    lPaper.SelectedIndex = 1
                                                                    DirectCast(lForm.Controls.Find("cbLandscape", True)(0), CheckBox).Checked = True
@@ -168,6 +170,7 @@ Public Class ModelTests
                                    End Sub, "NO")
         Assert.Equal(RDReportCommon.eOrientation.Landscape, lSetup.PageOrientation)
         Assert.Equal({1056D, 816D}, {lSetup.Width, lSetup.Height})
+        Assert.Equal("Top", lTopLabel)
     End Sub
 
     Private Shared Function Widths(ByVal iBlock As RDBlock) As String
