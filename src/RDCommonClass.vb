@@ -1,5 +1,6 @@
 Imports System.Configuration
 Imports System.IO
+Imports com.sap.bi.et.common.appl
 
 ''' <summary>
 ''' Shared state, texts, dialogs and the common types of the designer. It is never instantiated;
@@ -189,7 +190,8 @@ Public Class RDCommon
     Private Shared mSuppressEvents As Boolean
     Private Shared mGlobalImageList As ImageList
     Private Shared mRulerVisible As Boolean = True
-    Private Shared mDebugMode As Boolean?
+    Private Shared mDebugMode As Boolean
+    Private Shared mDebugModeRead As Boolean
 
     ''' <summary>
     ''' True when the designer runs without a server; set by RDbReportDesigner.Run.
@@ -223,10 +225,11 @@ Public Class RDCommon
     ''' </summary>
     Public Shared ReadOnly Property DebugMode() As Boolean
         Get
-            If Not mDebugMode.HasValue Then
+            If Not mDebugModeRead Then
                 mDebugMode = com.sap.bi.et.common.BExRegistryServices.GetRegAppSettingBool("RD", "DEBUG", False)
+                mDebugModeRead = True
             End If
-            Return mDebugMode.Value
+            Return mDebugMode
         End Get
     End Property
 
@@ -314,7 +317,7 @@ Public Class RDCommon
     ''' </summary>
     Public Shared Function ProcessRFCMessages(ByVal iErrorText As String) As Boolean
         If String.IsNullOrEmpty(iErrorText) OrElse iErrorText.Trim = "" Then Return False
-        com.sap.bi.et.common.appl.Log.Push(com.sap.bi.et.common.appl.Log.Level.Warning, iErrorText)
+        Log.Push(Log.Level.Warning, iErrorText)
         Return True
     End Function
 
