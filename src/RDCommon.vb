@@ -154,7 +154,7 @@ Partial Public Class RDMerges
 
             For X As Integer = iTop To mergexy.Bottom
                 For y As Integer = iLeft To mergexy.Right
-                    rCell = pRowPattern.Item(X, y)
+                    rCell = pRowPattern(X, y)
                     rcells.Add(rcells.Count + 1, rCell)
                 Next
             Next

@@ -57,16 +57,6 @@ Partial Public Class RDRowpattern
         End Set
     End Property
 
-    ''' <summary>
-    ''' Cell of the row starting at grid line iTop, at cell position iLeft; the same as the
-    ''' default property GetCellAbsolute.
-    ''' </summary>
-    Public ReadOnly Property Item(ByVal iTop As Integer, ByVal iLeft As Integer) As RDCell
-        Get
-            Return GetCellAbsolute(iTop, iLeft)
-        End Get
-    End Property
-
     Public Overrides Property Format() As RDFormat
         Get
             Dim lFormat As RDFormat

@@ -67,7 +67,8 @@ Public MustInherit Class RDbElement
 	End Property
 
 	''' <summary>
-	''' Always the base type, never the runtime type of the element.
+	''' The type the element answers as: here the base type; the elements that override it
+	''' (RDCell, RDColumn and others) answer with their own.
 	''' </summary>
 	Public Overridable ReadOnly Property GettypeofMe() As System.Type Implements IRD_Element.GetTypeofMe
 		Get

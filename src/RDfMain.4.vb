@@ -536,12 +536,16 @@ Partial Public Class RDfMain
     ''' many would be undone.
     ''' </summary>
     Private Sub ctlUndoListbox_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ctlUndoListbox.MouseMove
-        Dim lIndex As Integer = ctlUndoListbox.IndexFromPoint(e.Location)
-        If lIndex < 0 Then lIndex = ctlUndoListbox.Items.Count - 1
-        For i As Integer = 0 To ctlUndoListbox.Items.Count - 1
-            ctlUndoListbox.SetSelected(i, i <= lIndex)
-        Next
-        ctlLabelUndoAction.Text = RDCommon.GetTextFromBW("962", "Undo &1 Actions", CStr(lIndex + 1), "", "", "")
+        Try
+            Dim lIndex As Integer = ctlUndoListbox.IndexFromPoint(e.Location)
+            If lIndex < 0 Then lIndex = ctlUndoListbox.Items.Count - 1
+            For i As Integer = 0 To ctlUndoListbox.Items.Count - 1
+                ctlUndoListbox.SetSelected(i, i <= lIndex)
+            Next
+            ctlLabelUndoAction.Text = "Undo " & CStr(lIndex + 1) & " Actions"
+        Catch ex As Exception
+            appl.Log.Debug.Exception(ex)
+        End Try
     End Sub
 
     ''' <summary>
@@ -549,9 +553,13 @@ Partial Public Class RDfMain
     ''' RDUndoFrameWork and closes the drop-down (the click itself toggles the marking of a MultiSimple list).
     ''' </summary>
     Private Sub ctlUndoListbox_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ctlUndoListbox.MouseUp
-        Dim lIndex As Integer = ctlUndoListbox.IndexFromPoint(e.Location)
-        ctlPopUpCont.HidePopup(Syncfusion.Windows.Forms.PopupCloseType.Done)
-        If lIndex >= 0 Then RDUndoFrameWork.UndoAction(lIndex)
+        Try
+            Dim lIndex As Integer = ctlUndoListbox.IndexFromPoint(e.Location)
+            ctlPopUpCont.HidePopup(Syncfusion.Windows.Forms.PopupCloseType.Done)
+            If lIndex >= 0 Then RDUndoFrameWork.UndoAction(lIndex)
+        Catch ex As Exception
+            appl.Log.Debug.Exception(ex)
+        End Try
     End Sub
 
     Private Sub RDControl_NewReport() Handles RDControl.NewReport
