@@ -22,7 +22,6 @@ Public Class RDGrid
     Private pCurSelection As RDSelection
     Private pBlock As RDBlock
     Private mRows As RDRows
-    Private mMerges As RDMerges
     Private mCurRow, mCurCol As Integer
     Private mLastRangeForSelectionChanged As Syncfusion.Windows.Forms.Grid.GridRangeInfo = Nothing
     Private pLastSelection As Syncfusion.Windows.Forms.Grid.GridModelSelections = Nothing
@@ -95,23 +94,12 @@ Public Class RDGrid
     ''' </summary>
     Public Property Rows() As RDRows
         Get
+            Log.Trace.Assert(Not pBlock Is Nothing OrElse Not mRows Is Nothing, "No information provided")
             If pBlock Is Nothing Then Return mRows
             Return pBlock.GetRows
         End Get
         Set(ByVal Value As RDRows)
             mRows = Value
-        End Set
-    End Property
-
-    ''' <summary>
-    ''' The merges of the row pattern shown without a block.
-    ''' </summary>
-    Public Property Merges() As RDMerges
-        Get
-            Return mMerges
-        End Get
-        Set(ByVal Value As RDMerges)
-            mMerges = Value
         End Set
     End Property
 
