@@ -355,12 +355,10 @@ Partial Public Class RDPrintPreviewDocument
                     ' Example: a cell at 50 with width 200 and current left 120 leaves 130.
                     lRect1 = New System.Drawing.RectangleF(lCurrentLeft, iTop, (lRect.Width - lCurrentLeft + iLeft), lRect.Height)
                     lSize = pGraphics.MeasureString(lComponent.DisplayString, lComponent.Font, lRect1.Size, sf)
-                    pGraphics.DrawString(lComponent.DisplayString, lComponent.Font, Brushes.Black, lRect1, sf)
                     lCurrentLeft = lCurrentLeft + CInt(lSize.Width)
                 Case RDCellComponent.eComponentType.CustomText
                     lRect1 = New System.Drawing.RectangleF(lCurrentLeft, iTop, (lRect.Width - lCurrentLeft + iLeft), lRect.Height)
                     lSize = pGraphics.MeasureString(lComponent.DisplayString, lComponent.Font, lRect1.Size, sf)
-                    pGraphics.DrawString(lComponent.DisplayString, lComponent.Font, Brushes.Black, lRect1, sf)
                     lCurrentLeft = lCurrentLeft + CInt(lSize.Width)
                 Case RDCellComponent.eComponentType.Image, RDCellComponent.eComponentType.BWChart
                     pGraphics.DrawImage(lComponent.Image, lCurrentLeft, iTop)
