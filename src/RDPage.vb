@@ -662,7 +662,8 @@ Public Class RDPage
             If TypeOf mControl Is RDGridDyn Then
                 mDyn = CType(mControl, RDGridDyn)
                 ' Only grids whose query is dynamic get the group-level indent. All others are
-                ' laid out without one. A grid of a closed report (its query gone) waits for removal.
+                ' laid out without one. A grid of a closed report (its query gone) is still here when
+                ' SetupPage runs for a new report; the grid update after it removes the grid.
                 If mDyn.Block.Query IsNot Nothing AndAlso mDyn.Block.Query.QueryType = RDQuery.eQueryType.Dynamic Then
                     mDyn.SetIndent(mIntValue)
                 Else
