@@ -596,7 +596,6 @@ Namespace Syncfusion.Windows.Forms.Grid
         Private mGrid As GridControlBase
         Private mRowIndex As Integer = -1
         Private mColIndex As Integer = -1
-        Private mIsActive As Boolean
 
         Friend Sub New(ByVal iGrid As GridControlBase)
             mGrid = iGrid
@@ -614,12 +613,6 @@ Namespace Syncfusion.Windows.Forms.Grid
             End Get
         End Property
 
-        Public ReadOnly Property IsActive() As Boolean
-            Get
-                Return mIsActive
-            End Get
-        End Property
-
         ''' <summary>Moves the current cell without activating it.</summary>
         Public Sub SetCurrentCellNoActivate(ByVal iRow As Integer, ByVal iCol As Integer)
             mRowIndex = iRow
@@ -630,8 +623,7 @@ Namespace Syncfusion.Windows.Forms.Grid
         ''' <summary>Moves the current cell to (iRow, iCol) and activates it; False for a disabled or missing cell.</summary>
         Public Function Activate(ByVal iRow As Integer, ByVal iCol As Integer) As Boolean
             SetCurrentCellNoActivate(iRow, iCol)
-            mIsActive = mGrid.CanSelectCell(iRow, iCol)
-            Return mIsActive
+            Return mGrid.CanSelectCell(iRow, iCol)
         End Function
 
         ''' <summary>Forgets the current cell, leaving its activation as it is.</summary>
@@ -641,16 +633,14 @@ Namespace Syncfusion.Windows.Forms.Grid
             mGrid.Invalidate()
         End Sub
 
-        ''' <summary>Deactivates the current cell.</summary>
+        ''' <summary>Deactivates the current cell; no editing state is kept here, so always True.</summary>
         Public Function Deactivate(ByVal iDiscardChanges As Boolean) As Boolean
-            mIsActive = False
             Return True
         End Function
 
         Friend Sub Reset()
             mRowIndex = -1
             mColIndex = -1
-            mIsActive = False
         End Sub
     End Class
 

@@ -1,4 +1,4 @@
-' Stand-in for the suite's analyzer interface (com.sap.bi.et.analyzer.api): axes and presentations of dimensions,
+' Stand-in for the suite's analyzer interface (com.sap.bi.et.analyzer.api): axes of dimensions,
 ' members and server messages.
 Namespace com.sap.bi.et.analyzer.api
 
@@ -11,39 +11,6 @@ Namespace com.sap.bi.et.analyzer.api
             ROWS = 1
             FREE = 2
             ColAxis = COLUMNS
-        End Enum
-
-        ''' <summary>How the members of a dimension are shown.</summary>
-        Public Enum BExDimensionPresentation
-            KEY
-            TEXT
-            SHORTTEXT
-            MEDIUMTEXT
-            LONGTEXT
-            BOTHH
-            BOTHV
-            BOTHH_SHORTTEXT
-            BOTHH_MEDIUMTEXT
-            BOTHH_LONGTEXT
-            BOTHV_SHORTTEXT
-            BOTHV_MEDIUMTEXT
-            BOTHV_LONGTEXT
-        End Enum
-
-    End Class
-
-    ''' <summary>An attribute of a dimension.</summary>
-    Public NotInheritable Class BExAttribute
-
-        ''' <summary>How an attribute is shown.</summary>
-        Public Enum BExPresentation
-            NONE
-            TEXT
-            KEY
-            SHORTTEXT
-            LONGTEXT
-            BOTHH
-            BOTHV
         End Enum
 
     End Class

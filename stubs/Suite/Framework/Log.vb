@@ -142,11 +142,6 @@ Namespace com.sap.bi.et.common.appl
                     End Set
                 End Property
 
-                ''' <summary>Queues a scripted answer behind the current one.</summary>
-                Public Shared Sub AddInput(ByVal iAnswer As String)
-                    mAnswers.Enqueue(If(iAnswer, ""))
-                End Sub
-
                 ''' <summary>Drops the current answer, so that the next read takes the next queued one.</summary>
                 Public Shared Sub NextInput()
                     mInput = ""
