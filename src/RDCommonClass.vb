@@ -1,5 +1,6 @@
 Imports System.Configuration
 Imports System.IO
+Imports com.sap.bi.et.common.appl
 
 ''' <summary>
 ''' Shared state, texts, dialogs and the common types of the designer. It is never instantiated;
@@ -191,7 +192,8 @@ Public Class RDCommon
     Private Shared mSuppressEvents As Boolean
     Private Shared mGlobalImageList As ImageList
     Private Shared mRulerVisible As Boolean = True
-    Private Shared mDebugMode As Boolean?
+    Private Shared mDebugMode As Boolean
+    Private Shared mDebugModeRead As Boolean
 
     ''' <summary>
     ''' True when the designer runs without a server; set by RDbReportDesigner.Run.
@@ -225,10 +227,11 @@ Public Class RDCommon
     ''' </summary>
     Public Shared ReadOnly Property DebugMode() As Boolean
         Get
-            If Not mDebugMode.HasValue Then
+            If Not mDebugModeRead Then
                 mDebugMode = com.sap.bi.et.common.BExRegistryServices.GetRegAppSettingBool("RD", "DEBUG", False)
+                mDebugModeRead = True
             End If
-            Return mDebugMode.Value
+            Return mDebugMode
         End Get
     End Property
 
@@ -292,24 +295,15 @@ Public Class RDCommon
 #Region "Texts"
 
     ''' <summary>
-    ''' The texts of the ids that are passed without a default text.
-    ''' </summary>
-    Private Shared ReadOnly mTexts As New Dictionary(Of String, String) From { _
-        {"003", "Insert Row"}, {"007", "Delete Row"}, {"041", "(above)"}, {"042", "(below)"}, _
-        {"229", "Insert Rows"}, {"250", "Insert"}, {"266", "Merge Cells"}, {"406", "Height"}, _
-        {"456", "Delete Contents"}, {"800", "Fit Width to Page"}}
-
-    ''' <summary>
-    ''' The text of an id: the default text the caller passes, with &amp;1 to &amp;4 replaced by
-    ''' the parameters; without a default, the text of the id.
+    ''' The text of an id from the server's text pool (the designer's texts, RDTEXTS) in the language
+    ''' set up for it, else the default text the caller passes, else the id; &amp;1 to &amp;4 in it
+    ''' replaced by the parameters.
     ''' </summary>
     Public Shared Function GetTextFromBW(ByVal iID As String, Optional ByVal iDefault As String = Nothing, _
                                          Optional ByVal iPar1 As String = "", Optional ByVal iPar2 As String = "", _
                                          Optional ByVal iPar3 As String = "", Optional ByVal iPar4 As String = "") As String
-        If iDefault Is Nothing Then
-            If Not mTexts.TryGetValue(iID, iDefault) Then Return iID
-        End If
-        Return iDefault.Replace("&1", iPar1).Replace("&2", iPar2).Replace("&3", iPar3).Replace("&4", iPar4)
+        If iDefault Is Nothing Then iDefault = iID
+        Return com.sap.bi.et.Communication.BExTextPool.BWTextReport("RDTEXTS", iID, iDefault, New String() {iPar1, iPar2, iPar3, iPar4})
     End Function
 
     ''' <summary>
@@ -325,7 +319,7 @@ Public Class RDCommon
     ''' </summary>
     Public Shared Function ProcessRFCMessages(ByVal iErrorText As String) As Boolean
         If String.IsNullOrEmpty(iErrorText) OrElse iErrorText.Trim = "" Then Return False
-        com.sap.bi.et.common.appl.Log.Push(com.sap.bi.et.common.appl.Log.Level.Warning, iErrorText)
+        Log.Push(Log.Level.Warning, iErrorText)
         Return True
     End Function
 
