@@ -1386,12 +1386,10 @@ Public Class RDController
             lOpenFiledialog.InitialDirectory = TempPath & "Reports\"
             lOpenFiledialog.Filter = "XML Doucments (*.xml)|*.xml|All Files (*.*)|*.*"
 
-            ' In unit-test mode (and trace runs) the file name is the scripted input; a recording keeps it.
-            If Log.Trace.UnitTestsMode OrElse lOpenFiledialog.ShowDialog(RDReportCommon.Controller.RDControl) = Windows.Forms.DialogResult.OK Then
+            If lOpenFiledialog.ShowDialog(RDReportCommon.Controller.RDControl) = Windows.Forms.DialogResult.OK Then
                 Dim lXMLDoc As XmlDocument
                 Dim lFileName As String
-                lFileName = If(Log.Trace.UnitTestsMode, Log.Trace.Unit.InputString, lOpenFiledialog.FileName)
-                If RDCommon.Trace.Recorder.RecordTrace Then RDCommon.Trace.Recorder.AddTraceInfo(lFileName)
+                lFileName = lOpenFiledialog.FileName
                 ' A chosen name without ".xml" makes LastIndexOf return -1 and Substring throw;
                 ' the catch logs it.
                 lReportFileName = lFileName.Substring(0, lFileName.LastIndexOf(".xml"))

@@ -41,9 +41,18 @@ Public Class ModelTests
                                    Sub(iController)
                                        iController.RDControl.InsertSection("static")
                                        lSaved = Layout(iController.Report)
-                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = Path.Combine(lFolder, "sales.xml")
+                                       ' The save dialog is modal: a timer types the file name and presses Save.
+                                       Dim lTimer As New Timer With {.Interval = 200}
+                                       AddHandler lTimer.Tick, Sub()
+                                                                   Dim lForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(iForm) iForm.Visible AndAlso iForm.Text = "Save As")
+                                                                   If lForm Is Nothing Then Return
+                                                                   lTimer.Stop()
+                                                                   lForm.Controls.OfType(Of ComboBox).First(Function(iBox) iBox.Text = "").Text = Path.Combine(lFolder, "sales.xml")
+                                                                   lForm.Controls.OfType(Of Button).First(Function(iButton) iButton.Text = "Save").PerformClick()
+                                                               End Sub
+                                       lTimer.Start()
                                        iController.RDControl.SaveToFile()
-                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
+                                       lTimer.Dispose()
                                    End Sub, "NO")
         DesignerSession.WhileShown(Sub() Call New RDbReportDesigner().Run(True),
                                    Sub(iController)
