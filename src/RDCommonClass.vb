@@ -1,5 +1,6 @@
 Imports System.Configuration
 Imports System.IO
+Imports com.sap.bi.et.common.appl
 
 ''' <summary>
 ''' Shared state, texts, dialogs and the common types of the designer. It is never instantiated;
@@ -391,7 +392,8 @@ Public Class RDCommon
 
     ''' <summary>
     ''' Recording of the user's steps and their replay. A trace file holds one step a line, its
-    ''' fields separated by tabs: "INFO answer", "MENU itemID value" (main menu and toolbars) or
+    ''' fields separated by tabs: "INFO answer", "MENU itemID value" (main menu and toolbars),
+    ''' "SELECT block X top-left-bottom-right" (a selection in a block's grid) or
     ''' "kind p1 p2 p3 itemText" (context menus); then a line "REFERENCE" and the report's designer
     ''' XML at the end of the recording. The answers of a step stand before it.
     ''' </summary>
@@ -402,7 +404,7 @@ Public Class RDCommon
         ''' </summary>
         Private Shared ReadOnly Property TraceFolder() As String
             Get
-                Dim lFolder As String = com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder
+                Dim lFolder As String = Log.Trace.Unit.RD_QueryInpurOfflineFolder
                 If lFolder = "" Then lFolder = TempPath & "Trace"
                 Directory.CreateDirectory(lFolder)
                 Return lFolder.TrimEnd("\"c, "/"c)
@@ -418,7 +420,10 @@ Public Class RDCommon
             lController.ZZZRemoveChildren(lXMLDoc, "")
             lController.ZZZRemoveGeneratedChildren(lXMLDoc, False)
             Dim lText As New StringWriter
-            Using lWriter As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(lText, New System.Xml.XmlWriterSettings With {.Indent = True, .OmitXmlDeclaration = True})
+            Dim lSettings As New System.Xml.XmlWriterSettings
+            lSettings.Indent = True
+            lSettings.OmitXmlDeclaration = True
+            Using lWriter As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(lText, lSettings)
                 lXMLDoc.Save(lWriter)
             End Using
             Return lText.ToString
@@ -435,14 +440,16 @@ Public Class RDCommon
         End Function
 
         ''' <summary>
-        ''' Records, while RecordTrace is on, the commands given and the inputs and answers.
+        ''' Records, while RecordTrace is on, the commands given, the selections and the inputs and answers.
         ''' </summary>
         Public Class Recorder
             Private Shared mRecordTrace As Boolean
-            Private Shared ReadOnly mSteps As New List(Of String)
+            Private Shared ReadOnly mSteps As New ArrayList
             Private Shared mMainWindow As RDfMain
             ''' <summary>The latest context menu of each element (kind and descriptors).</summary>
-            Friend Shared ReadOnly mMenus As New Dictionary(Of String, Syncfusion.Windows.Forms.Tools.XPMenus.PopupMenu)
+            Friend Shared ReadOnly mMenus As New Hashtable
+            ''' <summary>The step each context-menu item records (element and item text), by item.</summary>
+            Private Shared ReadOnly mItemSteps As New Hashtable
 
             ''' <summary>
             ''' Recording on or off; off by default. On, the main window's commands are recorded too.
@@ -457,7 +464,7 @@ Public Class RDCommon
                     mMainWindow = Nothing
                     If Value Then
                         ' the query views loaded while recording are kept beside the trace
-                        If com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder = "" Then com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder = TraceFolder
+                        If Log.Trace.Unit.RD_QueryInpurOfflineFolder = "" Then Log.Trace.Unit.RD_QueryInpurOfflineFolder = TraceFolder
                         mMainWindow = GetMainWindow()
                         If mMainWindow IsNot Nothing Then AddHandler mMainWindow.ctlMainFrameBarManager.ItemClicked, AddressOf MainItemClicked
                     End If
@@ -483,6 +490,13 @@ Public Class RDCommon
             End Sub
 
             ''' <summary>
+            ''' Records a selection made in the grid of the block at iBlock (its position), e.g. "SELECT 2 X 1-1-1-1" for a click on its first cell.
+            ''' </summary>
+            Public Shared Sub AddTraceSelection(ByVal iBlock As Integer, ByVal iTop As Integer, ByVal iLeft As Integer, ByVal iBottom As Integer, ByVal iRight As Integer)
+                If mRecordTrace Then mSteps.Add("SELECT" & vbTab & iBlock & vbTab & "X" & vbTab & iTop & "-" & iLeft & "-" & iBottom & "-" & iRight)
+            End Sub
+
+            ''' <summary>
             ''' Makes every item of the menu record, when clicked while recording, the element
             ''' (iKind and up to three descriptors) and the item's text; the replay finds the menu again by them.
             ''' </summary>
@@ -498,12 +512,16 @@ Public Class RDCommon
                     If TypeOf lItem Is Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem Then
                         AddListeners(CType(lItem, Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem), iElement)
                     Else
-                        Dim lText As String = lItem.Text
-                        AddHandler lItem.Click, Sub(sender As Object, e As EventArgs)
-                                                    If mRecordTrace Then mSteps.Add(iElement & vbTab & lText)
-                                                End Sub
+                        ' an item moved into another element's menu records for the latest one only
+                        mItemSteps(lItem) = iElement & vbTab & lItem.Text
+                        RemoveHandler lItem.Click, AddressOf MenuItemClicked
+                        AddHandler lItem.Click, AddressOf MenuItemClicked
                     End If
                 Next
+            End Sub
+
+            Private Shared Sub MenuItemClicked(ByVal sender As Object, ByVal e As EventArgs)
+                If mRecordTrace Then mSteps.Add(mItemSteps(sender))
             End Sub
 
             ''' <summary>
@@ -514,9 +532,9 @@ Public Class RDCommon
                 Dim lFile As String = TraceFolder & "\Trace_" & Now.ToString("yyyyMMdd_HHmmss") & ".trc"
                 mSteps.Add("REFERENCE")
                 mSteps.Add(GetReportXML())
-                File.WriteAllLines(lFile, mSteps.ToArray())
+                File.WriteAllLines(lFile, CType(mSteps.ToArray(GetType(String)), String()))
                 mSteps.Clear()
-                com.sap.bi.et.common.appl.Log.Push(com.sap.bi.et.common.appl.Log.Level.Info, "Trace written to " & lFile)
+                Log.Push(Log.Level.Info, "Trace written to " & lFile)
             End Sub
         End Class
 
@@ -538,12 +556,12 @@ Public Class RDCommon
             ''' (the differences go to OUTPUT\&lt;trace&gt;_diff.txt beside it) and shows the result.
             ''' </summary>
             Public Shared Sub LoadExecuteTrace()
-                Dim lUnitTestsMode As Boolean = com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode
-                Dim lQueryFolder As String = com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder
+                Dim lUnitTestsMode As Boolean = Log.Trace.UnitTestsMode
+                Dim lQueryFolder As String = Log.Trace.Unit.RD_QueryInpurOfflineFolder
                 Dim lFile As String
                 If lUnitTestsMode Then
-                    lFile = com.sap.bi.et.common.appl.Log.Trace.Unit.InputString
-                    com.sap.bi.et.common.appl.Log.Trace.Unit.NextInput()
+                    lFile = Log.Trace.Unit.InputString
+                    Log.Trace.Unit.NextInput()
                 Else
                     Using lDialog As New OpenFileDialog
                         lDialog.InitialDirectory = TraceFolder
@@ -557,14 +575,14 @@ Public Class RDCommon
                 Dim lFolder As String = Path.GetDirectoryName(lFile)
                 Dim lName As String = Path.GetFileNameWithoutExtension(lFile)
                 Dim lReport As New frmTraceReport
-                Dim lAnswers As New List(Of String)
+                Dim lAnswers As New ArrayList
                 Dim lResult As Boolean = True
                 Dim lCount As Integer = 0
                 Dim lLine As Integer
 
                 mTraceIsRunning = True
-                com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
-                com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder = lFolder
+                Log.Trace.UnitTestsMode = True
+                Log.Trace.Unit.RD_QueryInpurOfflineFolder = lFolder
                 Try
                     For lLine = 0 To lLines.Length - 1
                         Dim lStep() As String = lLines(lLine).Split(vbTab.ToCharArray)
@@ -575,14 +593,14 @@ Public Class RDCommon
                         End If
                         If lStep(0) = "" Then Continue For
                         lCount += 1
-                        com.sap.bi.et.common.appl.Log.Trace.Unit.ClearInput()
-                        com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = String.Join("\", lAnswers.ToArray())
+                        Log.Trace.Unit.ClearInput()
+                        Log.Trace.Unit.InputString = String.Join("\", CType(lAnswers.ToArray(GetType(String)), String()))
                         lAnswers.Clear()
                         Dim lDone As Boolean = False
                         Try
                             lDone = ExecuteStep(lStep)
                         Catch ex As Exception
-                            com.sap.bi.et.common.appl.Log.Trace.Exception(ex, "Trace step " & lLines(lLine))
+                            Log.Trace.Exception(ex, "Trace step " & lLines(lLine))
                         End Try
                         lResult = lResult And lDone
                         lReport.AddCall(lCount.ToString, lLines(lLine).Replace(vbTab, " "), lDone)
@@ -601,9 +619,9 @@ Public Class RDCommon
                     lReport.FinalizeTest(lFolder, lName, lDiffFile, lResult)
                 Finally
                     mTraceIsRunning = False
-                    com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = lUnitTestsMode
-                    com.sap.bi.et.common.appl.Log.Trace.Unit.RD_QueryInpurOfflineFolder = lQueryFolder
-                    com.sap.bi.et.common.appl.Log.Trace.Unit.ClearInput()
+                    Log.Trace.UnitTestsMode = lUnitTestsMode
+                    Log.Trace.Unit.RD_QueryInpurOfflineFolder = lQueryFolder
+                    Log.Trace.Unit.ClearInput()
                 End Try
 
                 If lUnitTestsMode Then
@@ -614,8 +632,9 @@ Public Class RDCommon
             End Sub
 
             ''' <summary>
-            ''' Runs one recorded command: a main-menu item through the main window's dispatch,
-            ''' a context-menu item on the element found again by its kind and descriptors.
+            ''' Runs one recorded step: a main-menu item through the main window's dispatch, a
+            ''' selection in its block's grid, a context-menu item on the element found again by its
+            ''' kind and descriptors (a selection's menu on the selection made again).
             ''' </summary>
             Private Shared Function ExecuteStep(ByVal iStep() As String) As Boolean
                 If iStep(0) = "MENU" Then
@@ -632,12 +651,24 @@ Public Class RDCommon
                     Next
                     Return False
                 End If
+                If iStep.Length < 4 Then Return False
+
+                Dim lGrid As RDGrid = Nothing
+                If iStep(0) = "SELECT" OrElse iStep(0) = "SELECTION" OrElse iStep(0) = "RANGE" Then
+                    lGrid = FindGrid(GetMainWindow(), iStep(1))
+                    If lGrid Is Nothing Then Return False
+                    Dim lCorners() As String = iStep(3).Split("-"c)
+                    lGrid.GridControl1.Selections.Clear()
+                    lGrid.GridControl1.Selections.SelectRange(Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(CInt(lCorners(0)), CInt(lCorners(1)), CInt(lCorners(2)), CInt(lCorners(3))), True)
+                    If iStep(0) = "SELECT" Then Return True
+                End If
                 If iStep.Length < 5 Then Return False
 
-                ' The elements' menus are made again, so that each names its element as now
+                ' The grid's and the page's menus are made with their controls and kept; the
+                ' elements' and the selection's menus are made again, so that each names its element as now
                 Dim lKey As String = String.Join(vbTab, iStep, 0, 4)
                 Dim lOldRecordTrace As Boolean = Recorder.RecordTrace
-                Recorder.mMenus.Remove(lKey)
+                If iStep(0) <> "GRID" AndAlso iStep(0) <> "PAGE" Then Recorder.mMenus.Remove(lKey)
                 Try
                     Recorder.RecordTrace = True
                     For Each lEntry As DictionaryEntry In RDReportCommon.Controller.Report.Blocks
@@ -647,14 +678,31 @@ Public Class RDCommon
                         MakeMenus(lBlock.GetColumns)
                         MakeMenus(lBlock.Groups)
                     Next
+                    If lGrid IsNot Nothing Then MakeMenus(lGrid.CurrentSelection)
                 Finally
                     Recorder.RecordTrace = lOldRecordTrace
                 End Try
                 If Not Recorder.mMenus.ContainsKey(lKey) Then Return False
-                Dim lMenuItem As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem = FindItem(Recorder.mMenus(lKey).ParentBarItem, iStep(4))
+                Dim lMenuItem As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem = FindItem(CType(Recorder.mMenus(lKey), Syncfusion.Windows.Forms.Tools.XPMenus.PopupMenu).ParentBarItem, iStep(4))
                 If lMenuItem Is Nothing Then Return False
                 lMenuItem.PerformClick()
                 Return True
+            End Function
+
+            ''' <summary>
+            ''' The grid, in iControl or below it, of the block at position iBlock.
+            ''' </summary>
+            Private Shared Function FindGrid(ByVal iControl As Control, ByVal iBlock As String) As RDGrid
+                If iControl Is Nothing Then Return Nothing
+                If TypeOf iControl Is RDGrid Then
+                    Dim lGrid As RDGrid = CType(iControl, RDGrid)
+                    If lGrid.Block IsNot Nothing AndAlso lGrid.Block.PositionInCollection.ToString = iBlock Then Return lGrid
+                End If
+                For Each lChild As Control In iControl.Controls
+                    Dim lFound As RDGrid = FindGrid(lChild, iBlock)
+                    If lFound IsNot Nothing Then Return lFound
+                Next
+                Return Nothing
             End Function
 
             Private Shared Sub MakeMenus(ByVal iElement As IRD_Element)
@@ -662,7 +710,7 @@ Public Class RDCommon
                 Try
                     Dim lMenu As Syncfusion.Windows.Forms.Tools.XPMenus.PopupMenu = iElement.getContextMenu
                 Catch ex As Exception
-                    com.sap.bi.et.common.appl.Log.Debug.Exception(ex)
+                    Log.Debug.Exception(ex)
                 End Try
                 MakeMenus(iElement.GetChildCollection)
             End Sub
@@ -687,21 +735,41 @@ Public Class RDCommon
             End Function
 
             ''' <summary>
-            ''' The lines of iOutput that differ from those of iReference ("-" reference, "+" output); empty when equal.
+            ''' The lines that differ between iReference and iOutput, aligned by their longest common
+            ''' subsequence: "- n: line" of the reference, "+ n: line" of the output; empty when equal.
             ''' </summary>
             Private Shared Function DiffLines(ByVal iReference As String, ByVal iOutput As String) As String
                 Dim lReference() As String = iReference.Replace(vbCr, "").Split(vbLf.ToCharArray)
                 Dim lOutput() As String = iOutput.Replace(vbCr, "").Split(vbLf.ToCharArray)
-                Dim lDiff As New System.Text.StringBuilder
-                For lIndex As Integer = 0 To Math.Max(lReference.Length, lOutput.Length) - 1
-                    Dim lRef As String = If(lIndex < lReference.Length, lReference(lIndex), Nothing)
-                    Dim lOut As String = If(lIndex < lOutput.Length, lOutput(lIndex), Nothing)
-                    If lRef <> lOut OrElse (lRef Is Nothing) <> (lOut Is Nothing) Then
-                        lDiff.AppendLine((lIndex + 1).ToString & ":")
-                        If lRef IsNot Nothing Then lDiff.AppendLine("- " & lRef)
-                        If lOut IsNot Nothing Then lDiff.AppendLine("+ " & lOut)
-                    End If
+                Dim lRefCount As Integer = lReference.Length
+                Dim lOutCount As Integer = lOutput.Length
+                ' lCommon(i, j): the number of lines the two have in common from line i and line j on
+                Dim lCommon(lRefCount, lOutCount) As Integer
+                For lRef As Integer = lRefCount - 1 To 0 Step -1
+                    For lOut As Integer = lOutCount - 1 To 0 Step -1
+                        If lReference(lRef) = lOutput(lOut) Then
+                            lCommon(lRef, lOut) = lCommon(lRef + 1, lOut + 1) + 1
+                        Else
+                            lCommon(lRef, lOut) = Math.Max(lCommon(lRef + 1, lOut), lCommon(lRef, lOut + 1))
+                        End If
+                    Next
                 Next
+
+                Dim lDiff As New System.Text.StringBuilder
+                Dim lRefLine As Integer = 0
+                Dim lOutLine As Integer = 0
+                Do While lRefLine < lRefCount OrElse lOutLine < lOutCount
+                    If lRefLine < lRefCount AndAlso lOutLine < lOutCount AndAlso lReference(lRefLine) = lOutput(lOutLine) Then
+                        lRefLine += 1
+                        lOutLine += 1
+                    ElseIf lRefLine < lRefCount AndAlso (lOutLine = lOutCount OrElse lCommon(lRefLine + 1, lOutLine) >= lCommon(lRefLine, lOutLine + 1)) Then
+                        lDiff.AppendLine("- " & (lRefLine + 1).ToString.PadLeft(6) & ": " & lReference(lRefLine))
+                        lRefLine += 1
+                    Else
+                        lDiff.AppendLine("+ " & (lOutLine + 1).ToString.PadLeft(6) & ": " & lOutput(lOutLine))
+                        lOutLine += 1
+                    End If
+                Loop
                 Return lDiff.ToString
             End Function
         End Class

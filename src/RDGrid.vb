@@ -203,6 +203,7 @@ Public Class RDGrid
             ' cell at this field's top-left corner rather than at its own argument.
             mLastRangeForSelectionChanged = Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(e.Range.Top, e.Range.Left, e.Range.Bottom, e.Range.Right)
             CreateSelection(e.Range)
+            If RDCommon.Trace.Recorder.RecordTrace AndAlso Not pBlock Is Nothing AndAlso Not e.Range.IsEmpty Then RDCommon.Trace.Recorder.AddTraceSelection(pBlock.PositionInCollection, e.Range.Top, e.Range.Left, e.Range.Bottom, e.Range.Right)
             OnCurrentSelectionChanged()
             RDReportCommon.OnElementChanged(CType(4672, RDCommon.RedrawMode), pCurSelection, Nothing)
 

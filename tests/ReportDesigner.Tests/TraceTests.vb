@@ -27,10 +27,21 @@ Public Class TraceTests
         Return lItem IsNot Nothing
     End Function
 
-    Private Shared Function LastCell() As RDCell
-        Dim lBlocks As RDBlocks = RDReportCommon.Controller.Report.Blocks
-        Dim lBlock As RDBlock = RDReportCommon.cRDBlock(lBlocks(lBlocks.Count))
-        Return RDReportCommon.cRDCell(RDReportCommon.cRDRow(lBlock.GetRows(1)).getCells(1))
+    ''' <summary>The grid of the block at iBlock, in iControl or below it.</summary>
+    Private Shared Function Grid(ByVal iControl As Control, ByVal iBlock As Integer) As RDGrid
+        If TypeOf iControl Is RDGrid AndAlso CType(iControl, RDGrid).Block.PositionInCollection = iBlock Then Return CType(iControl, RDGrid)
+        Return iControl.Controls.OfType(Of Control).Select(Function(iChild) Grid(iChild, iBlock)).FirstOrDefault(Function(iGrid) iGrid IsNot Nothing)
+    End Function
+
+    ''' <summary>Replays iTrace on a new report; the colour of the result and the difference file.</summary>
+    Private Shared Function Replay(ByVal iTrace As String) As String
+        Log.Trace.Unit.InputString = "NO"
+        Click("cmdNew")
+        Log.Trace.Unit.InputString = iTrace
+        Click("cmdRunTrace")
+        Dim lReport As Form = Application.OpenForms.OfType(Of frmTraceReport).Last()
+        Dim lDiff As String = File.ReadAllText(Path.Combine(Path.GetDirectoryName(iTrace), "OUTPUT", Path.GetFileNameWithoutExtension(iTrace) & "_diff.txt"))
+        Return lReport.Controls.Find("pnlStatusAll", True).Single().BackColor.Name & vbLf & lDiff
     End Function
 
     <Fact>
@@ -41,41 +52,42 @@ Public Class TraceTests
         Log.Trace.Unit.RD_QueryInpurOfflineFolder = lFolder
         Dim lDesigner As New RDbReportDesigner
         Dim lRecorded As String = Nothing
-        Dim lReport As Form = Nothing
-        Dim lComponents As Integer
+        Dim lReplays As New List(Of String)
         Try
             DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
+                Dim lMain As Form = Application.OpenForms.OfType(Of RDfMain).First()
                 Log.Trace.Unit.InputString = "NO"
                 Click("cmdNew")
                 Click("cmdStartTrace")
-                Click("cmdInsertSection")
-                Assert.True(ClickMenu(LastCell().getContextMenu.ParentBarItem, "Insert Custom Text"))
-                Assert.True(ClickMenu(LastCell().getContextMenu.ParentBarItem, "Center"))
-                Log.Trace.Unit.InputString = Path.Combine(lFolder, "saved.xml")
-                Click("cmdSaveToFile")
+                Assert.True(ClickMenu(iController.RDControl.GetXPContextMenu(iController.RDControl.MainDocument.MainPage).ParentBarItem, "Insert Report Section"))
+                Assert.True(ClickMenu(iController.RDControl.GetXPContextMenu(Grid(lMain, 1)).ParentBarItem, "Insert Report Section"))
+                ' a click on the first cell of the second section, then its menu
+                Dim lGrid As RDGrid = Grid(lMain, 2)
+                lGrid.GridControl1.Selections.SelectRange(Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(1, 1, 1, 1), True)
+                Assert.True(ClickMenu(iController.RDControl.GetXPContextMenu(lGrid.GridControl1).ParentBarItem, "Insert Custom Text"))
                 Click("cmdStopTrace")
-                lRecorded = File.ReadAllText(Directory.GetFiles(lFolder, "*.trc").Single())
+                Dim lTrace As String = Directory.GetFiles(lFolder, "*.trc").Single()
+                lRecorded = File.ReadAllText(lTrace)
+                lReplays.Add(Replay(lTrace))
 
-                Log.Trace.Unit.InputString = "NO"
-                Click("cmdNew")
-                Log.Trace.Unit.InputString = Directory.GetFiles(lFolder, "*.trc").Single()
-                Click("cmdRunTrace")
-                lComponents = LastCell().Components.Count
-                lReport = Application.OpenForms.OfType(Of frmTraceReport).Single()
-                Assert.Equal(System.Drawing.Color.Green, lReport.Controls.Find("pnlStatusAll", True).Single().BackColor)
-
-                ' replayed again on the report it made, the report differs from the reference
-                Log.Trace.Unit.InputString = Directory.GetFiles(lFolder, "*.trc").Single()
-                Click("cmdRunTrace")
-                lReport = Application.OpenForms.OfType(Of frmTraceReport).Last()
-                Assert.Equal(System.Drawing.Color.Red, lReport.Controls.Find("pnlStatusAll", True).Single().BackColor)
+                ' a reference edited by hand
+                Dim lEdited As String = Path.Combine(lFolder, "edited.trc")
+                File.WriteAllText(lEdited, lRecorded.Replace("<DisplayString>[Custom Text]", "<DisplayString>[Edited Text]"))
+                lReplays.Add(Replay(lEdited))
             End Sub, "")
         Finally
             Log.Trace.Unit.RD_QueryInpurOfflineFolder = ""
         End Try
-        Assert.Contains("MENU" & vbTab & "cmdInsertSection", lRecorded)
-        Assert.Contains("Insert Custom Text", lRecorded)
-        Assert.Equal(1, lComponents)
+        Assert.Contains("PAGE" & vbTab & "1" & vbTab & "X" & vbTab & "X" & vbTab & "Insert Report Section", lRecorded)
+        Assert.Contains("GRID" & vbTab & "1" & vbTab & "X" & vbTab & "X" & vbTab & "Insert Report Section", lRecorded)
+        Assert.Contains("SELECT" & vbTab & "2" & vbTab & "X" & vbTab & "1-1-1-1", lRecorded)
+        Assert.Contains("CELL" & vbTab & "2" & vbTab & "1" & vbTab & "1" & vbTab & "Insert Custom Text", lRecorded)
+        Assert.Equal("Green" & vbLf, lReplays(0))
+        Dim lDiff() As String = lReplays(1).Split({vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Equal("Red", lDiff(0))
+        Assert.Equal(3, lDiff.Length)
+        Assert.Matches("^- +\d+: .*\[Edited Text\]", lDiff(1))
+        Assert.Matches("^\+ +\d+: .*\[Custom Text\]", lDiff(2))
     End Sub
 
 End Class
