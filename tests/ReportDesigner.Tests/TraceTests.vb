@@ -70,9 +70,9 @@ Public Class TraceTests
                 lRecorded = File.ReadAllText(lTrace)
                 lReplays.Add(Replay(lTrace))
 
-                ' a reference edited by hand
+                ' a reference edited by hand: a line changed, a line added
                 Dim lEdited As String = Path.Combine(lFolder, "edited.trc")
-                File.WriteAllText(lEdited, lRecorded.Replace("<DisplayString>[Custom Text]", "<DisplayString>[Edited Text]"))
+                File.WriteAllText(lEdited, lRecorded.Replace("<DisplayString>[Custom Text]</DisplayString>", "<DisplayString>[Edited Text]</DisplayString>" & vbLf & "<Added />"))
                 lReplays.Add(Replay(lEdited))
             End Sub, "")
         Finally
@@ -85,9 +85,10 @@ Public Class TraceTests
         Assert.Equal("Green" & vbLf, lReplays(0))
         Dim lDiff() As String = lReplays(1).Split({vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries)
         Assert.Equal("Red", lDiff(0))
-        Assert.Equal(3, lDiff.Length)
+        Assert.Equal(4, lDiff.Length)
         Assert.Matches("^- +\d+: .*\[Edited Text\]", lDiff(1))
-        Assert.Matches("^\+ +\d+: .*\[Custom Text\]", lDiff(2))
+        Assert.Matches("^- +\d+: <Added />", lDiff(2))
+        Assert.Matches("^\+ +\d+: .*\[Custom Text\]", lDiff(3))
     End Sub
 
 End Class
