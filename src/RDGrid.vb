@@ -152,6 +152,7 @@ Public Class RDGrid
             If RDCommon.SuppressEvents Then
                 Return
             End If
+            If RDCommon.Trace.Recorder.RecordTrace AndAlso Not pBlock Is Nothing AndAlso Not e.Range Is Nothing AndAlso Not e.Range.IsEmpty Then RDCommon.Trace.Recorder.AddTraceSelection(pBlock.PositionInCollection, e.Range.Top, e.Range.Left, e.Range.Bottom, e.Range.Right)
 
             'user comes from from a selection, where begin of the selecion (mark starts) is the cell where he clicks on and after that the mouse action pinballs the cell
             If Not mLastRangeForSelectionChanged Is Nothing AndAlso Not e.Range Is Nothing Then
@@ -203,7 +204,6 @@ Public Class RDGrid
             ' cell at this field's top-left corner rather than at its own argument.
             mLastRangeForSelectionChanged = Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(e.Range.Top, e.Range.Left, e.Range.Bottom, e.Range.Right)
             CreateSelection(e.Range)
-            If RDCommon.Trace.Recorder.RecordTrace AndAlso Not pBlock Is Nothing AndAlso Not e.Range.IsEmpty Then RDCommon.Trace.Recorder.AddTraceSelection(pBlock.PositionInCollection, e.Range.Top, e.Range.Left, e.Range.Bottom, e.Range.Right)
             OnCurrentSelectionChanged()
             RDReportCommon.OnElementChanged(CType(4672, RDCommon.RedrawMode), pCurSelection, Nothing)
 
@@ -277,6 +277,7 @@ Public Class RDGrid
 
 #Region "ProcessCellEvents"
     Private Sub ProcessCellSelectedEvent(ByVal iCell As RDCell)
+        If RDCommon.Trace.Recorder.RecordTrace AndAlso Not pBlock Is Nothing Then RDCommon.Trace.Recorder.AddTraceSelection(pBlock.PositionInCollection, iCell.GetCoordinates.Top, iCell.GetCoordinates.Left, iCell.GetCoordinates.Top, iCell.GetCoordinates.Left)
         ' During a non-contiguous selection, a cell's own select event does not replace the grid
         ' selection. The grid is refreshed either way.
         If pCurSelection Is Nothing Then

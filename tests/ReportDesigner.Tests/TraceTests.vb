@@ -27,10 +27,14 @@ Public Class TraceTests
         Return lItem IsNot Nothing
     End Function
 
-    ''' <summary>The grid of the block at iBlock, in iControl or below it.</summary>
-    Private Shared Function Grid(ByVal iControl As Control, ByVal iBlock As Integer) As RDGrid
-        If TypeOf iControl Is RDGrid AndAlso CType(iControl, RDGrid).Block.PositionInCollection = iBlock Then Return CType(iControl, RDGrid)
-        Return iControl.Controls.OfType(Of Control).Select(Function(iChild) Grid(iChild, iBlock)).FirstOrDefault(Function(iGrid) iGrid IsNot Nothing)
+    ''' <summary>iControl and the controls below it.</summary>
+    Private Shared Function AllControls(ByVal iControl As Control) As IEnumerable(Of Control)
+        Return {iControl}.Concat(iControl.Controls.OfType(Of Control).SelectMany(AddressOf AllControls))
+    End Function
+
+    ''' <summary>The grid of the block at iBlock.</summary>
+    Private Shared Function Grid(ByVal iBlock As Integer) As RDGrid
+        Return AllControls(Application.OpenForms.OfType(Of RDfMain).First()).OfType(Of RDGrid).First(Function(iGrid) iGrid.Block.PositionInCollection = iBlock)
     End Function
 
     ''' <summary>Replays iTrace on a new report; the colour of the result and the difference file.</summary>
@@ -55,16 +59,15 @@ Public Class TraceTests
         Dim lReplays As New List(Of String)
         Try
             DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
-                Dim lMain As Form = Application.OpenForms.OfType(Of RDfMain).First()
                 Log.Trace.Unit.InputString = "NO"
                 Click("cmdNew")
                 Click("cmdStartTrace")
                 Assert.True(ClickMenu(iController.RDControl.GetXPContextMenu(iController.RDControl.MainDocument.MainPage).ParentBarItem, "Insert Report Section"))
-                Assert.True(ClickMenu(iController.RDControl.GetXPContextMenu(Grid(lMain, 1)).ParentBarItem, "Insert Report Section"))
+                Assert.True(ClickMenu(iController.RDControl.GetXPContextMenu(Grid(1)).ParentBarItem, "Insert Report Section"))
                 ' a click on the first cell of the second section, then its menu
-                Dim lGrid As RDGrid = Grid(lMain, 2)
-                lGrid.GridControl1.Selections.SelectRange(Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(1, 1, 1, 1), True)
-                Assert.True(ClickMenu(iController.RDControl.GetXPContextMenu(lGrid.GridControl1).ParentBarItem, "Insert Custom Text"))
+                Dim lContent As Control = AllControls(Grid(2)).First(Function(iControl) iControl.Name = "pctContent")
+                GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lContent, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                Assert.True(ClickMenu(iController.RDControl.MainDocument.CurrentSelection.getContextMenu.ParentBarItem, "Insert Custom Text"))
                 Click("cmdStopTrace")
                 Dim lTrace As String = Directory.GetFiles(lFolder, "*.trc").Single()
                 lRecorded = File.ReadAllText(lTrace)
