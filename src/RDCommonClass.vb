@@ -741,28 +741,38 @@ Public Class RDCommon
             Private Shared Function DiffLines(ByVal iReference As String, ByVal iOutput As String) As String
                 Dim lReference() As String = iReference.Replace(vbCr, "").Split(vbLf.ToCharArray)
                 Dim lOutput() As String = iOutput.Replace(vbCr, "").Split(vbLf.ToCharArray)
-                Dim lRefCount As Integer = lReference.Length
-                Dim lOutCount As Integer = lOutput.Length
-                ' lCommon(i, j): the number of lines the two have in common from line i and line j on
-                Dim lCommon(lRefCount, lOutCount) As Integer
-                For lRef As Integer = lRefCount - 1 To 0 Step -1
-                    For lOut As Integer = lOutCount - 1 To 0 Step -1
+                ' the equal lines at the start and at the end are left out of the comparison
+                Dim lStart As Integer = 0
+                Do While lStart < lReference.Length AndAlso lStart < lOutput.Length AndAlso lReference(lStart) = lOutput(lStart)
+                    lStart += 1
+                Loop
+                Dim lRefEnd As Integer = lReference.Length
+                Dim lOutEnd As Integer = lOutput.Length
+                Do While lRefEnd > lStart AndAlso lOutEnd > lStart AndAlso lReference(lRefEnd - 1) = lOutput(lOutEnd - 1)
+                    lRefEnd -= 1
+                    lOutEnd -= 1
+                Loop
+
+                ' lCommon(i, j): the number of lines the two have in common from line lStart + i and line lStart + j on
+                Dim lCommon(lRefEnd - lStart, lOutEnd - lStart) As Integer
+                For lRef As Integer = lRefEnd - 1 To lStart Step -1
+                    For lOut As Integer = lOutEnd - 1 To lStart Step -1
                         If lReference(lRef) = lOutput(lOut) Then
-                            lCommon(lRef, lOut) = lCommon(lRef + 1, lOut + 1) + 1
+                            lCommon(lRef - lStart, lOut - lStart) = lCommon(lRef - lStart + 1, lOut - lStart + 1) + 1
                         Else
-                            lCommon(lRef, lOut) = Math.Max(lCommon(lRef + 1, lOut), lCommon(lRef, lOut + 1))
+                            lCommon(lRef - lStart, lOut - lStart) = Math.Max(lCommon(lRef - lStart + 1, lOut - lStart), lCommon(lRef - lStart, lOut - lStart + 1))
                         End If
                     Next
                 Next
 
                 Dim lDiff As New System.Text.StringBuilder
-                Dim lRefLine As Integer = 0
-                Dim lOutLine As Integer = 0
-                Do While lRefLine < lRefCount OrElse lOutLine < lOutCount
-                    If lRefLine < lRefCount AndAlso lOutLine < lOutCount AndAlso lReference(lRefLine) = lOutput(lOutLine) Then
+                Dim lRefLine As Integer = lStart
+                Dim lOutLine As Integer = lStart
+                Do While lRefLine < lRefEnd OrElse lOutLine < lOutEnd
+                    If lRefLine < lRefEnd AndAlso lOutLine < lOutEnd AndAlso lReference(lRefLine) = lOutput(lOutLine) Then
                         lRefLine += 1
                         lOutLine += 1
-                    ElseIf lRefLine < lRefCount AndAlso (lOutLine = lOutCount OrElse lCommon(lRefLine + 1, lOutLine) >= lCommon(lRefLine, lOutLine + 1)) Then
+                    ElseIf lRefLine < lRefEnd AndAlso (lOutLine = lOutEnd OrElse lCommon(lRefLine - lStart + 1, lOutLine - lStart) >= lCommon(lRefLine - lStart, lOutLine - lStart + 1)) Then
                         lDiff.AppendLine("- " & (lRefLine + 1).ToString.PadLeft(6) & ": " & lReference(lRefLine))
                         lRefLine += 1
                     Else
