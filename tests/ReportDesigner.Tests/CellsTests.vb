@@ -153,22 +153,17 @@ Public Class CellsTests
         Dim lDesigner As New RDbReportDesigner
         Dim lShown As New List(Of String)
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
-                                                                 Dim lLabels As List(Of RDHierCellLabel) = AllControls(System.Windows.Forms.Application.OpenForms.OfType(Of RDfMain).First()).OfType(Of RDHierCellLabel).Take(2).ToList()
-                                                                 SelectInPage(lLabels(0).Cell).FormatSetAlignment(RDCellStyle.eHAlignVal.Center)
-                                                                 For Each lLabel As RDHierCellLabel In lLabels
+                                                                 iController.RDControl.InsertSection("static")
+                                                                 Dim lLabel As RDHierCellLabel = AllControls(System.Windows.Forms.Application.OpenForms.OfType(Of RDfMain).First()).OfType(Of RDHierCellLabel).Single(Function(iLabel) iLabel.Cell.GetCorrespondingBlock.BlockType = "static")
+                                                                 For Each lAlign As RDCellStyle.eHAlignVal In {RDCellStyle.eHAlignVal.Center, RDCellStyle.eHAlignVal.Right}
+                                                                     SelectInPage(lLabel.Cell).FormatSetAlignment(lAlign)
                                                                      ' a click on the label that shows the cell in the grid
                                                                      GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lLabel.Controls.Find("pctContent", True).Single(), {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
-                                                                     ' the property page is filled by the designer's properties thread
-                                                                     Dim lPreview As RDFormatCatalogCell = Nothing
-                                                                     Dim lUntil As Date = Now.AddSeconds(10)
-                                                                     Do While lPreview Is Nothing AndAlso Now < lUntil
-                                                                         System.Windows.Forms.Application.DoEvents()
-                                                                         lPreview = System.Windows.Forms.Application.OpenForms.OfType(Of Form).SelectMany(AddressOf AllControls).OfType(Of RDFormatCatalogCell).FirstOrDefault(Function(iPreview) iPreview.Parent IsNot Nothing AndAlso iPreview.Parent.Name = "pnlFormatContent" AndAlso iPreview.Format.OwnerElement Is lLabel.Cell)
-                                                                     Loop
+                                                                     Dim lPreview As RDFormatCatalogCell = AllControls(lLabel.FindForm).OfType(Of RDFormatCatalogCell).Single(Function(iPreview) iPreview.Parent.Name = "pnlFormatContent")
                                                                      lShown.Add(lPreview.Format.HorizontalAlign.ToString)
                                                                  Next
-                                                             End Sub)
-        Assert.Equal({"Center", "EndOfLine"}, lShown)
+                                                             End Sub, "")
+        Assert.Equal({"Center", "Right"}, lShown)
     End Sub
 
 End Class
