@@ -140,6 +140,7 @@ Public Class RDGrid
             If RDCommon.SuppressEvents Then
                 Return
             End If
+            If RDCommon.Trace.Recorder.RecordTrace AndAlso Not pBlock Is Nothing AndAlso Not e.Range Is Nothing AndAlso Not e.Range.IsEmpty Then RDCommon.Trace.Recorder.AddTraceSelection(pBlock.PositionInCollection, e.Range.Top, e.Range.Left, e.Range.Bottom, e.Range.Right)
 
             'user comes from from a selection, where begin of the selecion (mark starts) is the cell where he clicks on and after that the mouse action pinballs the cell
             If Not mLastRangeForSelectionChanged Is Nothing AndAlso Not e.Range Is Nothing Then
@@ -264,6 +265,7 @@ Public Class RDGrid
 
 #Region "ProcessCellEvents"
     Private Sub ProcessCellSelectedEvent(ByVal iCell As RDCell)
+        If RDCommon.Trace.Recorder.RecordTrace AndAlso Not pBlock Is Nothing Then RDCommon.Trace.Recorder.AddTraceSelection(pBlock.PositionInCollection, iCell.GetCoordinates.Top, iCell.GetCoordinates.Left, iCell.GetCoordinates.Top, iCell.GetCoordinates.Left)
         ' During a non-contiguous selection, a cell's own select event does not replace the grid
         ' selection. The grid is refreshed either way.
         If pCurSelection Is Nothing Then

@@ -162,4 +162,27 @@ Public Class CellsTests
         Assert.Equal(1, lPatterns.Where(Function(iName) iName = "ZREGIONS_Rest").Count)
     End Sub
 
+    ''' <summary>iControl and the controls below it.</summary>
+    Private Shared Function AllControls(ByVal iControl As Control) As IEnumerable(Of Control)
+        Return {iControl}.Concat(iControl.Controls.OfType(Of Control).SelectMany(AddressOf AllControls))
+    End Function
+
+    <Fact>
+    Public Sub ThePropertyPagePreviewShowsTheFormatOfTheClickedCell()
+        Dim lDesigner As New RDbReportDesigner
+        Dim lShown As New List(Of String)
+        DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
+                                                                 iController.RDControl.InsertSection("static")
+                                                                 Dim lLabel As RDHierCellLabel = AllControls(System.Windows.Forms.Application.OpenForms.OfType(Of RDfMain).First()).OfType(Of RDHierCellLabel).Single(Function(iLabel) iLabel.Cell.GetCorrespondingBlock.BlockType = "static")
+                                                                 For Each lAlign As RDCellStyle.eHAlignVal In {RDCellStyle.eHAlignVal.Center, RDCellStyle.eHAlignVal.Right}
+                                                                     SelectInPage(lLabel.Cell).FormatSetAlignment(lAlign)
+                                                                     ' a click on the label that shows the cell in the grid
+                                                                     GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lLabel.Controls.Find("pctContent", True).Single(), {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                                                                     Dim lPreview As RDFormatCatalogCell = AllControls(lLabel.FindForm).OfType(Of RDFormatCatalogCell).Single(Function(iPreview) iPreview.Parent.Name = "pnlFormatContent")
+                                                                     lShown.Add(lPreview.Format.HorizontalAlign.ToString)
+                                                                 Next
+                                                             End Sub, "")
+        Assert.Equal({"Center", "Right"}, lShown)
+    End Sub
+
 End Class
