@@ -36,6 +36,16 @@ Partial Public Class RDCellButtonBar
     End Sub
 
     Private _mouseDown As Boolean = False
+    Private mDragging As Boolean = False
+
+    ''' <summary>
+    ''' True while a drag started on one of the bar's fields runs; the bar is its source.
+    ''' </summary>
+    Public ReadOnly Property Dragging() As Boolean
+        Get
+            Return mDragging
+        End Get
+    End Property
 
     Public Event ComponentDoubleClick(ByVal lComp As RDCellComponent, ByVal Row As Int32, ByVal col As Int32)
     Public Event RDbElementSelected(ByRef iElement As com.sap.bi.et.ReportDesigner.RDSelection)
@@ -277,8 +287,12 @@ Partial Public Class RDCellButtonBar
             ' Cleared before DoDragDrop so one press starts only one drag. DoDragDrop returns only
             ' when the drag has ended. The dragged data is the field's RDCellComponent.
             _mouseDown = False
+            mDragging = True
             Me.DoDragDrop(CastField(sender).Tag, System.Windows.Forms.DragDropEffects.Copy Or System.Windows.Forms.DragDropEffects.Move)
+            mDragging = False
             RDReportCommon.DragSource = RDReportCommon.eDragSource.Grid
+            ' A bar closed while its drag ran (RDHierCellLabel.KillControls) is disposed now.
+            If Me.Parent Is Nothing Then Me.Dispose()
         End If
     End Sub
 
@@ -308,6 +322,9 @@ Partial Public Class RDCellButtonBar
             ' Only Button controls are tested.
             If TypeOf mC Is System.Windows.Forms.Button AndAlso mC.Top < mY AndAlso mC.Top + mC.Height > mY AndAlso mC.Left < mX AndAlso mC.Left + mC.Width > mX Then
                 Button1_MouseDown(mC, e)
+                ' The press came to the cell picture, which holds the mouse; the field takes it, so
+                ' the release reaches Button1_MouseUp and ends the press.
+                mC.Capture = True
                 Return True
             End If
         Next

@@ -466,6 +466,9 @@ Public Class RDGrid
 
 #Region "Drag Enter"
     Private Sub GridControl1_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles GridControl1.DragEnter
+        ' A new drag starts with no cell behind it, so its first drag-over sets the effect even on
+        ' the cell where the last drag ended.
+        mLastRangeForDrop = Nothing
         Dim lSuppressEvents As Boolean = RDCommon.SuppressEvents
         RDCommon.SuppressEvents = True
         If Not GridControl1.Selections Is Nothing AndAlso GridControl1.Selections.Ranges.Count <> 0 Then
@@ -622,9 +625,18 @@ Public Class RDGrid
 
     Private Sub SetDDEffect(ByRef DrgEvent As System.Windows.Forms.DragEventArgs)
         ' Only drags that start in the grid pick an effect from KeyState. A KeyState value not
-        ' listed leaves Effect unchanged.
+        ' listed leaves Effect unchanged. Mono builds every drag event with KeyState 0; the same
+        ' state is then read from the mouse buttons and modifier keys.
         If RDReportCommon.DragSource = RDReportCommon.eDragSource.Grid Then
-            Select Case DrgEvent.KeyState
+            Dim lKeyState As Integer = DrgEvent.KeyState
+            If lKeyState = 0 Then
+                If (Control.MouseButtons And Windows.Forms.MouseButtons.Left) = Windows.Forms.MouseButtons.Left Then lKeyState += 1
+                If (Control.MouseButtons And Windows.Forms.MouseButtons.Right) = Windows.Forms.MouseButtons.Right Then lKeyState += 2
+                If (Control.ModifierKeys And Keys.Shift) = Keys.Shift Then lKeyState += 4
+                If (Control.ModifierKeys And Keys.Control) = Keys.Control Then lKeyState += 8
+                If (Control.ModifierKeys And Keys.Alt) = Keys.Alt Then lKeyState += 32
+            End If
+            Select Case lKeyState
                 Case 1
                     DrgEvent.Effect = DragDropEffects.Move
                 Case 5

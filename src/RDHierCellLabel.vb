@@ -221,7 +221,12 @@ Public Class RDHierCellLabel
         pCellButtonBar = Nothing
         RemoveHandler lBar.CellSelected, AddressOf RaiseEventCellSelected
         RemoveHandler lBar.EditingFinished, AddressOf ProcessEditingFinished
-        lBar.Dispose()
+        ' The source of a running drag only leaves the cell; it disposes itself when the drag ends.
+        If lBar.Dragging Then
+            Me.Controls.Remove(lBar)
+        Else
+            lBar.Dispose()
+        End If
     End Sub
 
 #End Region

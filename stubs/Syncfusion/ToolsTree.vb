@@ -742,7 +742,8 @@ Namespace Syncfusion.Windows.Forms.Tools
 #Region "Input"
         ''' <summary>
         ''' Selects the node under the pointer, or toggles the node whose plus/minus box is hit
-        ''' (after the MouseDown handlers, which may rebuild the nodes).
+        ''' (after the MouseDown handlers, which may rebuild the nodes: the node is the one that
+        ''' was under the pointer when pressed).
         ''' </summary>
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
             If Not Focused Then Focus()
@@ -750,12 +751,12 @@ Namespace Syncfusion.Windows.Forms.Tools
             Dim lNode As TreeNodeAdv = BoxNodeAt(e)
             If lNode Is Nothing Then
                 lNode = GetNodeAtPoint(e.Location)
+                MyBase.OnMouseDown(e)
                 If lNode IsNot Nothing Then SelectedNode = lNode
                 If lNode IsNot Nothing AndAlso e.Button = MouseButtons.Left Then
                     mDragNode = lNode
                     mDragStart = e.Location
                 End If
-                MyBase.OnMouseDown(e)
                 Return
             End If
             MyBase.OnMouseDown(e)
