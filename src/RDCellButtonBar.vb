@@ -39,11 +39,12 @@ Partial Public Class RDCellButtonBar
     Private mDragging As Boolean = False
 
     ''' <summary>
-    ''' True while a drag started on one of the bar's fields runs; the bar is its source.
+    ''' True from the press that arms a drag on one of the bar's fields until that drag ends; the
+    ''' bar is its source.
     ''' </summary>
     Public ReadOnly Property Dragging() As Boolean
         Get
-            Return mDragging
+            Return _mouseDown OrElse mDragging
         End Get
     End Property
 
@@ -291,13 +292,15 @@ Partial Public Class RDCellButtonBar
             Me.DoDragDrop(CastField(sender).Tag, System.Windows.Forms.DragDropEffects.Copy Or System.Windows.Forms.DragDropEffects.Move)
             mDragging = False
             RDReportCommon.DragSource = RDReportCommon.eDragSource.Grid
-            ' A bar closed while its drag ran (RDHierCellLabel.KillControls) is disposed now.
+            ' A bar closed while its drag was armed or ran (RDHierCellLabel.KillControls) is
+            ' disposed when the drag ends, here or on the release.
             If Me.Parent Is Nothing Then Me.Dispose()
         End If
     End Sub
 
     Private Sub Button1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         _mouseDown = False
+        If Me.Parent Is Nothing Then Me.Dispose()
     End Sub
     Private Sub Button1_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Restores the unselected look only; the selection itself is cleared in Button1_Leave.

@@ -221,7 +221,8 @@ Public Class RDHierCellLabel
         pCellButtonBar = Nothing
         RemoveHandler lBar.CellSelected, AddressOf RaiseEventCellSelected
         RemoveHandler lBar.EditingFinished, AddressOf ProcessEditingFinished
-        ' The source of a running drag only leaves the cell; it disposes itself when the drag ends.
+        ' The source of an armed or running drag only leaves the cell; it disposes itself when the
+        ' drag ends.
         If lBar.Dragging Then
             Me.Controls.Remove(lBar)
         Else
