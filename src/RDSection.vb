@@ -981,7 +981,8 @@ Public Class RDSection
     ''' <summary>
     ''' Returns the first rule pattern matching the key, skipping non-rule patterns and conditional
     ''' sums. Member rules compare the struct member key, node-type rules (HierNode.Level below 0)
-    ''' compare the node key, and level rules compare the numeric level.
+    ''' compare the node key (hierarchy member rules the node value), and level rules compare the
+    ''' numeric level.
     ''' </summary>
     Private Function CheckRuleExistence(ByVal iKey As String) As RDRowpattern
         Dim lRowPattern As RDRowpattern
@@ -1000,9 +1001,10 @@ Public Class RDSection
                     End If
 
                 ElseIf lRowPattern.HierNode.Level < 0 Then
-                    ' For type of node rules
+                    ' For type of node rules, and member rules of a hierarchy (their member is the
+                    ' node value)
 
-                    If lRowPattern.HierNode.NodeKey = iKey Then
+                    If lRowPattern.HierNode.NodeKey = iKey OrElse lRowPattern.HierNode.NodeValue = iKey Then
                         Return lRowPattern
                     End If
                 ElseIf IsNumeric(iKey) Then

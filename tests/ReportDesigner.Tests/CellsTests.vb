@@ -126,20 +126,24 @@ Public Class CellsTests
                                                                                       Dim lSection As RDSection = RDReportCommon.cRDSection(lRow.GetRowPattern.Parent)
                                                                                       Dim lControl As RDControl = SelectInPage(lRow)
                                                                                       lControl.InsertHierRowpatterns(True)
-                                                                                      ' the member selector picks France
-                                                                                      com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
-                                                                                      WhenDialog(Sub(iForm)
-                                                                                                     iForm.Controls.OfType(Of ListView).First.Items(1).Selected = True
-                                                                                                     iForm.DialogResult = DialogResult.OK
-                                                                                                 End Sub)
-                                                                                      SelectInPage(lRow).InsertRule()
-                                                                                      com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
+                                                                                      ' the member selector picks France twice; the second rule asks to overwrite the first (answered No)
+                                                                                      For lPick As Integer = 1 To 2
+                                                                                          com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
+                                                                                          WhenDialog(Sub(iForm)
+                                                                                                         iForm.Controls.OfType(Of ListView).First.Items(1).Selected = True
+                                                                                                         iForm.DialogResult = DialogResult.OK
+                                                                                                         com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
+                                                                                                     End Sub)
+                                                                                          SelectInPage(lRow).InsertRule()
+                                                                                      Next
+                                                                                      lPatterns.Add(com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay)
                                                                                       For Each lPattern As RDRowpattern In lSection.RowPatterns.Values
                                                                                           lPatterns.Add(lPattern.Name)
                                                                                       Next
                                                                                   End Sub, "NO")
         Assert.Contains("Level_1", lPatterns)
-        Assert.Contains("0COUNTRY_FR", lPatterns)
+        Assert.Equal(1, lPatterns.Where(Function(iName) iName = "0COUNTRY_FR").Count)
+        Assert.Contains(lPatterns, Function(iSaid) iSaid.Contains("overwrite the existing conditional formatting"))
         Assert.Equal(1, lPatterns.Where(Function(iName) iName = "ZREGIONS_Rest").Count)
     End Sub
 
