@@ -282,7 +282,7 @@ Public Class RDSelection
                 ' style checks work on the combined format being built.
                 Format = New RDFormat()
                 For Each de In Me.GetChildCollection
-                    lformat = cRDCell(de.Value).Format
+                    lformat = cRDRange(de.Value).Format
                     Format.AddFormat(lformat)
                     ' The first entry that supplies a cell or text style provides it for the
                     ' combined format; later entries only go through AddFormat.

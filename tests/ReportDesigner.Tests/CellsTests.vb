@@ -147,4 +147,26 @@ Public Class CellsTests
         Assert.Equal(1, lPatterns.Where(Function(iName) iName = "ZREGIONS_Rest").Count)
     End Sub
 
+    <Fact>
+    Public Sub CellsSelectedWithCtrlTakeBoldAndTheToolbarShowsIt()
+        Dim lDesigner As New RDbReportDesigner
+        Dim lWeights As New List(Of String)
+        DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
+                                                                 Dim lGrid As RDGrid = iController.RDControl.MainDocument.MainPage.Controls.OfType(Of RDGridDyn).First.Controls.OfType(Of RDGrid).First
+                                                                 ' a click on the first cell of the detail row, a Ctrl click on its third
+                                                                 lGrid.GridControl1.Selections.SelectRange(Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(2, 1, 2, 1), True)
+                                                                 lGrid.GridControl1.Selections.SelectRange(Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(2, 3, 2, 3), True)
+                                                                 Dim lFormatMenu As ParentBarItem = CType(GetType(RDfMain).GetField("_mnuFormat", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(lGrid.FindForm), ParentBarItem)
+                                                                 Dim lBold As BarItem = DesignerSession.FindMenuItem(lFormatMenu, "Bold")
+                                                                 lBold.PerformClick()
+                                                                 System.Windows.Forms.Application.DoEvents()
+                                                                 For Each lColumn As Integer In {1, 2, 3}
+                                                                     lWeights.Add(Cell(1, 2, lColumn).FormatForToolbarCommands.FontWeight.ToString)
+                                                                 Next
+                                                                 ' the toolbar shows the selection's format
+                                                                 lWeights.Add(lBold.Checked.ToString)
+                                                             End Sub)
+        Assert.Equal({"Bold", "Normal", "Bold", "True"}, lWeights)
+    End Sub
+
 End Class
