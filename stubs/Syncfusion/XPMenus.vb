@@ -412,7 +412,8 @@ Namespace Syncfusion.Windows.Forms.Tools.XPMenus
             ElseIf TypeOf iView Is ToolStripComboBox Then
                 ' the combo item shows its own value
             Else
-                iView.Text = mText
+                ' a toolbar button shows its text without an access key: Alt and a letter open the main menu
+                iView.Text = mText.Replace("&", "")
                 iView.Image = lImage
                 If lImage IsNot Nothing AndAlso Not IsBlank(lImage) Then
                     iView.DisplayStyle = ToolStripItemDisplayStyle.Image
