@@ -245,7 +245,8 @@ Partial Public Class RDfMain
         ' With no report yet, a new one is started first, so the structure reload below runs
         ' against a report.
         If report Is Nothing Then RDControl.startNewReport()
-        RDReportCommon.OnElementChanged(RDCommon.RedrawMode.ReloadReportStructure, Nothing, Nothing)
+        ' Showing the structure is no change to the report: NoRedraw keeps it unmodified.
+        RDReportCommon.OnElementChanged(RDCommon.RedrawMode.ReloadReportStructure Or RDCommon.RedrawMode.NoRedraw, Nothing, Nothing)
     End Sub
 
 End Class

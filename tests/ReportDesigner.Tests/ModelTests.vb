@@ -295,4 +295,36 @@ Public Class ModelTests
         Assert.Equal({"0 0"}, lSteps)
     End Sub
 
+    <Fact>
+    Public Sub ASavedReportOnlyLookedAtClosesWithoutAsking()
+        CommunicationFactory.LogOn(Nothing, False, -1)
+        RDCommon.Offline = False
+        Dim lSaver As New RDbReportDesigner
+        DesignerSession.WhileShown(Sub() lSaver.Run("ZPL_STATIC_Q01", ""),
+                                   Sub(iController)
+                                       ' the server's save dialog takes the name it proposes
+                                       Dim lTimer As New Timer With {.Interval = 100}
+                                       AddHandler lTimer.Tick, Sub()
+                                                                   Dim lDialog As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(iForm) iForm.GetType().Name = "OSObjectDialog" AndAlso iForm.Visible)
+                                                                   If lDialog Is Nothing Then Return
+                                                                   lTimer.Dispose()
+                                                                   lDialog.Controls.OfType(Of Button).First(Function(iButton) iButton.Text = "OK").PerformClick()
+                                                               End Sub
+                                       lTimer.Start()
+                                       Assert.True(iController.SaveToBackend(False))
+                                   End Sub, "NO")
+        Dim lSteps As New List(Of String)
+        Dim lViewer As New RDbReportDesigner With {.ReportName = lSaver.ReportName}
+        DesignerSession.WhileShown(Sub() lViewer.Run(),
+                                   Sub(iController)
+                                       lSteps.Add(iController.Report.TechName)
+                                       ' Report > Close; a question whether to save would be cancelled and keep the report
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "CANCEL"
+                                       iController.RDControl.startNewReport()
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
+                                       lSteps.Add(iController.Report.TechName)
+                                   End Sub, "NO")
+        Assert.Equal({lSaver.ReportName, "NEW_REPORT"}, lSteps)
+    End Sub
+
 End Class
