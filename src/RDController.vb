@@ -1352,12 +1352,12 @@ Public Class RDController
 
 
     ''' <summary>
-    ''' Works like Write_RI_XML_To_File, but the folder must already exist; write errors are logged
-    ''' as a warning.
+    ''' Works like Write_RI_XML_To_File; write errors are logged as a warning.
     ''' </summary>
     Private Sub Write_RD_XML_ToFile(ByVal iFilename As String, ByVal iXMLDoc As XmlDocument, ByVal iCutGenerated As Boolean)
         Dim lMessage As String
 
+        CreatePathFN(iFilename.Substring(0, iFilename.LastIndexOf("\"))) 'Ensures the existence of the Folder.
         Try
             If iCutGenerated Then
                 ZZZRemoveChildren(iXMLDoc, "")

@@ -327,4 +327,29 @@ Public Class ModelTests
         Assert.Equal({lSaver.ReportName, "NEW_REPORT"}, lSteps)
     End Sub
 
+    <Fact>
+    Public Sub TheShippedSampleReportIsListedAndOpenedOffline()
+        Dim lDesigner As New RDbReportDesigner
+        Dim lSeen As New List(Of String)
+        DesignerSession.WhileShown(Sub() lDesigner.Run(True),
+                                   Sub(iController)
+                                       ' the open dialog (a form of its own on Mono) lists the offline reports; the sample is picked
+                                       Dim lTimer As New Timer With {.Interval = 200}
+                                       AddHandler lTimer.Tick, Sub()
+                                                                   Dim lDialog As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(iForm) iForm.Modal AndAlso iForm.Visible AndAlso Not TypeOf iForm Is RDfMain)
+                                                                   If lDialog Is Nothing Then Return
+                                                                   lTimer.Dispose()
+                                                                   Dim lFiles As ListView = lDialog.Controls.OfType(Of ListView).First
+                                                                   lSeen.Add(String.Join(" ", lFiles.Items.Cast(Of ListViewItem).Select(Function(iItem) iItem.Text)))
+                                                                   Dim lSample As ListViewItem = lFiles.Items.Cast(Of ListViewItem).FirstOrDefault(Function(iItem) iItem.Text = "SALES_SAMPLE.xml")
+                                                                   If lSample IsNot Nothing Then lSample.Selected = True
+                                                                   lDialog.Controls.OfType(Of Button).First(Function(iButton) iButton.Text = If(lSample Is Nothing, "Cancel", "Open")).PerformClick()
+                                                               End Sub
+                                       lTimer.Start()
+                                       iController.RDControl.loadReport()
+                                       lSeen.Add(iController.Report.TechName & " " & iController.Report.IsNew & " " & iController.Report.Blocks.Count)
+                                   End Sub)
+        Assert.Equal({"SALES_SAMPLE.xml", "SALES_SAMPLE False 1"}, lSeen)
+    End Sub
+
 End Class
