@@ -454,9 +454,8 @@ Public Class RDGridRepository
     Shared pCoords As New Hashtable                     'Coordinates for each element
 
     Public Shared Sub addItem(ByVal iElement As IRD_Element, ByVal iCoordinates As RDCommon.GridCordinates)
-        ' Hashtable.Add throws ArgumentException when an element with the same guid is already
-        ' stored. Use DeleteItem first when moving an element.
-        pCoords.Add(iElement.Guid, iCoordinates)
+        ' An element stored before under the same guid takes the new coordinates.
+        pCoords.Item(iElement.Guid) = iCoordinates
     End Sub
     Public Shared Function ReadCoordinates(ByVal iElement As IRD_Element) As RDCommon.GridCordinates
         Dim lRes As Object

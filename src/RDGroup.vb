@@ -880,6 +880,7 @@ Public Class RDGroup
             pTreeNode.Nodes.Add(lMySection.GetTreenode)
         End If
         If Not pFoot Is Nothing Then pTreeNode.Nodes.Add(pFoot.GetTreenode)
+        RDGridRepository.addItem(Me, pCoordinates)
     End Sub
 
     Overrides Public ReadOnly Property GetSerializedNode() As XmlElement

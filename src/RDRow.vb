@@ -1270,6 +1270,7 @@ Public Class RDRow
         Next
 
         pCoordinates.Bottom = lGridCoordinates.Bottom
+        RDGridRepository.addItem(Me, pCoordinates)
 
 
         For Each lCell In getCells.Values

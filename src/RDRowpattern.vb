@@ -613,6 +613,7 @@ Partial Public Class RDRowpattern
         Next
         ' This bottom assumes one grid line per row: 5 + 3 - 1 = 7.
         pCoordinates.Bottom = Top + pRow_Coll.Count - 1
+        RDGridRepository.addItem(Me, pCoordinates)
 
     End Sub
 

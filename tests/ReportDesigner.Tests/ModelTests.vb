@@ -352,4 +352,29 @@ Public Class ModelTests
         Assert.Equal({"SALES_SAMPLE.xml", "SALES_SAMPLE False 1"}, lSeen)
     End Sub
 
+    <Fact>
+    Public Sub AClickInTheGroupLevelColumnSelectsItsGroupOrRowPattern()
+        CommunicationFactory.LogOn(Nothing, False, -1)
+        RDCommon.Offline = False
+        Dim lDesigner As New RDbReportDesigner
+        Dim lSelected As New List(Of String)
+        DesignerSession.WhileShown(Sub() lDesigner.Run("KM_ENTERPRISEREPORTING", ""),
+                                   Sub(iController)
+                                       Dim lLevels As Syncfusion.Windows.Forms.Grid.GridControl = iController.RDControl.MainDocument.MainPage.Controls.OfType(Of RDGridDyn).First.Controls.OfType(Of Syncfusion.Windows.Forms.Grid.GridControl).First
+                                       ' a click on each cell of the column's rows 2 and 3 (the country and material rows), where the pointer finds it
+                                       For lY As Integer = 1 To lLevels.Height - 1 Step 3
+                                           For lX As Integer = 1 To lLevels.Width - 1 Step 3
+                                               Dim lRow, lCol As Integer
+                                               If Not lLevels.PointToRowCol(New System.Drawing.Point(lX, lY), lRow, lCol) OrElse lRow < 2 OrElse lRow > 3 OrElse lCol < 1 OrElse lSelected.Exists(Function(iSeen) iSeen.StartsWith(lRow & "/" & lCol)) Then Continue For
+                                               iController.RDControl.MainDocument.CurrentSelection = Nothing
+                                               GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(lLevels, New Object() {New MouseEventArgs(MouseButtons.Left, 1, lX, lY, 0)})
+                                               Dim lSelection As RDSelection = iController.RDControl.MainDocument.CurrentSelection
+                                               lSelected.Add(lRow & "/" & lCol & " " & If(lSelection Is Nothing, "-", lSelection.RDElement.GetType.Name & " " & lSelection.RDElement.Name))
+                                           Next
+                                       Next
+                                   End Sub, "NO")
+        Assert.Equal({"2/1 RDGroup Group Level 0", "2/2 RDRowpattern 0COUNTRY", "2/3 RDRowpattern 0COUNTRY",
+                      "3/1 RDGroup Group Level 0", "3/2 RDGroup Group Level 1", "3/3 RDRowpattern 0MATERIAL"}, lSelected)
+    End Sub
+
 End Class
