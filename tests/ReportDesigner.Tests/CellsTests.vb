@@ -145,20 +145,24 @@ Public Class CellsTests
                                                                                       Dim lSection As RDSection = RDReportCommon.cRDSection(lRow.GetRowPattern.Parent)
                                                                                       Dim lControl As RDControl = SelectInPage(lRow)
                                                                                       lControl.InsertHierRowpatterns(True)
-                                                                                      ' the member selector picks France
-                                                                                      com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
-                                                                                      WhenDialog(Sub(iForm)
-                                                                                                     iForm.Controls.OfType(Of ListView).First.Items(1).Selected = True
-                                                                                                     iForm.DialogResult = DialogResult.OK
-                                                                                                 End Sub)
-                                                                                      SelectInPage(lRow).InsertRule()
-                                                                                      com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
+                                                                                      ' the member selector picks France twice; the second rule asks to overwrite the first (answered No)
+                                                                                      For lPick As Integer = 1 To 2
+                                                                                          com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
+                                                                                          WhenDialog(Sub(iForm)
+                                                                                                         iForm.Controls.OfType(Of ListView).First.Items(1).Selected = True
+                                                                                                         iForm.DialogResult = DialogResult.OK
+                                                                                                         com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
+                                                                                                     End Sub)
+                                                                                          SelectInPage(lRow).InsertRule()
+                                                                                      Next
+                                                                                      lPatterns.Add(com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay)
                                                                                       For Each lPattern As RDRowpattern In lSection.RowPatterns.Values
                                                                                           lPatterns.Add(lPattern.Name)
                                                                                       Next
                                                                                   End Sub, "NO")
         Assert.Contains("Level_1", lPatterns)
-        Assert.Contains("0COUNTRY_FR", lPatterns)
+        Assert.Equal(1, lPatterns.Where(Function(iName) iName = "0COUNTRY_FR").Count)
+        Assert.Contains(lPatterns, Function(iSaid) iSaid.Contains("overwrite the existing conditional formatting"))
         Assert.Equal(1, lPatterns.Where(Function(iName) iName = "ZREGIONS_Rest").Count)
     End Sub
 
@@ -183,6 +187,28 @@ Public Class CellsTests
                                                                  Next
                                                              End Sub, "")
         Assert.Equal({"Center", "Right"}, lShown)
+    End Sub
+
+    <Fact>
+    Public Sub CellsSelectedWithCtrlTakeBoldAndTheToolbarShowsIt()
+        Dim lDesigner As New RDbReportDesigner
+        Dim lWeights As New List(Of String)
+        DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
+                                                                 Dim lGrid As RDGrid = iController.RDControl.MainDocument.MainPage.Controls.OfType(Of RDGridDyn).First.Controls.OfType(Of RDGrid).First
+                                                                 ' a click on the first cell of the detail row, a Ctrl click on its third
+                                                                 lGrid.GridControl1.Selections.SelectRange(Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(2, 1, 2, 1), True)
+                                                                 lGrid.GridControl1.Selections.SelectRange(Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(2, 3, 2, 3), True)
+                                                                 Dim lFormatMenu As ParentBarItem = CType(GetType(RDfMain).GetField("_mnuFormat", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(lGrid.FindForm), ParentBarItem)
+                                                                 Dim lBold As BarItem = DesignerSession.FindMenuItem(lFormatMenu, "Bold")
+                                                                 lBold.PerformClick()
+                                                                 System.Windows.Forms.Application.DoEvents()
+                                                                 For Each lColumn As Integer In {1, 2, 3}
+                                                                     lWeights.Add(Cell(1, 2, lColumn).FormatForToolbarCommands.FontWeight.ToString)
+                                                                 Next
+                                                                 ' the toolbar shows the selection's format
+                                                                 lWeights.Add(lBold.Checked.ToString)
+                                                             End Sub)
+        Assert.Equal({"Bold", "Normal", "Bold", "True"}, lWeights)
     End Sub
 
 End Class

@@ -333,4 +333,86 @@ Public Class ModelTests
         Assert.Equal({"0 0"}, lSteps)
     End Sub
 
+    <Fact>
+    Public Sub ASavedReportOnlyLookedAtClosesWithoutAsking()
+        CommunicationFactory.LogOn(Nothing, False, -1)
+        RDCommon.Offline = False
+        Dim lSaver As New RDbReportDesigner
+        DesignerSession.WhileShown(Sub() lSaver.Run("ZPL_STATIC_Q01", ""),
+                                   Sub(iController)
+                                       ' the server's save dialog takes the name it proposes
+                                       Dim lTimer As New Timer With {.Interval = 100}
+                                       AddHandler lTimer.Tick, Sub()
+                                                                   Dim lDialog As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(iForm) iForm.GetType().Name = "OSObjectDialog" AndAlso iForm.Visible)
+                                                                   If lDialog Is Nothing Then Return
+                                                                   lTimer.Dispose()
+                                                                   lDialog.Controls.OfType(Of Button).First(Function(iButton) iButton.Text = "OK").PerformClick()
+                                                               End Sub
+                                       lTimer.Start()
+                                       Assert.True(iController.SaveToBackend(False))
+                                   End Sub, "NO")
+        Dim lSteps As New List(Of String)
+        Dim lViewer As New RDbReportDesigner With {.ReportName = lSaver.ReportName}
+        DesignerSession.WhileShown(Sub() lViewer.Run(),
+                                   Sub(iController)
+                                       lSteps.Add(iController.Report.TechName)
+                                       ' Report > Close; a question whether to save would be cancelled and keep the report
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "CANCEL"
+                                       iController.RDControl.startNewReport()
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
+                                       lSteps.Add(iController.Report.TechName)
+                                   End Sub, "NO")
+        Assert.Equal({lSaver.ReportName, "NEW_REPORT"}, lSteps)
+    End Sub
+
+    <Fact>
+    Public Sub TheShippedSampleReportIsListedAndOpenedOffline()
+        Dim lDesigner As New RDbReportDesigner
+        Dim lSeen As New List(Of String)
+        DesignerSession.WhileShown(Sub() lDesigner.Run(True),
+                                   Sub(iController)
+                                       ' the open dialog (a form of its own on Mono) lists the offline reports; the sample is picked
+                                       Dim lTimer As New Timer With {.Interval = 200}
+                                       AddHandler lTimer.Tick, Sub()
+                                                                   Dim lDialog As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(iForm) iForm.Modal AndAlso iForm.Visible AndAlso Not TypeOf iForm Is RDfMain)
+                                                                   If lDialog Is Nothing Then Return
+                                                                   lTimer.Dispose()
+                                                                   Dim lFiles As ListView = lDialog.Controls.OfType(Of ListView).First
+                                                                   lSeen.Add(String.Join(" ", lFiles.Items.Cast(Of ListViewItem).Select(Function(iItem) iItem.Text)))
+                                                                   Dim lSample As ListViewItem = lFiles.Items.Cast(Of ListViewItem).FirstOrDefault(Function(iItem) iItem.Text = "SALES_SAMPLE.xml")
+                                                                   If lSample IsNot Nothing Then lSample.Selected = True
+                                                                   lDialog.Controls.OfType(Of Button).First(Function(iButton) iButton.Text = If(lSample Is Nothing, "Cancel", "Open")).PerformClick()
+                                                               End Sub
+                                       lTimer.Start()
+                                       iController.RDControl.loadReport()
+                                       lSeen.Add(iController.Report.TechName & " " & iController.Report.IsNew & " " & iController.Report.Blocks.Count)
+                                   End Sub)
+        Assert.Equal({"SALES_SAMPLE.xml", "SALES_SAMPLE False 1"}, lSeen)
+    End Sub
+
+    <Fact>
+    Public Sub AClickInTheGroupLevelColumnSelectsItsGroupOrRowPattern()
+        CommunicationFactory.LogOn(Nothing, False, -1)
+        RDCommon.Offline = False
+        Dim lDesigner As New RDbReportDesigner
+        Dim lSelected As New List(Of String)
+        DesignerSession.WhileShown(Sub() lDesigner.Run("KM_ENTERPRISEREPORTING", ""),
+                                   Sub(iController)
+                                       Dim lLevels As Syncfusion.Windows.Forms.Grid.GridControl = iController.RDControl.MainDocument.MainPage.Controls.OfType(Of RDGridDyn).First.Controls.OfType(Of Syncfusion.Windows.Forms.Grid.GridControl).First
+                                       ' a click on each cell of the column's rows 2 and 3 (the country and material rows), where the pointer finds it
+                                       For lY As Integer = 1 To lLevels.Height - 1 Step 3
+                                           For lX As Integer = 1 To lLevels.Width - 1 Step 3
+                                               Dim lRow, lCol As Integer
+                                               If Not lLevels.PointToRowCol(New System.Drawing.Point(lX, lY), lRow, lCol) OrElse lRow < 2 OrElse lRow > 3 OrElse lCol < 1 OrElse lSelected.Exists(Function(iSeen) iSeen.StartsWith(lRow & "/" & lCol)) Then Continue For
+                                               iController.RDControl.MainDocument.CurrentSelection = Nothing
+                                               GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(lLevels, New Object() {New MouseEventArgs(MouseButtons.Left, 1, lX, lY, 0)})
+                                               Dim lSelection As RDSelection = iController.RDControl.MainDocument.CurrentSelection
+                                               lSelected.Add(lRow & "/" & lCol & " " & If(lSelection Is Nothing, "-", lSelection.RDElement.GetType.Name & " " & lSelection.RDElement.Name))
+                                           Next
+                                       Next
+                                   End Sub, "NO")
+        Assert.Equal({"2/1 RDGroup Group Level 0", "2/2 RDRowpattern 0COUNTRY", "2/3 RDRowpattern 0COUNTRY",
+                      "3/1 RDGroup Group Level 0", "3/2 RDGroup Group Level 1", "3/3 RDRowpattern 0MATERIAL"}, lSelected)
+    End Sub
+
 End Class
