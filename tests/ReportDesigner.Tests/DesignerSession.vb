@@ -56,4 +56,14 @@ Friend Module DesignerSession
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' The item iID of the shown main window's menus and bars; its PerformClick runs the command as
+    ''' the window's dispatcher does (not while it is disabled).
+    ''' </summary>
+    Public Function Command(ByVal iID As String) As BarItem
+        Dim lMain As Form = Application.OpenForms.OfType(Of RDfMain).First(Function(iForm) iForm.Visible)
+        Dim lManager As MainFrameBarManager = CType(GetType(RDfMain).GetProperty("ctlMainFrameBarManager", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(lMain), MainFrameBarManager)
+        Return lManager.Items.OfType(Of BarItem).First(Function(iItem) iItem.ID = iID)
+    End Function
+
 End Module

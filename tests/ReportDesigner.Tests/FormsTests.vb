@@ -7,31 +7,16 @@ Imports com.sap.bi.et.ReportDesigner
 Public Class FormsTests
 
     ''' <summary>
-    ''' Every form and control that reads its resource manager can be built and disposed.
+    ''' The forms and controls with resources that a job opens and no other test opens (the border
+    ''' drop-down, Edit Format with its editor, the hierarchy formatting choice) can be built and disposed.
     ''' </summary>
     <Fact>
     Public Sub EachFormWithResourcesCanBeBuilt()
         Dim lFailed As New List(Of String)
         Dim lBuilds As New Dictionary(Of String, Func(Of IDisposable)) From {
-            {"BExServerError", Function() New BExServerError(New com.sap.bi.et.analyzer.api.BExApplication.BExConnectionLostException("lost"))},
             {"EditBorderCtl", Function() New EditBorderCtl},
-            {"RDChartDialoag", Function() New RDChartDialoag},
-            {"RDControl", Function() New RDControl},
-            {"RDDocument", Function() New RDDocument},
-            {"RDGrid", Function() New RDGrid},
-            {"RDHeaderFooterCtl", Function() New RDHeaderFooterCtl},
-            {"RDImageControl", Function() New RDImageControl(New RDCellComponent)},
-            {"RDPrintPreview", Function() New RDPrintPreview(Nothing)},
-            {"RDTaskList", Function() New RDTaskList},
-            {"RDbFormatDialog", Function() New RDbFormatDialog},
             {"RDbFormatDialogForm", Function() New RDbFormatDialogForm},
-            {"RDfChartDialog", Function() New RDfChartDialog},
-            {"RDfHierarchyFormatting", Function() New RDfHierarchyFormatting},
-            {"RDfMain", Function() New RDfMain},
-            {"RDfPageSetup", Function() New RDfPageSetup},
-            {"RDfrmOptions", Function() New RDfrmOptions},
-            {"frmInsertRowsCols", Function() New frmInsertRowsCols},
-            {"frmTraceReport", Function() New frmTraceReport}}
+            {"RDfHierarchyFormatting", Function() New RDfHierarchyFormatting}}
         RDCommon.Offline = True
         For Each lBuild As KeyValuePair(Of String, Func(Of IDisposable)) In lBuilds
             Try

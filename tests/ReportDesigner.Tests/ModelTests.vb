@@ -66,12 +66,13 @@ Public Class ModelTests
     End Function
 
     <Fact>
-    Public Sub NewReportTakesSectionsPageHeaderAndFooterAndDeletesASection()
+    Public Sub NewReportTakesSectionsPageHeaderAndFooterAndDeletesASectionWithItsQuery()
+        CommunicationFactory.LogOn(Nothing, False, -1)
+        RDCommon.Offline = False
         Dim lDesigner As New RDbReportDesigner
         Dim lSteps As New List(Of String)
-        DesignerSession.WhileShown(Sub() lDesigner.Run(True),
+        DesignerSession.WhileShown(Sub() lDesigner.Run("KM_ENTERPRISEREPORTING", ""),
                                    Sub(iController)
-                                       iController.RDControl.startNewReport()
                                        lSteps.Add(BlockTypes(iController.Report))
                                        iController.RDControl.InsertSection("static")
                                        iController.RDControl.InsertSection("PageFooter")
@@ -82,13 +83,15 @@ Public Class ModelTests
                                        iController.RDControl.MainDocument.MainPage.SelectElement(lBlock)
                                        com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
                                        iController.DeleteBlock(True)
-                                       lSteps.Add(BlockTypes(iController.Report))
+                                       lSteps.Add(BlockTypes(iController.Report) & " " & RDReportCommon.QueryCollection.Count)
                                        com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "YES"
                                        iController.DeleteBlock(True)
-                                       lSteps.Add(BlockTypes(iController.Report))
+                                       lSteps.Add(BlockTypes(iController.Report) & " " & RDReportCommon.QueryCollection.Count)
                                        com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
                                    End Sub, "NO")
-        Assert.Equal({"", "HeaderFooter/1 static/1 static/1 HeaderFooter/1", "HeaderFooter/1 static/1 static/1 HeaderFooter/1", "HeaderFooter/1 static/1 HeaderFooter/1"}, lSteps)
+        Dim lDynamic As String = lSteps(0)
+        Assert.StartsWith("dynamic/", lDynamic)
+        Assert.Equal({"HeaderFooter/1 " & lDynamic & " static/1 static/1 HeaderFooter/1", "HeaderFooter/1 " & lDynamic & " static/1 static/1 HeaderFooter/1 1", "HeaderFooter/1 static/1 static/1 HeaderFooter/1 0"}, lSteps.Skip(1))
     End Sub
 
     ''' <summary>
@@ -275,24 +278,6 @@ Public Class ModelTests
                                        Next
                                    End Sub, "NO")
         Assert.Equal({"PageHeader False", "Report Section True"}, lBands)
-    End Sub
-
-    <Fact>
-    Public Sub DeletingTheSectionOfAQueryDeletesTheQuery()
-        CommunicationFactory.LogOn(Nothing, False, -1)
-        RDCommon.Offline = False
-        Dim lDesigner As New RDbReportDesigner
-        Dim lSteps As New List(Of String)
-        DesignerSession.WhileShown(Sub() lDesigner.Run("KM_ENTERPRISEREPORTING", ""),
-                                   Sub(iController)
-                                       Dim lBlock As RDBlock = RDReportCommon.cRDBlock(iController.Report.Blocks(1))
-                                       iController.RDControl.MainDocument.MainPage.SelectElement(lBlock)
-                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "YES"
-                                       iController.DeleteBlock(True)
-                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
-                                       lSteps.Add(iController.Report.Blocks.Count & " " & RDReportCommon.QueryCollection.Count)
-                                   End Sub, "NO")
-        Assert.Equal({"0 0"}, lSteps)
     End Sub
 
 End Class

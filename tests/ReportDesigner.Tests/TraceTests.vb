@@ -13,9 +13,7 @@ Public Class TraceTests
     ''' Clicks the main window's item iID as the user does.
     ''' </summary>
     Private Shared Sub Click(ByVal iID As String)
-        Dim lMain As Form = Application.OpenForms.OfType(Of RDfMain).First()
-        Dim lManager As MainFrameBarManager = CType(GetType(RDfMain).GetProperty("ctlMainFrameBarManager", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(lMain), MainFrameBarManager)
-        lManager.Items.OfType(Of BarItem).First(Function(iItem) iItem.ID = iID).PerformClick()
+        DesignerSession.Command(iID).PerformClick()
     End Sub
 
     ''' <summary>
