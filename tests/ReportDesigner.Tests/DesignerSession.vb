@@ -66,4 +66,23 @@ Friend Module DesignerSession
         Return lManager.Items.OfType(Of BarItem).First(Function(iItem) iItem.ID = iID)
     End Function
 
+    ''' <summary>
+    ''' Selects iRange (grid coordinates, header row and column 0) in the page grid of iBlock as the
+    ''' mouse does: the designer builds its selection from the grid's SelectionChanged.
+    ''' </summary>
+    Public Sub SelectInGrid(ByVal iBlock As RDBlock, ByVal iRange As Syncfusion.Windows.Forms.Grid.GridRangeInfo)
+        Dim lControls As New Queue(Of Control)({RDReportCommon.Controller.RDControl.MainDocument})
+        Do
+            Dim lControl As Control = lControls.Dequeue()
+            If TypeOf lControl Is RDGrid AndAlso CType(lControl, RDGrid).Block Is iBlock Then
+                CType(lControl, RDGrid).GridControl1.Selections.Clear()
+                CType(lControl, RDGrid).GridControl1.Selections.SelectRange(iRange, True)
+                Return
+            End If
+            For Each lChild As Control In lControl.Controls
+                lControls.Enqueue(lChild)
+            Next
+        Loop
+    End Sub
+
 End Module

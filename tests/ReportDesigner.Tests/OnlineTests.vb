@@ -124,4 +124,153 @@ Public Class OnlineTests
         Assert.True(lQueries(1).IsQueryView)
     End Sub
 
+    ''' <summary>The static sections of the report as the server keeps it.</summary>
+    Private Shared Function SavedStaticSections(ByVal iName As String) As Integer
+        Dim lXml As String = File.ReadAllText(Path.Combine(Path.Combine(LocalServer.SubFolder("Reports"), iName), "Designer.xml"))
+        Return lXml.Split({"<staticBlock"}, StringSplitOptions.None).Length - 1
+    End Function
+
+    <Fact>
+    Public Sub ExitAsksToSaveCancelKeepsTheWindowAndTheLockNoUnlocksYesSaves()
+        Dim lName As String = SaveNewReport("ZPL_STATIC_Q01")
+        Dim lSteps As New List(Of String)
+        DesignerSession.WhileShown(Sub() Call New RDbReportDesigner With {.ReportName = lName}.Run(),
+                                   Sub(iController)
+                                       iController.RDControl.InsertSection("static")
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "CANCEL"
+                                       DesignerSession.Command("cmdExit").PerformClick()
+                                       lSteps.Add(System.Windows.Forms.Application.OpenForms.OfType(Of RDfMain).Any(Function(iForm) iForm.Visible) & " " & (LocalServer.LockOwner("ERPT", lName) = LocalServer.Session))
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
+                                   End Sub, "NO")
+        lSteps.Add(LocalServer.LockOwner("ERPT", lName) & " " & SavedStaticSections(lName))
+        DesignerSession.WhileShown(Sub() Call New RDbReportDesigner With {.ReportName = lName}.Run(),
+                                   Sub(iController) iController.RDControl.InsertSection("static"), "YES")
+        lSteps.Add(LocalServer.LockOwner("ERPT", lName) & " " & SavedStaticSections(lName))
+        Directory.Delete(Path.Combine(LocalServer.SubFolder("Reports"), lName), True)
+        Assert.Equal({"True True", " 0", " 1"}, lSteps)
+    End Sub
+
+    <Fact>
+    Public Sub SaveAsGoesOnUnderTheNewNameAndReleasesTheOldLockThenSaveWritesThere()
+        Dim lOld As String = SaveNewReport("ZPL_STATIC_Q01")
+        Dim lNew As String = lOld & "_AS"
+        Dim lSteps As New List(Of String)
+        DesignerSession.WhileShown(Sub() Call New RDbReportDesigner With {.ReportName = lOld}.Run(),
+                                   Sub(iController)
+                                       AnswerDialog(lNew, "Saved as")
+                                       DesignerSession.Command("cmdSaveAs").PerformClick()
+                                       lSteps.Add(iController.Report.TechName & " " & LocalServer.LockOwner("ERPT", lOld) & "|" & (LocalServer.LockOwner("ERPT", lNew) = LocalServer.Session))
+                                       DesignerSession.Command("cmdInsertSection").PerformClick()
+                                       DesignerSession.Command("cmdSave").PerformClick()
+                                       lSteps.Add(SavedStaticSections(lNew) & " " & SavedStaticSections(lOld))
+                                   End Sub, "NO")
+        For Each lName As String In {lOld, lNew}
+            Directory.Delete(Path.Combine(LocalServer.SubFolder("Reports"), lName), True)
+        Next
+        Assert.Equal({lNew & " |True", "1 0"}, lSteps)
+    End Sub
+
+    <Fact>
+    Public Sub HandOversToTheSuitesToolsAreBuiltFromTheReportsOwnName()
+        Dim lName As String = SaveNewReport("ZPL_STATIC_Q01")
+        Dim lLog As New StringWriter
+        Dim lListener As New TextWriterTraceListener(lLog)
+        Trace.Listeners.Add(lListener)
+        Try
+            DesignerSession.WhileShown(Sub() Call New RDbReportDesigner With {.ReportName = lName}.Run(),
+                                       Sub(iController)
+                                           For Each lID As String In {"cmdExecute", "cmdPrintPreview", "cmdPublishToRole", "cmdPublishToPCD", "cmdLaunchBroadcaster", "cmdLaunchQueryDesigner", "cmdLaunchWebAnalyzer", "cmdShowDocumentation"}
+                                               DesignerSession.Command(lID).PerformClick()
+                                           Next
+                                       End Sub, "NO")
+        Finally
+            Trace.Listeners.Remove(lListener)
+            Directory.Delete(Path.Combine(LocalServer.SubFolder("Reports"), lName), True)
+        End Try
+        Dim lText As String = lLog.ToString()
+        For Each lExpected As String In {"Launch: http://localhost:8000/bw/report?name=" & lName & "&VARIABLE_SCREEN=X&DUMMY=",
+                                         "Launch: http://localhost:8000/bw/report?name=" & lName & "&BI_COMMAND_1-BI_COMMAND_TYPE=EXPORT&",
+                                         "Server: " & lName & " published into folder PERSONAL",
+                                         "Launch: http://localhost:8000/bw/broadcaster?name=" & lName & "&type=report&START_WIZARD=X&DISTRIBUTION_TYPE=PCD_EXPORT&",
+                                         "Launch: http://localhost:8000/bw/broadcaster?name=" & lName & "&type=report&sap-language=EN",
+                                         "open query 'ZPL_STATIC_Q01'",
+                                         "Launch: http://localhost:8000/bw/query?name=ZPL_STATIC_Q01&sap-language=EN",
+                                         "Help: http://localhost:8000/help/designer?sap-language=EN"}
+            Assert.Contains(lExpected, lText)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CommandsAreEnabledByTheSelectionAndTheReport()
+        CommunicationFactory.LogOn(Nothing, False, -1)
+        RDCommon.Offline = False
+        Dim lName As String = "ZTONL_" & DateTime.Now.ToString("yyMMddHHmmssfff")
+        Dim lStates As New List(Of String)
+        DesignerSession.WhileShown(Sub() Call New RDbReportDesigner().Run("KM_ENTERPRISEREPORTING", ""),
+                                   Sub(iController)
+                                       Dim lState As Action = Sub() lStates.Add(String.Join(" ", {"cmdDeleteReport", "cmdInsertPageHeader", "cmdInsertPageFooter", "cmdMergeCells", "cmdUnmergeCells", "cmdInsertRule", "cmdCheckDataprovider"}.Select(Function(iID) If(DesignerSession.Command(iID).Enabled, iID.Substring(3), "-"))))
+                                       Dim lBlock As RDBlock = RDReportCommon.cRDBlock(iController.Report.Blocks(1))
+                                       ' a row below a group of the dynamic query
+                                       Dim lRow As Integer = lBlock.GetRows.Values.OfType(Of RDRow).ToList().FindIndex(Function(iRow) iRow.Level > 0) + 1
+                                       DesignerSession.SelectInGrid(lBlock, Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(lRow, 1, lRow, 1))
+                                       lState()
+                                       DesignerSession.Command("cmdInsertPageHeader").PerformClick()
+                                       DesignerSession.SelectInGrid(lBlock, Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(lRow, 1, lRow, 2))
+                                       lState()
+                                       DesignerSession.Command("cmdMergeCells").PerformClick()
+                                       DesignerSession.SelectInGrid(lBlock, Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(lRow, 1, lRow, 1))
+                                       lState()
+                                       ' a section of a static query
+                                       AnswerDialog("ZPL_STATIC_Q01")
+                                       DesignerSession.Command("cmdInsertSectionQuery").PerformClick()
+                                       Dim lStatic As RDBlock = iController.Report.getDynamicBlocks.Values.OfType(Of RDBlock).First(Function(iBlock) iBlock.Query.QueryName = "ZPL_STATIC_Q01")
+                                       DesignerSession.SelectInGrid(lStatic, Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(1, 1, 1, 1))
+                                       lState()
+                                       AnswerDialog(lName, "Enable rules")
+                                       DesignerSession.Command("cmdSave").PerformClick()
+                                       lState()
+                                   End Sub, "NO")
+        Directory.Delete(Path.Combine(LocalServer.SubFolder("Reports"), lName), True)
+        Assert.Equal({"- InsertPageHeader InsertPageFooter - - InsertRule -",
+                      "- - InsertPageFooter MergeCells - - -",
+                      "- - InsertPageFooter - UnmergeCells InsertRule -",
+                      "- - InsertPageFooter - - - CheckDataprovider",
+                      "DeleteReport - InsertPageFooter - - - -"}, lStates)
+    End Sub
+
+    <Fact>
+    Public Sub AChartTakesADataProviderOfItsOwnAndOnlyAnUnusedQueryIsRemoved()
+        CommunicationFactory.LogOn(Nothing, False, -1)
+        RDCommon.Offline = False
+        Dim lSteps As New List(Of String)
+        DesignerSession.WhileShown(Sub() Call New RDbReportDesigner().Run("ZPL_STATIC_Q01", ""),
+                                   Sub(iController)
+                                       Dim lQueries As Func(Of String) = Function() String.Join(" ", RDReportCommon.QueryCollection.Values.Cast(Of RDQuery).Select(Function(iQuery) iQuery.QueryName))
+                                       DesignerSession.Command("cmdInsertSection").PerformClick()
+                                       Dim lBlock As RDBlock = RDReportCommon.cRDBlock(iController.Report.Blocks(iController.Report.Blocks.Count))
+                                       Dim lCell As RDCell = RDReportCommon.cRDCell(RDReportCommon.cRDRow(lBlock.GetRows(1)).getCells(1))
+                                       DesignerSession.SelectInGrid(lBlock, Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cells(1, 1, 1, 1))
+                                       DesignerSession.Command("cmdInsertChart").PerformClick()
+                                       Dim lChart As RDCellComponent = RDReportCommon.cRDCellComponent(lCell.Components(lCell.Components.Count))
+                                       ' the chart's page: "..." picks a data provider on the server
+                                       Dim lContainer As RdPropertyContainer = CType(iController.RDControl.Controls.Find("RdPropertyContainer", True)(0), RdPropertyContainer)
+                                       lContainer.Initialize(lChart)
+                                       AnswerDialog("KM_ENTERPRISEREPORTING")
+                                       CType(lContainer.Controls.Find("cmdChangeDataProvider", True)(0), Button).PerformClick()
+                                       lSteps.Add(lQueries() & " " & RDReportCommon.getFromQueryCollection(lChart.CellContext.QueryID).QueryName & " " & iController.Report.Blocks.Count)
+                                       ' Field Catalog > query node > Remove Query: used queries stay
+                                       For Each lQuery As RDQuery In RDReportCommon.QueryCollection.Values.Cast(Of RDQuery).ToList()
+                                           com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "YES"
+                                           DesignerSession.FindMenuItem(lQuery.ContextMenu.ParentBarItem, "Remove Query").PerformClick()
+                                       Next
+                                       lSteps.Add(lQueries())
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "YES"
+                                       DesignerSession.FindMenuItem(lChart.getContextMenu.ParentBarItem, "Delete Field").PerformClick()
+                                       DesignerSession.FindMenuItem(RDReportCommon.getFromQueryCollection(2).ContextMenu.ParentBarItem, "Remove Query").PerformClick()
+                                       lSteps.Add(lQueries())
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
+                                   End Sub, "NO")
+        Assert.Equal({"ZPL_STATIC_Q01 KM_ENTERPRISEREPORTING KM_ENTERPRISEREPORTING 2", "ZPL_STATIC_Q01 KM_ENTERPRISEREPORTING", "ZPL_STATIC_Q01"}, lSteps)
+    End Sub
+
 End Class
