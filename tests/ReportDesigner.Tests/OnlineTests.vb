@@ -273,4 +273,35 @@ Public Class OnlineTests
         Assert.Equal({"ZPL_STATIC_Q01 KM_ENTERPRISEREPORTING KM_ENTERPRISEREPORTING 2", "ZPL_STATIC_Q01 KM_ENTERPRISEREPORTING", "ZPL_STATIC_Q01"}, lSteps)
     End Sub
 
+    <Fact>
+    Public Sub CheckDataproviderTakesTheQueryAsChangedOnTheServer()
+        CommunicationFactory.LogOn(Nothing, False, -1)
+        RDCommon.Offline = False
+        Dim lName As String = "ZTCHK_" & DateTime.Now.ToString("yyMMddHHmmssfff")
+        Dim lFile As String = Path.Combine(LocalServer.SubFolder("Queries"), lName & ".xml")
+        File.WriteAllText(lFile, File.ReadAllText(Path.Combine(LocalServer.SubFolder("Queries"), "ZPL_STATIC_Q01.xml")).Replace("""ZPL_STATIC_Q01""", """" & lName & """"))
+        Dim lFields As New List(Of String)
+        Try
+            DesignerSession.WhileShown(Sub() Call New RDbReportDesigner().Run(lName, ""),
+                                       Sub(iController)
+                                           Dim lTexts As Func(Of String) = Function() String.Join("|", iController.Report.Blocks.Values.Cast(Of RDBlock).SelectMany(Function(iBlock) iBlock.GetRows.Values.Cast(Of RDRow)).SelectMany(Function(iRow) iRow.getCells.Values.Cast(Of RDCell)).Select(Function(iCell) iCell.DisplayString))
+                                           lFields.Add(lTexts())
+                                           ' on the server, a member of the structure is replaced
+                                           File.WriteAllText(lFile, File.ReadAllText(lFile).Replace("name=""ZPL_OPEX"" text=""Operating Expenses""", "name=""ZPL_TAX"" text=""Taxes"""))
+                                           com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = lName & "\YES"
+                                           DesignerSession.FindMenuItem(RDReportCommon.getFromQueryCollection(1).ContextMenu.ParentBarItem, "Check Dataprovider").PerformClick()
+                                           com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
+                                           lFields.Add(lTexts())
+                                           lFields.Add(iController.RDControl.FieldCatalogTreeToString())
+                                       End Sub, "NO")
+        Finally
+            File.Delete(lFile)
+        End Try
+        ' the cells of the removed member are marked, the catalog shows the new member instead
+        Assert.Contains("| Operating Expenses|", lFields(0))
+        Assert.Contains("| Invalid: Operating Expenses|", lFields(1))
+        Assert.Contains("<NODE TEXT=""Taxes"" >", lFields(2))
+        Assert.DoesNotContain("Operating Expenses", lFields(2))
+    End Sub
+
 End Class
