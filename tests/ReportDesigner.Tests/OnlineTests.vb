@@ -258,16 +258,17 @@ Public Class OnlineTests
                                        AnswerDialog("KM_ENTERPRISEREPORTING")
                                        CType(lContainer.Controls.Find("cmdChangeDataProvider", True)(0), Button).PerformClick()
                                        lSteps.Add(lQueries() & " " & RDReportCommon.getFromQueryCollection(lChart.CellContext.QueryID).QueryName & " " & iController.Report.Blocks.Count)
-                                       ' Field Catalog > query node > Remove Query: used queries stay
-                                       For Each lQuery As RDQuery In RDReportCommon.QueryCollection.Values.Cast(Of RDQuery).ToList()
-                                           com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "YES"
-                                           DesignerSession.FindMenuItem(lQuery.ContextMenu.ParentBarItem, "Remove Query").PerformClick()
-                                       Next
-                                       lSteps.Add(lQueries())
-                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "YES"
+                                       ' Field Catalog > query node > Remove Query on each query: used queries stay
+                                       Dim lRemoveAll As Action = Sub()
+                                                                      For Each lQuery As RDQuery In RDReportCommon.QueryCollection.Values.Cast(Of RDQuery).ToList()
+                                                                          com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "YES"
+                                                                          DesignerSession.FindMenuItem(lQuery.ContextMenu.ParentBarItem, "Remove Query").PerformClick()
+                                                                      Next
+                                                                      lSteps.Add(lQueries())
+                                                                  End Sub
+                                       lRemoveAll()
                                        DesignerSession.FindMenuItem(lChart.getContextMenu.ParentBarItem, "Delete Field").PerformClick()
-                                       DesignerSession.FindMenuItem(RDReportCommon.getFromQueryCollection(2).ContextMenu.ParentBarItem, "Remove Query").PerformClick()
-                                       lSteps.Add(lQueries())
+                                       lRemoveAll()
                                        com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
                                    End Sub, "NO")
         Assert.Equal({"ZPL_STATIC_Q01 KM_ENTERPRISEREPORTING KM_ENTERPRISEREPORTING 2", "ZPL_STATIC_Q01 KM_ENTERPRISEREPORTING", "ZPL_STATIC_Q01"}, lSteps)
