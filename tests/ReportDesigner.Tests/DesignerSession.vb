@@ -56,4 +56,35 @@ Friend Module DesignerSession
         Return Nothing
     End Function
 
+    Public Function Cell(ByVal iBlock As Integer, ByVal iRow As Integer, ByVal iColumn As Integer) As RDCell
+        Dim lBlock As RDBlock = RDReportCommon.cRDBlock(RDReportCommon.Controller.Report.Blocks(iBlock))
+        Dim lRow As RDRow = lBlock.GetRows.Values.OfType(Of RDRow).ElementAt(iRow - 1)
+        Return lRow.getCells.Values.OfType(Of RDCell).ElementAt(iColumn - 1)
+    End Function
+
+    ''' <summary>Selects iElement in the page as a click in the report tree does.</summary>
+    Public Function SelectInPage(ByVal iElement As IRD_Element) As RDControl
+        Dim lControl As RDControl = RDReportCommon.Controller.RDControl
+        lControl.MainDocument.MainPage.SelectElement(iElement)
+        lControl.MainDocument.CurrentSelection = New RDSelection(iElement)
+        Return lControl
+    End Function
+
+    ''' <summary>Clicks the item of iMenu whose text starts with iText (searched in submenus too).</summary>
+    Public Sub ClickMenu(ByVal iMenu As PopupMenu, ByVal iText As String)
+        FindMenuItem(iMenu.ParentBarItem, iText).PerformClick()
+    End Sub
+
+    ''' <summary>Once a dialog shows over the main window, hands it to iAnswer.</summary>
+    Public Sub WhenDialog(ByVal iAnswer As Action(Of Form))
+        Dim lTimer As New Timer With {.Interval = 200}
+        AddHandler lTimer.Tick, Sub()
+                                    Dim lDialog As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(iForm) iForm.Modal AndAlso iForm.Visible AndAlso Not TypeOf iForm Is RDfMain)
+                                    If lDialog Is Nothing Then Return
+                                    lTimer.Dispose()
+                                    iAnswer(lDialog)
+                                End Sub
+        lTimer.Start()
+    End Sub
+
 End Module
