@@ -1481,7 +1481,11 @@ Public Class RDControl
         iFormat.OwnerElement = lDefaultElement
         iFormat.OwnerElementCreatedManually = True
 
+        ' The cached cell leaves its old format's events and takes the new format's, with its
+        ' menu set on this window (as a new cell does below).
+        lCell.RemoveEventsFromFormat(lCell.Format)
         lCell.Format = iFormat
+        lCell.setContextMenu(True)
       Else
         Dim lDefaultElement As New RDCell
         RDReportCommon.Elements_Remove(lDefaultElement.Guid)
