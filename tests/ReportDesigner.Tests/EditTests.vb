@@ -109,8 +109,8 @@ Public Class EditTests
                                                                  lXml = iController.SerializeReport
                                                                  com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
                                                              End Sub)
-        Assert.Equal("True", lXml.SelectSingleNode("//RepeatHeader").InnerText)
-        Assert.Equal("True", lXml.SelectSingleNode("//KeepGroupTogether").InnerText)
+        Assert.Equal("True", lXml.SelectSingleNode("//RepeatHeader")?.InnerText)
+        Assert.Equal("True", lXml.SelectSingleNode("//KeepGroupTogether")?.InnerText)
     End Sub
 
     <Fact>

@@ -24,6 +24,7 @@ Public Class FormatTests
         Dim lSeen As New List(Of String)
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
                                                                  Dim lCell As RDCell = Cell(1, 2, 2)
+                                                                 ' red for the background from the toolbar, the first base colour for the text's from the menu
                                                                  PickColour(New Point(0, 38))
                                                                  SelectInPage(lCell).FormatColor("cmdFillColor")
                                                                  PickColour(New Point(0, 15))
@@ -111,13 +112,13 @@ Public Class FormatTests
     End Sub
 
     <Fact>
-    Public Sub HierarchyFormattingByNodeTypesIsChosenWhenTheQueryIsInserted()
+    Public Sub HierarchyFormattingByLevelsIsChosenWhenTheQueryIsInserted()
         CommunicationFactory.LogOn(Nothing, False, -1)
         RDCommon.Offline = False
         Dim lDesigner As New RDbReportDesigner
         Dim lPatterns As New List(Of String)
         WhenDialog(Sub(iDialog)
-                       CType(iDialog.Controls.Find("rdbHierNodeType", True)(0), RadioButton).Checked = True
+                       CType(iDialog.Controls.Find("rdbHierLevel", True)(0), RadioButton).Checked = True
                        CType(iDialog.Controls.Find("btnOK", True)(0), Button).PerformClick()
                    End Sub)
         DesignerSession.WhileShown(Sub() lDesigner.Run("ZSALES_REGION_Q01", ""), Sub(iController)
@@ -129,7 +130,7 @@ Public Class FormatTests
                                                                                           lPatterns.Add(lPattern.Name)
                                                                                       Next
                                                                                   End Sub)
-        Assert.Equal({"0COUNTRY", "0HIER_NODE", "ZREGIONS_Leaf", "ZREGIONS_Rest"}, lPatterns)
+        Assert.Equal({"Level_1", "Level_2", "Level_3", "ZREGIONS_Leaf", "ZREGIONS_Rest"}, lPatterns)
     End Sub
 
 End Class
