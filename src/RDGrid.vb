@@ -22,6 +22,7 @@ Public Class RDGrid
     Private pCurSelection As RDSelection
     Private pBlock As RDBlock
     Private mRows As RDRows
+    Private mMerges As RDMerges
     Private mCurRow, mCurCol As Integer
     Private mLastRangeForSelectionChanged As Syncfusion.Windows.Forms.Grid.GridRangeInfo = Nothing
     Private pLastSelection As Syncfusion.Windows.Forms.Grid.GridModelSelections = Nothing
@@ -100,6 +101,18 @@ Public Class RDGrid
         End Get
         Set(ByVal Value As RDRows)
             mRows = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The merges of the row pattern shown without a block (RDHeaderFooterCtl).
+    ''' </summary>
+    Public Property Merges() As RDMerges
+        Get
+            Return mMerges
+        End Get
+        Set(ByVal Value As RDMerges)
+            mMerges = Value
         End Set
     End Property
 

@@ -81,6 +81,7 @@ Public Class RDHeaderFooterCtl
     Public Sub UpdateView()
         Dim rp As RDRowpattern = Me.GetRowPattern
         If Not rp Is Nothing Then
+            RDGrid1.Merges = rp.Merges
             RDGrid1.UpdateView(rp.GetRows)
         Else
             ' With no pattern of this type, the grid shows no cells, no column headers and no grid

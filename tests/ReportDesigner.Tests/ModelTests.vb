@@ -41,18 +41,12 @@ Public Class ModelTests
                                    Sub(iController)
                                        iController.RDControl.InsertSection("static")
                                        lSaved = Layout(iController.Report)
-                                       ' The save dialog is modal: a timer types the file name and presses Save.
-                                       Dim lTimer As New Timer With {.Interval = 200}
-                                       AddHandler lTimer.Tick, Sub()
-                                                                   Dim lForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(iForm) iForm.Visible AndAlso iForm.Text = "Save As")
-                                                                   If lForm Is Nothing Then Return
-                                                                   lTimer.Stop()
-                                                                   lForm.Controls.OfType(Of ComboBox).First(Function(iBox) iBox.Text = "").Text = Path.Combine(lFolder, "sales.xml")
-                                                                   lForm.Controls.OfType(Of Button).First(Function(iButton) iButton.Text = "Save").PerformClick()
-                                                               End Sub
-                                       lTimer.Start()
+                                       ' The save dialog is modal: the file name is typed into it and Save pressed.
+                                       DesignerSession.WhenDialog(Sub(lForm)
+                                           lForm.Controls.OfType(Of ComboBox).First(Function(iBox) iBox.Text = "").Text = Path.Combine(lFolder, "sales.xml")
+                                           lForm.Controls.OfType(Of Button).First(Function(iButton) iButton.Text = "Save").PerformClick()
+                                       End Sub)
                                        iController.RDControl.SaveToFile()
-                                       lTimer.Dispose()
                                    End Sub, "NO")
         DesignerSession.WhileShown(Sub() Call New RDbReportDesigner().Run(True),
                                    Sub(iController)
@@ -189,21 +183,15 @@ Public Class ModelTests
         Dim lTopLabel As String = Nothing
         DesignerSession.WhileShown(Sub() lDesigner.Run(True),
                                    Sub(iController)
-                                       ' The dialog is modal: a timer fills it in and presses OK.
-                                       Dim lTimer As New Timer With {.Interval = 200}
-                                       AddHandler lTimer.Tick, Sub()
-                                                                   Dim lForm As Form = System.Windows.Forms.Application.OpenForms.OfType(Of RDfPageSetup).FirstOrDefault
-                                                                   If lForm Is Nothing Then Return
-                                                                   lTimer.Stop()
-                                                                   lTopLabel = lForm.Controls.Find("lblTop", True)(0).Text
-                                                                   Dim lPaper As ComboBox = DirectCast(lForm.Controls.Find("cmbPaperSize", True)(0), ComboBox)
-                                                                   lPaper.SelectedIndex = 1
-                                                                   DirectCast(lForm.Controls.Find("cbLandscape", True)(0), CheckBox).Checked = True
-                                                                   DirectCast(lForm.Controls.Find("btnOK", True)(0), Button).PerformClick()
-                                                               End Sub
-                                       lTimer.Start()
+                                       ' The dialog is modal: it is filled in and OK pressed.
+                                       DesignerSession.WhenDialog(Sub(lForm)
+                                           lTopLabel = lForm.Controls.Find("lblTop", True)(0).Text
+                                           Dim lPaper As ComboBox = DirectCast(lForm.Controls.Find("cmbPaperSize", True)(0), ComboBox)
+                                           lPaper.SelectedIndex = 1
+                                           DirectCast(lForm.Controls.Find("cbLandscape", True)(0), CheckBox).Checked = True
+                                           DirectCast(lForm.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                                       End Sub)
                                        iController.RDControl.ShowPageSetup()
-                                       lTimer.Dispose()
                                        lSetup = iController.Report.PageSetup
                                    End Sub, "NO")
         Assert.Equal(RDReportCommon.eOrientation.Landscape, lSetup.PageOrientation)
@@ -319,56 +307,19 @@ Public Class ModelTests
     End Sub
 
     <Fact>
-    Public Sub ASavedReportOnlyLookedAtClosesWithoutAsking()
-        CommunicationFactory.LogOn(Nothing, False, -1)
-        RDCommon.Offline = False
-        Dim lSaver As New RDbReportDesigner
-        DesignerSession.WhileShown(Sub() lSaver.Run("ZPL_STATIC_Q01", ""),
-                                   Sub(iController)
-                                       ' the server's save dialog takes the name it proposes
-                                       Dim lTimer As New Timer With {.Interval = 100}
-                                       AddHandler lTimer.Tick, Sub()
-                                                                   Dim lDialog As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(iForm) iForm.GetType().Name = "OSObjectDialog" AndAlso iForm.Visible)
-                                                                   If lDialog Is Nothing Then Return
-                                                                   lTimer.Dispose()
-                                                                   lDialog.Controls.OfType(Of Button).First(Function(iButton) iButton.Text = "OK").PerformClick()
-                                                               End Sub
-                                       lTimer.Start()
-                                       Assert.True(iController.SaveToBackend(False))
-                                   End Sub, "NO")
-        Dim lSteps As New List(Of String)
-        Dim lViewer As New RDbReportDesigner With {.ReportName = lSaver.ReportName}
-        DesignerSession.WhileShown(Sub() lViewer.Run(),
-                                   Sub(iController)
-                                       lSteps.Add(iController.Report.TechName)
-                                       ' Report > Close; a question whether to save would be cancelled and keep the report
-                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "CANCEL"
-                                       iController.RDControl.startNewReport()
-                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
-                                       lSteps.Add(iController.Report.TechName)
-                                   End Sub, "NO")
-        Assert.Equal({lSaver.ReportName, "NEW_REPORT"}, lSteps)
-    End Sub
-
-    <Fact>
     Public Sub TheShippedSampleReportIsListedAndOpenedOffline()
         Dim lDesigner As New RDbReportDesigner
         Dim lSeen As New List(Of String)
         DesignerSession.WhileShown(Sub() lDesigner.Run(True),
                                    Sub(iController)
                                        ' the open dialog (a form of its own on Mono) lists the offline reports; the sample is picked
-                                       Dim lTimer As New Timer With {.Interval = 200}
-                                       AddHandler lTimer.Tick, Sub()
-                                                                   Dim lDialog As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(iForm) iForm.Modal AndAlso iForm.Visible AndAlso Not TypeOf iForm Is RDfMain)
-                                                                   If lDialog Is Nothing Then Return
-                                                                   lTimer.Dispose()
-                                                                   Dim lFiles As ListView = lDialog.Controls.OfType(Of ListView).First
-                                                                   lSeen.Add(String.Join(" ", lFiles.Items.Cast(Of ListViewItem).Select(Function(iItem) iItem.Text)))
-                                                                   Dim lSample As ListViewItem = lFiles.Items.Cast(Of ListViewItem).FirstOrDefault(Function(iItem) iItem.Text = "SALES_SAMPLE.xml")
-                                                                   If lSample IsNot Nothing Then lSample.Selected = True
-                                                                   lDialog.Controls.OfType(Of Button).First(Function(iButton) iButton.Text = If(lSample Is Nothing, "Cancel", "Open")).PerformClick()
-                                                               End Sub
-                                       lTimer.Start()
+                                       DesignerSession.WhenDialog(Sub(lDialog)
+                                           Dim lFiles As ListView = lDialog.Controls.OfType(Of ListView).First
+                                           lSeen.Add(String.Join(" ", lFiles.Items.Cast(Of ListViewItem).Select(Function(iItem) iItem.Text)))
+                                           Dim lSample As ListViewItem = lFiles.Items.Cast(Of ListViewItem).FirstOrDefault(Function(iItem) iItem.Text = "SALES_SAMPLE.xml")
+                                           If lSample IsNot Nothing Then lSample.Selected = True
+                                           lDialog.Controls.OfType(Of Button).First(Function(iButton) iButton.Text = If(lSample Is Nothing, "Cancel", "Open")).PerformClick()
+                                       End Sub)
                                        iController.RDControl.loadReport()
                                        lSeen.Add(iController.Report.TechName & " " & iController.Report.IsNew & " " & iController.Report.Blocks.Count)
                                    End Sub)

@@ -16,20 +16,15 @@ Public Class OnlineTests
     ''' </summary>
     Private Shared Function AnswerDialog(ByVal iName As String, Optional ByVal iText As String = Nothing) As List(Of String)
         Dim lListed As New List(Of String)
-        Dim lTimer As New Timer With {.Interval = 100}
-        AddHandler lTimer.Tick, Sub()
-                                    Dim lDialog As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(iForm) iForm.GetType().Name = "OSObjectDialog" AndAlso iForm.Visible)
-                                    If lDialog Is Nothing Then Return
-                                    lTimer.Dispose()
-                                    For Each lItem As ListViewItem In lDialog.Controls.OfType(Of ListView).First().Items
-                                        lListed.Add(lItem.Text)
-                                    Next
-                                    Dim lBoxes As List(Of TextBox) = lDialog.Controls.OfType(Of TextBox).ToList()
-                                    lBoxes(0).Text = iName
-                                    If iText IsNot Nothing Then lBoxes(1).Text = iText
-                                    lDialog.Controls.OfType(Of Button).First(Function(iButton) iButton.Text = "OK").PerformClick()
-                                End Sub
-        lTimer.Start()
+        DesignerSession.WhenDialog(Sub(lDialog)
+            For Each lItem As ListViewItem In lDialog.Controls.OfType(Of ListView).First().Items
+                lListed.Add(lItem.Text)
+            Next
+            Dim lBoxes As List(Of TextBox) = lDialog.Controls.OfType(Of TextBox).ToList()
+            lBoxes(0).Text = iName
+            If iText IsNot Nothing Then lBoxes(1).Text = iText
+            lDialog.Controls.OfType(Of Button).First(Function(iButton) iButton.Text = "OK").PerformClick()
+        End Sub)
         Return lListed
     End Function
 
@@ -49,6 +44,23 @@ Public Class OnlineTests
         Assert.Equal({794, 1122}, {lDesigner.ReportWidth, lDesigner.ReportHeight})
         Return lName
     End Function
+
+    <Fact>
+    Public Sub ASavedReportOnlyLookedAtClosesWithoutAsking()
+        Dim lName As String = SaveNewReport("ZPL_STATIC_Q01")
+        Dim lSteps As New List(Of String)
+        Dim lViewer As New RDbReportDesigner With {.ReportName = lName}
+        DesignerSession.WhileShown(Sub() lViewer.Run(),
+                                   Sub(iController)
+                                       lSteps.Add(iController.Report.TechName)
+                                       ' Report > Close; a question whether to save would be cancelled and keep the report
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "CANCEL"
+                                       iController.RDControl.startNewReport()
+                                       com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
+                                       lSteps.Add(iController.Report.TechName)
+                                   End Sub, "NO")
+        Assert.Equal({lName, "NEW_REPORT"}, lSteps)
+    End Sub
 
     <Fact>
     Public Sub SavedReportIsListedOpenedLockedAndDeleted()
