@@ -2502,7 +2502,7 @@ Public Class RDCellComponent
                 ' A resized cell redraws the whole block; otherwise only the cell and the tree are
                 ' redrawn.
                 If lCellChanged Then
-                    RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Grid Or RDCommon.RedrawMode.ComponentsTree Or RDCommon.RedrawMode.Cell, Me.GetCorrespondingBlock, Nothing)
+                    RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Grid Or RDCommon.RedrawMode.ComponentsTree Or RDCommon.RedrawMode.Cell Or RDCommon.RedrawMode.RowHeightChanged, Me.GetCorrespondingBlock, Nothing)
                 Else
                     RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Cell + RDCommon.RedrawMode.ComponentsTree, Me, Nothing)
                 End If
@@ -2531,7 +2531,7 @@ Public Class RDCellComponent
             Dim lResult As Boolean = Me.ReloadImageFromMime(True, True)
             ' True means the cell was resized, so the whole block is redrawn.
             If lResult Then
-                RDReportCommon.OnElementChanged(RDCommon.RedrawMode.ReportProperties Or RDCommon.RedrawMode.Grid Or RDCommon.RedrawMode.ComponentsTree Or RDCommon.RedrawMode.Cell, Me.GetCorrespondingBlock, Nothing)
+                RDReportCommon.OnElementChanged(RDCommon.RedrawMode.ReportProperties Or RDCommon.RedrawMode.Grid Or RDCommon.RedrawMode.ComponentsTree Or RDCommon.RedrawMode.Cell Or RDCommon.RedrawMode.RowHeightChanged, Me.GetCorrespondingBlock, Nothing)
 
             Else
                 RDReportCommon.OnElementChanged(RDCommon.RedrawMode.ComponentsTree + RDCommon.RedrawMode.ReportProperties + RDCommon.RedrawMode.Cell, Me, Nothing)

@@ -78,7 +78,7 @@ Public Class RDCommon
         RedrawElement = Grid
         RedrawBlockWithOutCalc = Grid
         RedrawCorrespondingComponentsInFormTable = Grid
-        BLOCK_CONTENTS_AND_PARAMETERS = Grid
+        BLOCK_CONTENTS_AND_PARAMETERS = Grid Or RowHeightChanged
         VALUES_CHANGED = Grid
         DeterminNewCellStyles = Grid
         RedrawMode = Grid
