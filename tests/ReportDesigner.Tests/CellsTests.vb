@@ -29,14 +29,18 @@ Public Class CellsTests
         Dim lChartXml As String = Nothing
         Dim lShown As Boolean
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
+                                                                 iController.RDControl.InsertSection("static")
                                                                  Dim lCell As RDCell = Cell(1, 1, 1)
                                                                  Dim lControl As RDControl = SelectInPage(lCell)
                                                                  lControl.InsertIntoCell(RDCellComponent.eComponentType.CustomText)
                                                                  ' offline queries are read outside the unit-test mode, its answers are used from here on;
-                                                                 ' the MIME browser answers with an image of 50 x 40; no resize of the cell
+                                                                 ' the MIME browser answers with an image of 50 x 40; the cell is resized
                                                                  com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
-                                                                 com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "logo_gif\50\40\NO"
+                                                                 com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "logo_gif\50\40\YES"
                                                                  lControl.InsertIntoCell(RDCellComponent.eComponentType.Image)
+                                                                 ' the second section's grid follows the grown first one on the page
+                                                                 Dim lGrids As List(Of Control) = lControl.MainDocument.MainPage.Controls.Cast(Of Control).Where(Function(iGrid) Not TypeOf iGrid Is Panel).ToList
+                                                                 lCounts.Add(lGrids(1).Top - lGrids(0).Bottom)
                                                                  ' Edit Image: another picture, 30 x 20, the cell keeps its size
                                                                  com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "photo_jpeg\30\20\NO"
                                                                  ClickMenu(RDReportCommon.cRDCellComponent(lCell.Components(lCell.Components.Count)).getContextMenu, "Edit Image")
@@ -55,7 +59,7 @@ Public Class CellsTests
                                                                  lCounts.Add(lCell.Components.Count)
                                                                  com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
                                                              End Sub)
-        Assert.Equal({4, 3, 0}, lCounts)
+        Assert.Equal({0, 4, 3, 0}, lCounts)
         Assert.True(lShown)
         Assert.Contains("[Custom Text]", lXml)
         Assert.Contains("photo_jpeg", lXml)
