@@ -77,8 +77,6 @@ Public Class RDCommon
         ComponentText = Grid
         RedrawElement = Grid
         RedrawBlockWithOutCalc = Grid
-        RedrawCorrespondingComponentsInFormTable = Grid
-        BLOCK_CONTENTS_AND_PARAMETERS = Grid Or RowHeightChanged
         VALUES_CHANGED = Grid
         DeterminNewCellStyles = Grid
         RedrawMode = Grid
@@ -98,6 +96,9 @@ Public Class RDCommon
         cPROP = Properties
 
         ' unions
+        ' a cell resized by its image: the block and the blocks below it, as after a row-height change
+        RedrawCorrespondingComponentsInFormTable = Grid Or RowHeightChanged
+        BLOCK_CONTENTS_AND_PARAMETERS = Grid Or RowHeightChanged
         Both = Grid Or ReportStructureTree
         ActualDataWithBlocks = Grid Or ReportStructureTree Or ComponentsTree
         RDBufferChangedFull = Grid Or ReportStructureTree
