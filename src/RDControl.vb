@@ -1238,6 +1238,12 @@ Public Class RDControl
 
       sgrdFormat.SuspendLayout()
       sgrdFormat.BeginUpdate()
+      ' The catalog cells shown so far leave their formats' events before the grid drops them; the
+      ' cells rendered below take them again, so a format answers one cell, not each size it had.
+      For lShownRow As Integer = 1 To sgrdFormat.RowCount
+        Dim lShown As RDFormatCatalogCell = TryCast(sgrdFormat.Item(lShownRow, 4).Control, RDFormatCatalogCell)
+        If lShown IsNot Nothing Then lShown.RemoveEventsFromFormat(lShown.Format)
+      Next
       sgrdFormat.Data.Clear()
 
       sgrdFormat.CoveredRanges.Clear()

@@ -94,10 +94,14 @@ Public Class FormatTests
                                                                  Dim lCatalog As Syncfusion.Windows.Forms.Grid.GridControl = CType(EditTests.Member("sgrdFormat"), Syncfusion.Windows.Forms.Grid.GridControl)
                                                                  ' the catalog's row of the Defaults entry holding a default text style
                                                                  Dim lRowOf As Func(Of RDTextStyle, Integer) = Function(iStyle) Enumerable.Range(1, lCatalog.RowCount).First(Function(iRow) TypeOf lCatalog(iRow, 4).Tag Is RDFormat AndAlso CType(lCatalog(iRow, 4).Tag, RDFormat).TextGuids.ContainsValue(iStyle.Guid))
+                                                                 lCatalog.Width -= 40
                                                                  ' size 14 from the menu of the Defaults' detail format: the default a new section takes
                                                                  ClickMenu(iController.RDControl.GetXPContextMenu(lCatalog(lRowOf(RDReportCommon.DefaultDetailTextStyle), 4).Control), "14")
                                                                  iController.RDControl.InsertSection("static")
                                                                  lSeen.Add(RDReportCommon.DefaultDetailTextStyle.FontSize & " " & Cell(2, 1, 1).VisibleFormat.FontSize)
+                                                                 ' Bold from that menu toggles the default once, the pane having been resized (the catalog re-rendered at another width)
+                                                                 ClickMenu(iController.RDControl.GetXPContextMenu(lCatalog(lRowOf(RDReportCommon.DefaultDetailTextStyle), 4).Control), "Bold")
+                                                                 lSeen.Add(RDReportCommon.DefaultDetailTextStyle.FontWeight.ToString)
                                                                  ' the Defaults' head format dropped onto the header of row 3
                                                                  Dim lGrid As RDGridDerived = EditTests.PageGrid()
                                                                  Dim lHead As RDFormat = CType(lCatalog(lRowOf(RDReportCommon.DefaultHeadTextStyle), 4).Tag, RDFormat)
@@ -108,7 +112,7 @@ Public Class FormatTests
                                                                  EditTests.Raise(lGrid, "OnDragDrop", New DragEventArgs(New DataObject(lHead), 0, lDrop.X, lDrop.Y, DragDropEffects.Copy, DragDropEffects.Copy))
                                                                  lSeen.Add((lColour(3, 2) = lColour(1, 2)) & " " & (lColour(3, 4) = lColour(1, 2)) & " " & (lColour(4, 2) = lDetail) & " " & (lDetail = lColour(1, 2)))
                                                              End Sub)
-        Assert.Equal({"14 14", "True True True False"}, lSeen)
+        Assert.Equal({"14 14", "Bold", "True True True False"}, lSeen)
     End Sub
 
     <Fact>
