@@ -13,12 +13,8 @@ Public Class CellsTests
     ''' designer draws (and keeps, one for each look) for the cell's present content and format.
     ''' </summary>
     Private Shared Function Shown(ByVal iCell As RDCell) As Boolean
-        Dim lLabel As RDHierCellLabel = Labels(RDReportCommon.Controller.RDControl).First(Function(iLabel) iLabel.Cell Is iCell)
+        Dim lLabel As RDHierCellLabel = Descendants(RDReportCommon.Controller.RDControl).OfType(Of RDHierCellLabel).First(Function(iLabel) iLabel.Cell Is iCell)
         Return lLabel.Controls.OfType(Of PictureBox).First.Image Is RDReportCommon.RenderImageForCell(iCell)
-    End Function
-
-    Private Shared Function Labels(ByVal iControl As Control) As IEnumerable(Of RDHierCellLabel)
-        Return iControl.Controls.Cast(Of Control).SelectMany(Function(iChild) If(TypeOf iChild Is RDHierCellLabel, {CType(iChild, RDHierCellLabel)}, Labels(iChild)))
     End Function
 
     <Fact>
@@ -139,23 +135,18 @@ Public Class CellsTests
         Assert.Equal(1, lPatterns.Where(Function(iName) iName = "ZREGIONS_Rest").Count)
     End Sub
 
-    ''' <summary>iControl and the controls below it.</summary>
-    Private Shared Function AllControls(ByVal iControl As Control) As IEnumerable(Of Control)
-        Return {iControl}.Concat(iControl.Controls.OfType(Of Control).SelectMany(AddressOf AllControls))
-    End Function
-
     <Fact>
     Public Sub ThePropertyPagePreviewShowsTheFormatOfTheClickedCell()
         Dim lDesigner As New RDbReportDesigner
         Dim lShown As New List(Of String)
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
                                                                  iController.RDControl.InsertSection("static")
-                                                                 Dim lLabel As RDHierCellLabel = AllControls(System.Windows.Forms.Application.OpenForms.OfType(Of RDfMain).First()).OfType(Of RDHierCellLabel).Single(Function(iLabel) iLabel.Cell.GetCorrespondingBlock.BlockType = "static")
+                                                                 Dim lLabel As RDHierCellLabel = Descendants(System.Windows.Forms.Application.OpenForms.OfType(Of RDfMain).First()).OfType(Of RDHierCellLabel).Single(Function(iLabel) iLabel.Cell.GetCorrespondingBlock.BlockType = "static")
                                                                  For Each lAlign As RDCellStyle.eHAlignVal In {RDCellStyle.eHAlignVal.Center, RDCellStyle.eHAlignVal.Right}
                                                                      SelectInPage(lLabel.Cell).FormatSetAlignment(lAlign)
                                                                      ' a click on the label that shows the cell in the grid
                                                                      GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lLabel.Controls.Find("pctContent", True).Single(), {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
-                                                                     Dim lPreview As RDFormatCatalogCell = AllControls(lLabel.FindForm).OfType(Of RDFormatCatalogCell).Single(Function(iPreview) iPreview.Parent.Name = "pnlFormatContent")
+                                                                     Dim lPreview As RDFormatCatalogCell = Descendants(lLabel.FindForm).OfType(Of RDFormatCatalogCell).Single(Function(iPreview) iPreview.Parent.Name = "pnlFormatContent")
                                                                      lShown.Add(lPreview.Format.HorizontalAlign.ToString)
                                                                  Next
                                                              End Sub, "")

@@ -42,6 +42,11 @@ Friend Module DesignerSession
         If lError IsNot Nothing Then Throw New Exception("The job failed in the designer's window", lError)
     End Sub
 
+    ''' <summary>The controls below iControl, at any depth.</summary>
+    Public Function Descendants(ByVal iControl As Control) As IEnumerable(Of Control)
+        Return iControl.Controls.Cast(Of Control).SelectMany(Function(iChild) {iChild}.Concat(Descendants(iChild)))
+    End Function
+
     ''' <summary>
     ''' The item of a menu or its sub-menus whose text (without its access-key mark) starts with iText.
     ''' </summary>

@@ -10,10 +10,6 @@ Imports Syncfusion.Windows.Forms.Tools
 ''' </summary>
 Public Class EditTests
 
-    Private Shared Function Descendants(ByVal iControl As Control) As IEnumerable(Of Control)
-        Return iControl.Controls.Cast(Of Control).SelectMany(Function(iChild) {iChild}.Concat(Descendants(iChild)))
-    End Function
-
     ''' <summary>The window's control of type T (a docked pane, a property page, a tree ...).</summary>
     Friend Shared Function Find(Of T As Control)(Optional ByVal iWhere As Func(Of T, Boolean) = Nothing) As T
         Return Descendants(RDReportCommon.Controller.RDControl.FindForm).OfType(Of T).First(If(iWhere, Function(iControl) True))

@@ -29,18 +29,11 @@ Public Class FormsTests
     End Sub
 
     ''' <summary>
-    ''' The controls of iParent and of all controls inside it.
-    ''' </summary>
-    Private Shared Function AllControls(ByVal iParent As Control) As IEnumerable(Of Control)
-        Return iParent.Controls.OfType(Of Control).SelectMany(Function(iChild) {iChild}.Concat(AllControls(iChild)))
-    End Function
-
-    ''' <summary>
     ''' Opens the main window's menu iMenu and clicks its entry iText, as the user does.
     ''' </summary>
     Private Shared Sub ClickMenu(ByVal iMenu As String, ByVal iText As String)
         Dim lMain As Form = Application.OpenForms.OfType(Of RDfMain).First()
-        Dim lMenu As ToolStripMenuItem = AllControls(lMain).OfType(Of MenuStrip).SelectMany(Function(iStrip) iStrip.Items.OfType(Of ToolStripMenuItem)).First(Function(iItem) iItem.Text.Replace("&", "") = iMenu)
+        Dim lMenu As ToolStripMenuItem = Descendants(lMain).OfType(Of MenuStrip).SelectMany(Function(iStrip) iStrip.Items.OfType(Of ToolStripMenuItem)).First(Function(iItem) iItem.Text.Replace("&", "") = iMenu)
         lMenu.ShowDropDown()
         Dim lEntry As ToolStripItem = lMenu.DropDownItems.OfType(Of ToolStripItem).First(Function(iItem) iItem.Text.Replace("&", "") = iText)
         lMenu.HideDropDown()
@@ -95,7 +88,7 @@ Public Class FormsTests
             Dim lVertical As RDRulerControl.RulerControl = CType(Part(lDocument, "ctlRulerVertical"), RDRulerControl.RulerControl)
             lHorizontal.ContextMenu.MenuItems.OfType(Of MenuItem).First(Function(iItem) iItem.Text = "cm").PerformClick()
             lUnits.Add(CStr(lVertical.ScaleMode = RDRulerControl.enumScaleMode.cm))
-            lUnits.Add(CStr(AllControls(lMain).OfType(Of RDStatusBarTextPanel).Any(Function(iPanel) iPanel.Controls(0).Text = "cm")))
+            lUnits.Add(CStr(Descendants(lMain).OfType(Of RDStatusBarTextPanel).Any(Function(iPanel) iPanel.Controls(0).Text = "cm")))
             lUnits.Add(iController.Report.DesignUnit.ToString)
         End Sub)
         Assert.Equal({"True", "True", "pixel"}, lUnits)
@@ -139,7 +132,7 @@ Public Class FormsTests
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
             ClickMenu("Insert", "Report Section")
             Dim lMain As Form = Application.OpenForms.OfType(Of RDfMain).First()
-            Dim lBar As com.sap.bi.et.common.BExSB.BExStatusBar = AllControls(lMain).OfType(Of com.sap.bi.et.common.BExSB.BExStatusBar).First()
+            Dim lBar As com.sap.bi.et.common.BExSB.BExStatusBar = Descendants(lMain).OfType(Of com.sap.bi.et.common.BExSB.BExStatusBar).First()
             lText = If(lBar.Panels(0).Visible, lBar.Panels(0).Text, "")
         End Sub, "")
         Assert.Equal("New section has been inserted", lText)

@@ -25,14 +25,9 @@ Public Class TraceTests
         Return lItem IsNot Nothing
     End Function
 
-    ''' <summary>iControl and the controls below it.</summary>
-    Private Shared Function AllControls(ByVal iControl As Control) As IEnumerable(Of Control)
-        Return {iControl}.Concat(iControl.Controls.OfType(Of Control).SelectMany(AddressOf AllControls))
-    End Function
-
     ''' <summary>The grid of the block at iBlock.</summary>
     Private Shared Function Grid(ByVal iBlock As Integer) As RDGrid
-        Return AllControls(Application.OpenForms.OfType(Of RDfMain).First()).OfType(Of RDGrid).First(Function(iGrid) iGrid.Block.PositionInCollection = iBlock)
+        Return Descendants(Application.OpenForms.OfType(Of RDfMain).First()).OfType(Of RDGrid).First(Function(iGrid) iGrid.Block.PositionInCollection = iBlock)
     End Function
 
     ''' <summary>Replays iTrace on a new report; the colour of the result and the difference file.</summary>
@@ -63,7 +58,7 @@ Public Class TraceTests
                 Assert.True(ClickMenu(iController.RDControl.GetXPContextMenu(iController.RDControl.MainDocument.MainPage).ParentBarItem, "Insert Report Section"))
                 Assert.True(ClickMenu(iController.RDControl.GetXPContextMenu(Grid(1)).ParentBarItem, "Insert Report Section"))
                 ' a click on the first cell of the second section, then its menu
-                Dim lContent As Control = AllControls(Grid(2)).First(Function(iControl) iControl.Name = "pctContent")
+                Dim lContent As Control = Descendants(Grid(2)).First(Function(iControl) iControl.Name = "pctContent")
                 GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lContent, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
                 Assert.True(ClickMenu(iController.RDControl.MainDocument.CurrentSelection.getContextMenu.ParentBarItem, "Insert Custom Text"))
                 Click("cmdStopTrace")
