@@ -135,14 +135,14 @@ Public Class ModelTests
 
     ''' <summary>
     ''' Rows x columns of the block / the rows its grid on the page shows, and the merge masters
-    ''' as "row.column m".
+    ''' as "row.column m" with the grid row the merge starts on (the page shows and saves it there).
     ''' </summary>
     Private Shared Function Grid(ByVal iBlock As RDBlock) As String
         Dim lView As RDGrid = RDReportCommon.Controller.RDControl.MainDocument.MainPage.Controls.Cast(Of Control).SelectMany(Function(iPane) iPane.Controls.OfType(Of RDGrid)).First(Function(iGrid) iGrid.Block Is iBlock)
         Dim lText As String = iBlock.GetRows.Count & "x" & RDReportCommon.cRDRow(iBlock.GetRows(1)).getCells.Count & "/" & lView.GridControl1.RowCount
         For Each lRow As RDRow In iBlock.GetRows.Values
             For Each lCell As RDCell In lRow.getCells.Values
-                If lCell.isMergedMaster Then lText &= " " & lRow.PositionInCollection & "." & lCell.PositionInCollection & "m"
+                If lCell.isMergedMaster Then lText &= " " & lRow.PositionInCollection & "." & lCell.PositionInCollection & "m" & lCell.MergeCoordinates.Top
             Next
         Next
         Return lText
@@ -163,6 +163,14 @@ Public Class ModelTests
                                        lSteps.Add(Grid(lBlock))
                                        ClickMenu(RDReportCommon.cRDRow(lBlock.GetRows(2)), "Merge")
                                        lSteps.Add(Grid(lBlock))
+                                       ClickMenu(RDReportCommon.cRDRow(lBlock.GetRows(1)), "Insert Rows", "2\Above")
+                                       ClickMenu(RDReportCommon.cRDRow(lBlock.GetRows(1)), "Insert Rows", "1\Below")
+                                       lSteps.Add(Grid(lBlock))
+                                       For lCount As Integer = 1 To 2
+                                           ClickMenu(RDReportCommon.cRDRow(lBlock.GetRows(1)), "Delete Row")
+                                       Next
+                                       lSteps.Add(Grid(lBlock))
+                                       ClickMenu(RDReportCommon.cRDRow(lBlock.GetRows(1)), "Delete Row")
                                        ClickMenu(RDReportCommon.cRDRow(lBlock.GetRows(2)), "Delete Row")
                                        ClickMenu(New RDColumn(lBlock.GetRows, 1), "Delete Column")
                                        lSteps.Add(Grid(lBlock))
@@ -173,7 +181,7 @@ Public Class ModelTests
                                        ClickMenu(New RDColumn(lBlock.GetRows, 2), "Delete Column")
                                        lSteps.Add(Grid(lBlock))
                                    End Sub, "NO")
-        Assert.Equal({"1x1/1", "4x3/4", "4x3/4 2.1m", "4x3/4 2.1m", "3x3/3", "3x2/3"}, lSteps)
+        Assert.Equal({"1x1/1", "4x3/4", "4x3/4 2.1m2", "7x3/7 5.1m5", "5x3/5 3.1m3", "4x3/4 2.1m2", "3x3/3", "3x2/3"}, lSteps)
     End Sub
 
     <Fact>
