@@ -262,6 +262,7 @@ Partial Public Class RDCellButtonBar
             ElseIf e.Button = Windows.Forms.MouseButtons.Right Then
 
                 If Not mOldSelectedCast Then
+                    If RDCommon.Trace.Recorder.RecordTrace Then RDCommon.Trace.Recorder.AddTraceSelection(pCell.GetCorrespondingBlock.PositionInCollection, pCell.GetCoordinates.Top, pCell.GetCoordinates.Left, pCell.GetCoordinates.Top, pCell.GetCoordinates.Left)
                     RDGridGlobals.RaiseEventComponentClicked(CType(Me.CastField(sender).Tag, RDCellComponent))
                 End If
                 ' The field's menu is put on the bar itself, so the point is moved from field to
@@ -275,6 +276,7 @@ Partial Public Class RDCellButtonBar
                 ' Arms a drag; the next MouseMove over the field starts it.
                 _mouseDown = True
                 If Not mOldSelectedCast Then
+                    If RDCommon.Trace.Recorder.RecordTrace Then RDCommon.Trace.Recorder.AddTraceSelection(pCell.GetCorrespondingBlock.PositionInCollection, pCell.GetCoordinates.Top, pCell.GetCoordinates.Left, pCell.GetCoordinates.Top, pCell.GetCoordinates.Left)
                     RDGridGlobals.RaiseEventComponentClicked(CType(Me.CastField(sender).Tag, RDCellComponent))
                 End If
 

@@ -691,6 +691,7 @@ Public Class RDColumn
                 frm.ProcessOffline()
             End If
             If DialogResult = System.Windows.Forms.DialogResult.OK Then
+                If RDCommon.Trace.Recorder.RecordTrace Then RDCommon.Trace.Recorder.AddTraceInfo(frm.NumberOfRowsCols & "\" & frm.Direction.ToString)
                 Dim bLastSuppressEvents As Boolean = RDCommon.SuppressEvents
                 RDCommon.SuppressEvents = True
                 ' These initial values are always overwritten by the form before they are

@@ -964,6 +964,7 @@ Public Class RDController
         Log.Push(Log.Level.Info, "Deserialize Report") 'INFO
         If DebugMode AndAlso Not Offline Then
             'Store additional Reportfile in tmp-Directory
+            CreatePathFN(TempPath & "Reports") 'Ensures the existence of the Folder.
             SerializeXMLDocument.Save(TempPath & "Reports\" & Report.TechName & ".xml")
         End If
 

@@ -319,6 +319,7 @@ Partial Public Class RDRowpattern
             lForm.ProcessOffline()
         End If
         If lResult <> DialogResult.OK Then Exit Sub
+        If RDCommon.Trace.Recorder.RecordTrace Then RDCommon.Trace.Recorder.AddTraceInfo(lForm.NumberOfRowsCols & "\" & lForm.Direction.ToString)
 
         If lForm.Direction = InsertDirection.Below Then lPos = iPos + 1
         SuppressEvents = True

@@ -59,8 +59,14 @@ Public Class TraceTests
                 Assert.True(ClickMenu(iController.RDControl.GetXPContextMenu(Grid(1)).ParentBarItem, "Insert Report Section"))
                 ' a click on the first cell of the second section, then its menu
                 Dim lContent As Control = Descendants(Grid(2)).First(Function(iControl) iControl.Name = "pctContent")
-                GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lContent, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                Dim lMouseDown As Reflection.MethodInfo = GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                lMouseDown.Invoke(lContent, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
                 Assert.True(ClickMenu(iController.RDControl.MainDocument.CurrentSelection.getContextMenu.ParentBarItem, "Insert Custom Text"))
+                ' a click on the text's field, Bold, then the first row's Insert Rows... with 2 / Below
+                lMouseDown.Invoke(Descendants(Grid(2)).OfType(Of RDCellButtonBar).Single().Controls.OfType(Of Button).Single(), {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                Click("cmdBold")
+                Log.Trace.Unit.InputString = "2\Below"
+                Assert.True(ClickMenu(RDReportCommon.cRDRow(DesignerSession.Cell(2, 1, 1).Parent).getContextMenu.ParentBarItem, "Insert Rows"))
                 Click("cmdStopTrace")
                 Dim lTrace As String = Directory.GetFiles(lFolder, "*.trc").Single()
                 lRecorded = File.ReadAllText(lTrace)
@@ -78,6 +84,8 @@ Public Class TraceTests
         Assert.Contains("GRID" & vbTab & "1" & vbTab & "X" & vbTab & "X" & vbTab & "Insert Report Section", lRecorded)
         Assert.Contains("SELECT" & vbTab & "2" & vbTab & "X" & vbTab & "1-1-1-1", lRecorded)
         Assert.Contains("CELL" & vbTab & "2" & vbTab & "1" & vbTab & "1" & vbTab & "Insert Custom Text", lRecorded)
+        Assert.Contains("SELECT" & vbTab & "2" & vbTab & "X" & vbTab & "1-1-1-1" & Environment.NewLine & "MENU" & vbTab & "cmdBold", lRecorded)
+        Assert.Contains("INFO" & vbTab & "2\Below" & Environment.NewLine & "ROW" & vbTab & "2" & vbTab & "1" & vbTab & "X" & vbTab & "Insert Rows", lRecorded)
         Assert.Equal("Green" & vbLf, lReplays(0))
         Dim lDiff() As String = lReplays(1).Split({vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries)
         Assert.Equal("Red", lDiff(0))
