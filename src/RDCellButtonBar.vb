@@ -362,7 +362,8 @@ Partial Public Class RDCellButtonBar
     End Sub
     Public Sub ProcessKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles pTextbox.KeyDown
         Try
-            If pTextbox Is Nothing = False Then
+            ' Only an open edit takes the editing keys; the hidden textbox still holds its last text.
+            If pTextbox.Visible Then
                 If e.KeyCode = Windows.Forms.Keys.Enter Or e.KeyCode = Windows.Forms.Keys.Return Then
                     If (ModifierKeys And Keys.Shift) = Keys.Shift Then
                         If Me.pTextbox.SelectionStart > 0 Then

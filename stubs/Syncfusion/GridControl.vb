@@ -34,6 +34,7 @@ Namespace Syncfusion.Windows.Forms.Grid
         Private mPressedRow As Integer = -1
         Private mPressedCol As Integer = -1
         Private mUserSelecting As Boolean
+        Private mHostedClick As Boolean
 #End Region
 
 #Region "Events"
@@ -692,7 +693,7 @@ Namespace Syncfusion.Windows.Forms.Grid
 #Region "Mouse"
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
             MyBase.OnMouseDown(e)
-            If CanFocus Then Focus()
+            If CanFocus AndAlso Not mHostedClick Then Focus()
             Dim lArgs As New Syncfusion.Windows.Forms.CancelMouseEventArgs(e)
             RaiseEvent GridControlMouseDown(Me, lArgs)
             If lArgs.Cancel Then Return
@@ -861,7 +862,7 @@ Namespace Syncfusion.Windows.Forms.Grid
         End Function
 #End Region
 
-#Region "Clicks on hosted controls"
+#Region "Clicks and keys in hosted controls"
         ''' <summary>Watches (iOn) or stops watching the mouse-downs of a hosted control and its children.</summary>
         Private Sub HookMouse(ByVal iControl As Control, ByVal iOn As Boolean)
             RemoveHandler iControl.MouseDown, AddressOf Hosted_MouseDown
@@ -879,13 +880,24 @@ Namespace Syncfusion.Windows.Forms.Grid
             HookMouse(e.Control, True)
         End Sub
 
-        ''' <summary>A Ctrl or Shift click on a hosted control selects in the grid as a click on its cell would.</summary>
+        ''' <summary>
+        ''' A click on a hosted control selects in the grid as a click on its cell would, once the control's own
+        ''' handlers ran; a plain click leaves the focus where they put it.
+        ''' </summary>
         Private Sub Hosted_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
-            If (ModifierKeys And (Keys.Control Or Keys.Shift)) = Keys.None OrElse mAllowSelection = GridSelectionFlags.None Then Return
+            If mAllowSelection = GridSelectionFlags.None Then Return
             Dim lPoint As Point = PointToClient(CType(sender, Control).PointToScreen(e.Location))
+            mHostedClick = (ModifierKeys And (Keys.Control Or Keys.Shift)) = Keys.None
             OnMouseDown(New MouseEventArgs(e.Button, 1, lPoint.X, lPoint.Y, e.Delta))
+            mHostedClick = False
             mSelecting = False
         End Sub
+
+        ''' <summary>A key pressed in a hosted control is raised first as the grid's KeyDown; a key handled there goes no further.</summary>
+        Protected Overrides Function ProcessKeyPreview(ByRef m As Message) As Boolean
+            If (m.Msg = &H100 OrElse m.Msg = &H104) AndAlso ProcessKeyEventArgs(m) Then Return True
+            Return MyBase.ProcessKeyPreview(m)
+        End Function
 #End Region
 
 #Region "Resizing by the user"

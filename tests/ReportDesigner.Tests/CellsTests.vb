@@ -175,4 +175,40 @@ Public Class CellsTests
         Assert.Equal({"Bold", "Normal", "Bold", "True"}, lWeights)
     End Sub
 
+    <Fact>
+    Public Sub ACellClickedBeforeAnotherClosesItsFieldBar()
+        Dim lDesigner As New RDbReportDesigner
+        Dim lBars As New List(Of Integer)
+        DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
+                                                                 Dim lLabels As List(Of RDHierCellLabel) = Descendants(iController.RDControl).OfType(Of RDHierCellLabel).Take(2).ToList
+                                                                 ' a click on the first cell's picture, then on the second's
+                                                                 For Each lLabel As RDHierCellLabel In lLabels
+                                                                     GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lLabel.Controls.Find("pctContent", True).Single(), {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                                                                 Next
+                                                                 lBars.AddRange(lLabels.Select(Function(iLabel) iLabel.Controls.OfType(Of RDCellButtonBar).Count))
+                                                             End Sub)
+        Assert.Equal({0, 1}, lBars)
+    End Sub
+
+    <Fact>
+    Public Sub TheDeleteKeyDeletesTheClickedFieldOnceAsked()
+        Dim lDesigner As New RDbReportDesigner
+        Dim lSaid As String = Nothing
+        Dim lLeft As Integer = -1
+        DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
+                                                                 Dim lLabel As RDHierCellLabel = Descendants(iController.RDControl).OfType(Of RDHierCellLabel).First(Function(iLabel) iLabel.Cell.Components.Count = 1)
+                                                                 ' a click on the cell's field; Delete goes to the control the click focused, as the window hands a key
+                                                                 GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lLabel.Controls.Find("pctContent", True).Single(), {New MouseEventArgs(MouseButtons.Left, 1, 20, lLabel.Height \ 2, 0)})
+                                                                 Dim lFocused As Control = Descendants(lLabel).Single(Function(iControl) iControl.Focused)
+                                                                 com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
+                                                                 com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "YES"
+                                                                 GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lFocused, {System.Windows.Forms.Message.Create(lFocused.Handle, &H100, New IntPtr(Keys.Delete), IntPtr.Zero)})
+                                                                 lSaid = com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay
+                                                                 lLeft = lLabel.Cell.Components.Count
+                                                                 com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
+                                                             End Sub)
+        Assert.Contains("Do you want to delete selected element?", lSaid)
+        Assert.Equal(0, lLeft)
+    End Sub
+
 End Class
