@@ -868,7 +868,15 @@ Namespace Syncfusion.Windows.Forms.Grid
             RemoveHandler iControl.MouseDown, AddressOf Hosted_MouseDown
             RemoveHandler iControl.ControlAdded, AddressOf Hosted_ControlAdded
             If iOn Then
+                ' The grid takes a press before the control's own handlers, as the real grid does: its handler
+                ' goes to the front of the control's MouseDown list (Mono and .NET name the event's key apart).
+                Dim lFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static
+                Dim lKey As Object = If(GetType(Control).GetField("MouseDownEvent", lFlags), GetType(Control).GetField("EventMouseDown", lFlags)).GetValue(Nothing)
+                Dim lEvents As EventHandlerList = CType(GetType(Component).GetProperty("Events", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(iControl, Nothing), EventHandlerList)
+                Dim lOwn As [Delegate] = lEvents(lKey)
+                lEvents.RemoveHandler(lKey, lOwn)
                 AddHandler iControl.MouseDown, AddressOf Hosted_MouseDown
+                lEvents.AddHandler(lKey, lOwn)
                 AddHandler iControl.ControlAdded, AddressOf Hosted_ControlAdded
             End If
             For Each lChild As Control In iControl.Controls
@@ -881,8 +889,8 @@ Namespace Syncfusion.Windows.Forms.Grid
         End Sub
 
         ''' <summary>
-        ''' A click on a hosted control selects in the grid as a click on its cell would, once the control's own
-        ''' handlers ran; a plain click leaves the focus where they put it.
+        ''' A click on a hosted control selects in the grid as a click on its cell would, before the control's own
+        ''' handlers run; a plain click leaves the focus to them.
         ''' </summary>
         Private Sub Hosted_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
             If mAllowSelection = GridSelectionFlags.None Then Return

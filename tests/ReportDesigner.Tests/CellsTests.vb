@@ -195,10 +195,12 @@ Public Class CellsTests
         Dim lDesigner As New RDbReportDesigner
         Dim lSaid As String = Nothing
         Dim lLeft As Integer = -1
+        Dim lSelected As Object = Nothing
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
                                                                  Dim lLabel As RDHierCellLabel = Descendants(iController.RDControl).OfType(Of RDHierCellLabel).First(Function(iLabel) iLabel.Cell.Components.Count = 1)
                                                                  ' a click on the cell's field; Delete goes to the control the click focused, as the window hands a key
                                                                  GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lLabel.Controls.Find("pctContent", True).Single(), {New MouseEventArgs(MouseButtons.Left, 1, 20, lLabel.Height \ 2, 0)})
+                                                                 lSelected = iController.RDControl.MainDocument.CurrentSelection.RDElement
                                                                  Dim lFocused As Control = Descendants(lLabel).Single(Function(iControl) iControl.Focused)
                                                                  com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
                                                                  com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "YES"
@@ -207,6 +209,7 @@ Public Class CellsTests
                                                                  lLeft = lLabel.Cell.Components.Count
                                                                  com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
                                                              End Sub)
+        Assert.IsAssignableFrom(Of RDCellComponent)(lSelected)
         Assert.Contains("Do you want to delete selected element?", lSaid)
         Assert.Equal(0, lLeft)
     End Sub
