@@ -36,6 +36,7 @@ Partial Public Class RDCellButtonBar
     End Sub
 
     Private _mouseDown As Boolean = False
+    Private mDoubleClickPressed As Boolean = False
     Private mDragging As Boolean = False
 
     ''' <summary>
@@ -202,6 +203,8 @@ Partial Public Class RDCellButtonBar
     Private Sub Button1_doubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
             Log.Push(Log.Level.Detailed, "Button1_doubleClick", Nothing)
+            ' A label field raises DoubleClick before its MouseUp, so the second press opens once.
+            mDoubleClickPressed = False
             Dim mComp As RDCellComponent = CType(CType(sender, System.Windows.Forms.Control).Tag, RDCellComponent)
 
             If mComp Is Nothing Then Exit Sub
@@ -256,9 +259,10 @@ Partial Public Class RDCellButtonBar
                 mOldSelectedCast = True
             End If
 
-            ' A second click is routed to the double-click handler from here.
+            ' A second click is routed to the double-click handler once the press has ended, so a
+            ' modal editor does not hold the press open.
             If e.Clicks = 2 Then
-                Button1_doubleClick(sender, New System.EventArgs)
+                mDoubleClickPressed = True
             ElseIf e.Button = Windows.Forms.MouseButtons.Right Then
 
                 If Not mOldSelectedCast Then
@@ -300,6 +304,7 @@ Partial Public Class RDCellButtonBar
 
     Private Sub Button1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         _mouseDown = False
+        If mDoubleClickPressed Then Button1_doubleClick(sender, New System.EventArgs)
         If Me.Parent Is Nothing Then Me.Dispose()
     End Sub
     Private Sub Button1_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)

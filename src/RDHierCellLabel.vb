@@ -74,6 +74,7 @@ Public Class RDHierCellLabel
                 RemoveHandler pCell.Activate, AddressOf ActivateCell
                 RemoveHandler pCell.DeActivate, AddressOf DeActivateCell
                 RemoveHandler pCell.DoubleClick, AddressOf DoubleClickCell
+                RemoveHandler pCell.EditText, AddressOf EditTextCell
             End If
             pCell = value
             ' The new value must not be Nothing, because its events are subscribed right away.
@@ -83,6 +84,7 @@ Public Class RDHierCellLabel
             AddHandler pCell.Activate, AddressOf ActivateCell
             AddHandler pCell.DeActivate, AddressOf DeActivateCell
             AddHandler pCell.DoubleClick, AddressOf DoubleClickCell
+            AddHandler pCell.EditText, AddressOf EditTextCell
         End Set
     End Property
 
@@ -160,6 +162,10 @@ Public Class RDHierCellLabel
     Private Sub DoubleClickCell()
         ActivateCellButtonBar()
         pCellButtonBar.InsertTextComponentIntoCell()
+    End Sub
+    Private Sub EditTextCell(ByVal iComponent As RDCellComponent)
+        ActivateCellButtonBar()
+        pCellButtonBar.ActivateTextControl(iComponent)
     End Sub
     Private Sub ProcessEditingFinished()
         RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Grid, pCell, Nothing)

@@ -26,6 +26,9 @@ Partial Public Class RDfChartDialog
 
         'This call is required by the Windows Form Designer.
         InitializeComponent()
+        ' Finish and Cancel close the dialog only after their Click handlers set mDeliberateClosing.
+        cmdFinish.DialogResult = DialogResult.None
+        cmdCancel.DialogResult = DialogResult.None
 
     End Sub
 
@@ -180,7 +183,7 @@ Partial Public Class RDfChartDialog
 
     Private Sub ExitDialog()
         SaveBlobToXML()
-        Close()
+        DialogResult = DialogResult.OK
     End Sub
 
     Private Sub ActivateWizard(ByVal iActivate As Boolean)

@@ -62,6 +62,34 @@ Public Class CellsTests
         Assert.StartsWith("<ChartCustomizing>", lChartXml)
     End Sub
 
+    ''' <summary>
+    ''' Finish keeps the chart dialog's settings and Cancel drops them; neither asks to save.
+    ''' </summary>
+    <Fact>
+    Public Sub ChartDialogFinishSavesAndCancelDiscardsWithoutAsking()
+        Dim lDesigner As New RDbReportDesigner
+        Dim lSeen As New List(Of String)
+        DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
+                                                                 iController.RDControl.InsertSection("static")
+                                                                 Dim lCell As RDCell = Cell(1, 1, 1)
+                                                                 ClickMenu(lCell.getContextMenu, "Insert Chart")
+                                                                 Dim lChart As RDCellComponent = RDReportCommon.cRDCellComponent(lCell.Components(lCell.Components.Count))
+                                                                 com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay = ""
+                                                                 For Each lButton As String In {"cmdFinish", "cmdCancel"}
+                                                                     com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
+                                                                     WhenDialog(Sub(iForm)
+                                                                                    com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
+                                                                                    Dim lDialog As RDfChartDialog = CType(iForm, RDfChartDialog)
+                                                                                    lDialog.ocxChartControl.SetProperty("GlobalSettings", "ColorPalette", lButton)
+                                                                                    CType(lDialog.Controls.Find(lButton, True).Single, Button).PerformClick()
+                                                                                End Sub)
+                                                                     ClickMenu(lChart.getContextMenu, "Edit Chart")
+                                                                     lSeen.Add(lChart.ChartXML.Contains("cmdFinish") & " " & lChart.ChartXML.Contains("cmdCancel") & " " & com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay)
+                                                                 Next
+                                                             End Sub, "NO")
+        Assert.Equal({"True False ", "True False "}, lSeen)
+    End Sub
+
     <Fact>
     Public Sub ToolbarFormatsAndThemesApplyToTheSelectedCell()
         Dim lDesigner As New RDbReportDesigner

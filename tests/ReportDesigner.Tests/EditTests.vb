@@ -74,6 +74,26 @@ Public Class EditTests
     End Sub
 
     <Fact>
+    Public Sub EditTextOnTheTextFieldsMenuEditsItInTheCell()
+        Dim lDesigner As New RDbReportDesigner
+        Dim lText As String = Nothing
+        Dim lXml As String = Nothing
+        DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
+                                                                 Dim lCell As RDCell = Cell(1, 2, 1)
+                                                                 ClickMenu(lCell.getContextMenu, "Insert Custom Text")
+                                                                 Dim lField As RDCellComponent = RDReportCommon.cRDCellComponent(lCell.Components(lCell.Components.Count))
+                                                                 ClickMenu(lField.getContextMenu, "Edit Text")
+                                                                 Dim lBox As TextBox = Descendants(PageGrid()).OfType(Of TextBox).First(Function(iBox) iBox.Visible)
+                                                                 lBox.Text = "Sales 2024"
+                                                                 Raise(lBox, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                                                                 lText = lField.DisplayString
+                                                                 lXml = iController.SerializeReport.OuterXml
+                                                             End Sub)
+        Assert.Equal("Sales 2024", lText)
+        Assert.Contains("Sales 2024", lXml)
+    End Sub
+
+    <Fact>
     Public Sub ColumnAndRowAreResizedByTheirHeaderBorders()
         Dim lDesigner As New RDbReportDesigner
         Dim lSizes As New List(Of String)
