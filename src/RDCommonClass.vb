@@ -86,11 +86,9 @@ Public Class RDCommon
         SELECTION_CHANGED = Selection
         AddToElementSet = Formats
         FieldCatalog = ComponentsTree
-        DataProviderView = ComponentsTree
         ReloadReportStructure = ReportStructureTree
         ReportProperties = Properties
         PropertiesGrid = Properties
-        ListReportProperties = Properties
         PropertyGridLevel = Properties
         CellProperties = Properties
         cPROP = Properties
@@ -98,7 +96,11 @@ Public Class RDCommon
         ' unions
         ' a cell resized by its image: the block and the blocks below it, as after a row-height change
         RedrawCorrespondingComponentsInFormTable = Grid Or RowHeightChanged
-        BLOCK_CONTENTS_AND_PARAMETERS = Grid Or RowHeightChanged
+        BLOCK_CONTENTS_AND_PARAMETERS = Grid Or RowHeightChanged Or ComponentsTree
+        ' the data provider's fields: in the catalog and in the cells that show them
+        DataProviderView = ComponentsTree Or Grid
+        ' a section moved: its properties and its place in the report structure
+        ListReportProperties = Properties Or ReportStructureTree
         Both = Grid Or ReportStructureTree
         ActualDataWithBlocks = Grid Or ReportStructureTree Or ComponentsTree
         RDBufferChangedFull = Grid Or ReportStructureTree

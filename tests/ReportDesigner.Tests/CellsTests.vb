@@ -12,7 +12,7 @@ Public Class CellsTests
     ''' Whether the page shows iCell as it is now: its label in the grid holds the picture the
     ''' designer draws (and keeps, one for each look) for the cell's present content and format.
     ''' </summary>
-    Private Shared Function Shown(ByVal iCell As RDCell) As Boolean
+    Friend Shared Function Shown(ByVal iCell As RDCell) As Boolean
         Dim lLabel As RDHierCellLabel = Descendants(RDReportCommon.Controller.RDControl).OfType(Of RDHierCellLabel).First(Function(iLabel) iLabel.Cell Is iCell)
         Return lLabel.Controls.OfType(Of PictureBox).First.Image Is RDReportCommon.RenderImageForCell(iCell)
     End Function
@@ -23,6 +23,7 @@ Public Class CellsTests
         Dim lCounts As New List(Of Integer)
         Dim lXml As String = Nothing
         Dim lChartXml As String = Nothing
+        Dim lCatalog As String = Nothing
         Dim lShown As Boolean
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
                                                                  iController.RDControl.InsertSection("static")
@@ -37,6 +38,8 @@ Public Class CellsTests
                                                                  ' the second section's grid follows the grown first one on the page
                                                                  Dim lGrids As List(Of Control) = lControl.MainDocument.MainPage.Controls.Cast(Of Control).Where(Function(iGrid) Not TypeOf iGrid Is Panel).ToList
                                                                  lCounts.Add(lGrids(1).Top - lGrids(0).Bottom)
+                                                                 ' the Field Catalog's Custom Fields show the image at once
+                                                                 lCatalog = iController.RDControl.FieldCatalogTreeToString()
                                                                  ' Edit Image: another picture, 30 x 20, the cell keeps its size
                                                                  com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "photo_jpeg\30\20\NO"
                                                                  ClickMenu(RDReportCommon.cRDCellComponent(lCell.Components(lCell.Components.Count)).getContextMenu, "Edit Image")
@@ -57,6 +60,7 @@ Public Class CellsTests
                                                              End Sub)
         Assert.Equal({0, 4, 3, 0}, lCounts)
         Assert.True(lShown)
+        Assert.Contains("<NODE TEXT=""logo_gif"" >", lCatalog)
         Assert.Contains("[Custom Text]", lXml)
         Assert.Contains("photo_jpeg", lXml)
         Assert.StartsWith("<ChartCustomizing>", lChartXml)

@@ -306,15 +306,17 @@ Public Class OnlineTests
                                            com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "NO"
                                            lFields.Add(lTexts())
                                            lFields.Add(iController.RDControl.FieldCatalogTreeToString())
+                                           lFields.Add(CellsTests.Shown(iController.Report.Blocks.Values.Cast(Of RDBlock).SelectMany(Function(iBlock) iBlock.GetRows.Values.Cast(Of RDRow)).SelectMany(Function(iRow) iRow.getCells.Values.Cast(Of RDCell)).First(Function(iCell) iCell.DisplayString.Contains("Invalid"))).ToString)
                                        End Sub, "NO")
         Finally
             File.Delete(lFile)
         End Try
-        ' the cells of the removed member are marked, the catalog shows the new member instead
+        ' the cells of the removed member are marked and the page shows them so, the catalog shows the new member instead
         Assert.Contains("| Operating Expenses|", lFields(0))
         Assert.Contains("| Invalid: Operating Expenses|", lFields(1))
         Assert.Contains("<NODE TEXT=""Taxes"" >", lFields(2))
         Assert.DoesNotContain("Operating Expenses", lFields(2))
+        Assert.Equal("True", lFields(3))
     End Sub
 
 End Class

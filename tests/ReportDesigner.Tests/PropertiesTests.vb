@@ -26,9 +26,11 @@ Public Class PropertiesTests
                                            lContainer.Initialize(lChange.Key)
                                            CType(lContainer.Controls.Find(lChange.Value, True)(0), NumericUpDown).Value = 2
                                        Next
-                                       lSeen.Add((iController.Report.Blocks(2) Is lBlock) & " " & RDReportCommon.cRDCell(lRow.getCells(1)).Width & " " & lRow.Height)
+                                       ' the Report Structure shows the sections in their new order
+                                       Dim lTree As String = iController.RDControl.ReportTreeToString()
+                                       lSeen.Add((iController.Report.Blocks(2) Is lBlock) & " " & RDReportCommon.cRDCell(lRow.getCells(1)).Width & " " & lRow.Height & " " & (lTree.IndexOf("Report Section") < lTree.IndexOf("ZPL_STATIC_Q01")))
                                    End Sub)
-        Assert.Equal({"Quarterly figures", "True 2 2"}, lSeen)
+        Assert.Equal({"Quarterly figures", "True 2 2 True"}, lSeen)
     End Sub
 
 End Class
