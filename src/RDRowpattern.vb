@@ -701,7 +701,12 @@ Partial Public Class RDRowpattern
 
             ibaseNode.AppendChild(iNode)
             iNode = SerializeXMLDocument.CreateElement("HierNode")
-            If pHierNode IsNot Nothing Then iNode.InnerText = HierNode.NodeKey
+            If pHierNode IsNot Nothing Then
+                iNode.InnerText = HierNode.NodeKey
+                ' The member of a hierarchy rule and the level of a level rule go with the node key.
+                iNode.SetAttribute("NodeValue", HierNode.NodeValue)
+                iNode.SetAttribute("Level", HierNode.Level)
+            End If
             ibaseNode.AppendChild(iNode)
             ' Merges are written only when there are any; Deserialize treats a missing element as
             ' no merges.
@@ -759,6 +764,11 @@ Partial Public Class RDRowpattern
                 ' HierNode element.
                 pHierNode = New RDHierNode
                 pHierNode.NodeKey = iNode.SelectSingleNode("HierNode").InnerText
+                ' NodeValue and Level are written together; reports saved before have neither.
+                If iNode.SelectSingleNode("HierNode/@Level") IsNot Nothing Then
+                    pHierNode.NodeValue = iNode.SelectSingleNode("HierNode/@NodeValue").Value
+                    pHierNode.Level = iNode.SelectSingleNode("HierNode/@Level").Value
+                End If
             End If
         End If
         If iNode.SelectSingleNode("IsHeader") IsNot Nothing Then
@@ -783,9 +793,13 @@ Partial Public Class RDRowpattern
         End If
 
         ' The struct member is resolved by name against the row dimension of the Parent set in the
-        ' constructor; with no row dimension it stays unchanged.
+        ' constructor; with no row dimension it stays unchanged. The member of a member rule that is
+        ' no structure member is made again as where the rule is made, with the rule's name as text.
         If RowDimension IsNot Nothing Then
             pStructMember = RowDimension.GetMemberByName(iNode.SelectSingleNode("StructMember").InnerText)
+            If pStructMember Is Nothing AndAlso pIsRule AndAlso Not pIsConditionalSum AndAlso Not pIsHiernode Then
+                pStructMember = New RDMember(RowDimension, Name, iNode.SelectSingleNode("StructMember").InnerText)
+            End If
         End If
 
         If iNode.SelectSingleNode("Merges") IsNot Nothing Then

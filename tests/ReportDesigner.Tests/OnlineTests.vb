@@ -251,6 +251,54 @@ Public Class OnlineTests
     End Sub
 
     <Fact>
+    Public Sub FlatAndHierarchyRulesKeepTheirMembersWhenTheReportIsSavedAndOpenedAgain()
+        CommunicationFactory.LogOn(Nothing, False, -1)
+        RDCommon.Offline = False
+        Dim lName As String = "ZTONL_" & DateTime.Now.ToString("yyMMddHHmmssfff")
+        Dim lSaid As New List(Of String)
+        ' a rule for the first row of a group in block iBlock: the member selector picks its iItem-th member; the question to overwrite is answered No
+        Dim lRule As Action(Of RDController, Integer, Integer) = Sub(iController, iBlock, iItem)
+                                                                     Dim lBlock As RDBlock = RDReportCommon.cRDBlock(iController.Report.Blocks(iBlock))
+                                                                     com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay = ""
+                                                                     com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
+                                                                     WhenDialog(Sub(iForm)
+                                                                                    iForm.Controls.OfType(Of ListView).First.Items(iItem).Selected = True
+                                                                                    iForm.DialogResult = DialogResult.OK
+                                                                                    com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
+                                                                                End Sub)
+                                                                     SelectInPage(lBlock.GetRows.Values.OfType(Of RDRow).First(Function(iRow) iRow.Level >= 1)).InsertRule()
+                                                                     lSaid.Add(iBlock & " " & com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay.Contains("overwrite the existing conditional formatting"))
+                                                                 End Sub
+        ' Germany for the countries of the flat query, France for the countries of the hierarchy
+        DesignerSession.WhileShown(Sub() Call New RDbReportDesigner().Run("KM_ENTERPRISEREPORTING", ""),
+                                   Sub(iController)
+                                       AnswerDialog("ZSALES_REGION_Q01")
+                                       Assert.True(iController.InsertSectionWithDataProvider())
+                                       lRule(iController, 1, 0)
+                                       lRule(iController, 2, 1)
+                                       AnswerDialog(lName, "Rules")
+                                       DesignerSession.Command("cmdSave").PerformClick()
+                                   End Sub, "NO")
+        ' reopened: both members ask again, Japan is a new rule; saved once more
+        DesignerSession.WhileShown(Sub() Call New RDbReportDesigner With {.ReportName = lName}.Run(),
+                                   Sub(iController)
+                                       lRule(iController, 1, 0)
+                                       lRule(iController, 2, 1)
+                                       lRule(iController, 1, 3)
+                                       DesignerSession.Command("cmdSave").PerformClick()
+                                   End Sub, "NO")
+        Dim lSaved As Func(Of String, String) = Function(iFile) File.ReadAllText(Path.Combine(Path.Combine(LocalServer.SubFolder("Reports"), lName), iFile))
+        Dim lDesignerXml As String = lSaved("Designer.xml")
+        Dim lItemXml As String = lSaved("ReportItem.xml")
+        Directory.Delete(Path.Combine(LocalServer.SubFolder("Reports"), lName), True)
+        Assert.Equal({"1 False", "2 False", "1 True", "2 True", "1 False"}, lSaid)
+        Assert.Contains("<StructMember>DE</StructMember>", lDesignerXml)
+        Assert.Contains("<stringconstant>DE</stringconstant>", lItemXml)
+        Assert.Contains("<HierNode NodeValue=""FR"" Level=""-1"">0COUNTRY</HierNode>", lDesignerXml)
+        Assert.Contains("<StructMember>JP</StructMember>", lDesignerXml)
+    End Sub
+
+    <Fact>
     Public Sub AChartTakesADataProviderOfItsOwnAndOnlyAnUnusedQueryIsRemoved()
         CommunicationFactory.LogOn(Nothing, False, -1)
         RDCommon.Offline = False
