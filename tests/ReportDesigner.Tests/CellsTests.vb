@@ -215,7 +215,7 @@ Public Class CellsTests
                                                                  Dim lLabels As List(Of RDHierCellLabel) = Descendants(iController.RDControl).OfType(Of RDHierCellLabel).Take(2).ToList
                                                                  ' a click on the first cell's picture, then on the second's
                                                                  For Each lLabel As RDHierCellLabel In lLabels
-                                                                     GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lLabel.Controls.Find("pctContent", True).Single(), {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                                                                     EditTests.Raise(lLabel.Controls.Find("pctContent", True).Single(), "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
                                                                  Next
                                                                  lBars.AddRange(lLabels.Select(Function(iLabel) iLabel.Controls.OfType(Of RDCellButtonBar).Count))
                                                              End Sub)
@@ -231,7 +231,7 @@ Public Class CellsTests
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
                                                                  Dim lLabel As RDHierCellLabel = Descendants(iController.RDControl).OfType(Of RDHierCellLabel).First(Function(iLabel) iLabel.Cell.Components.Count = 1)
                                                                  ' a click on the cell's field; Delete goes to the control the click focused, as the window hands a key
-                                                                 GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lLabel.Controls.Find("pctContent", True).Single(), {New MouseEventArgs(MouseButtons.Left, 1, 20, lLabel.Height \ 2, 0)})
+                                                                 EditTests.Raise(lLabel.Controls.Find("pctContent", True).Single(), "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 20, lLabel.Height \ 2, 0))
                                                                  lSelected = iController.RDControl.MainDocument.CurrentSelection.RDElement
                                                                  Dim lFocused As Control = Descendants(lLabel).Single(Function(iControl) iControl.Focused)
                                                                  com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
