@@ -257,6 +257,7 @@ Partial Public Class RDCellButtonBar
             Else
                 ' A press on the already selected field does not raise ComponentClicked again.
                 mOldSelectedCast = True
+                mComp.Focus()
             End If
 
             ' A second click is routed to the double-click handler once the press has ended, so a

@@ -42,7 +42,7 @@ Public Class RDHierCellLabel
     ''' Selection and rulers are redrawn before listeners and the grid-wide click are notified.
     ''' </summary>
     Private Sub MyRaiseEventCellSelected()
-        RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Selection Or RDCommon.RedrawMode.RdRulers, pCell)
+        RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Selection Or RDCommon.RedrawMode.RdRulers Or RDCommon.RedrawMode.OnlySelectionChanged, pCell)
         RaiseEvent CellSelected(pCell)
         RDGridGlobals.RaiseEventComponentClicked(pCell)
     End Sub

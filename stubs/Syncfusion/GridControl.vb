@@ -890,13 +890,15 @@ Namespace Syncfusion.Windows.Forms.Grid
 
         ''' <summary>
         ''' A click on a hosted control selects in the grid as a click on its cell would, before the control's own
-        ''' handlers run; a plain click leaves the focus to them.
+        ''' handlers run; a plain click leaves the focus to them, and on the cell that alone is selected changes nothing.
         ''' </summary>
         Private Sub Hosted_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
             If mAllowSelection = GridSelectionFlags.None Then Return
             Dim lPoint As Point = PointToClient(CType(sender, Control).PointToScreen(e.Location))
             mHostedClick = (ModifierKeys And (Keys.Control Or Keys.Shift)) = Keys.None
-            OnMouseDown(New MouseEventArgs(e.Button, 1, lPoint.X, lPoint.Y, e.Delta))
+            Dim lRow, lCol As Integer
+            Dim lOnlySelected As Boolean = mHostedClick AndAlso mModel.Selections.Count = 1 AndAlso PointToRowCol(lPoint, lRow, lCol) AndAlso RangeAt(lRow, lCol) IsNot Nothing AndAlso mModel.Selections.Ranges(0).Info = RangeAt(lRow, lCol).Info
+            If Not lOnlySelected Then OnMouseDown(New MouseEventArgs(e.Button, 1, lPoint.X, lPoint.Y, e.Delta))
             mHostedClick = False
             mSelecting = False
         End Sub

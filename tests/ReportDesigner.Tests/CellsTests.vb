@@ -232,8 +232,10 @@ Public Class CellsTests
                                                                  Dim lLabel As RDHierCellLabel = Descendants(iController.RDControl).OfType(Of RDHierCellLabel).First(Function(iLabel) iLabel.Cell.Components.Count = 1)
                                                                  ' a click on the cell's field; Delete goes to the control the click focused, as the window hands a key
                                                                  EditTests.Raise(lLabel.Controls.Find("pctContent", True).Single(), "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 20, lLabel.Height \ 2, 0))
-                                                                 lSelected = iController.RDControl.MainDocument.CurrentSelection.RDElement
                                                                  Dim lFocused As Control = Descendants(lLabel).Single(Function(iControl) iControl.Focused)
+                                                                 ' a second press on the selected field keeps it the selection
+                                                                 EditTests.Raise(lFocused, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                                                                 lSelected = iController.RDControl.MainDocument.CurrentSelection.RDElement
                                                                  com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
                                                                  com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "YES"
                                                                  GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lFocused, {System.Windows.Forms.Message.Create(lFocused.Handle, &H100, New IntPtr(Keys.Delete), IntPtr.Zero)})
