@@ -55,7 +55,7 @@ Public Class RDBlock : Inherits RDbElement
         RDCommon.SuppressEvents = True
 
         pSection = New RDSection(Me)
-        Name = RDCommon.GetTextFromBW("254", "Report Section", "", "", "", "")
+        If String.IsNullOrEmpty(Name) Then Name = RDCommon.GetTextFromBW("254", "Report Section", "", "", "", "")
         pBlocktype = "static"
         pSection.Type = ""
         pSection.Name = Name

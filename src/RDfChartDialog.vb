@@ -112,12 +112,12 @@ Partial Public Class RDfChartDialog
 
     Private Sub PubChartFormN_Closing(ByVal eventSender As Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' Finish and Cancel set mDeliberateClosing first, so only closing the window some other
-        ' way asks about saving. Yes saves, No discards, and Cancel keeps the dialog open.
+        ' way asks about saving. Yes saves as Finish does, No discards, and Cancel keeps the dialog open.
         If Not mDeliberateClosing Then
             Dim lQuestion As String = com.sap.bi.et.Communication.BExTextPool.R3Text("ID_DLG_PUB_FQUESTSAVEITEM_LABEL2", "Do you want to save changes?")
             Dim lAnswer As MsgBoxResult = Message.QuestionWithCancel(Text, lQuestion)
             If lAnswer = MsgBoxResult.Yes Then
-                SaveBlobToXML()
+                ExitDialog()
             ElseIf lAnswer = MsgBoxResult.Cancel Then
                 eventArgs.Cancel = True
                 Return

@@ -355,7 +355,12 @@ Namespace Syncfusion.Windows.Forms.Tools
             mDropDown = New ToolStripDropDown()
             mDropDown.Padding = Padding.Empty
             Dim lHeight As Integer = mListControl.Height
-            If TypeOf mListControl Is ListBox Then lHeight = Math.Min(Math.Max(CType(mListControl, ListBox).PreferredHeight, 20), 300)
+            Dim lList As ListBox = TryCast(mListControl, ListBox)
+            If lList IsNot Nothing Then
+                ' The list is drawn in the drop-down's font; it is high enough for its rows (one at least) and its border.
+                lList.Font = mDropDown.Font
+                lHeight = Math.Min(Math.Max(lList.PreferredHeight, lList.ItemHeight) + lList.Height - lList.ClientSize.Height, 300)
+            End If
             Dim lHost As New ToolStripControlHost(mListControl)
             lHost.Margin = Padding.Empty
             lHost.AutoSize = False

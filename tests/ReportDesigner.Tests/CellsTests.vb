@@ -67,7 +67,7 @@ Public Class CellsTests
     End Sub
 
     ''' <summary>
-    ''' Finish keeps the chart dialog's settings and Cancel drops them; neither asks to save.
+    ''' Finish keeps the chart dialog's settings and Cancel drops them; neither asks to save. The close box asks.
     ''' </summary>
     <Fact>
     Public Sub ChartDialogFinishSavesAndCancelDiscardsWithoutAsking()
@@ -79,19 +79,21 @@ Public Class CellsTests
                                                                  ClickMenu(lCell.getContextMenu, "Insert Chart")
                                                                  Dim lChart As RDCellComponent = RDReportCommon.cRDCellComponent(lCell.Components(lCell.Components.Count))
                                                                  com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay = ""
-                                                                 For Each lButton As String In {"cmdFinish", "cmdCancel"}
+                                                                 ' the window's close box last: it asks, and Yes keeps the settings as Finish does
+                                                                 For Each lButton As String In {"cmdFinish", "cmdCancel", "Close"}
                                                                      com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
                                                                      WhenDialog(Sub(iForm)
                                                                                     com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
+                                                                                    com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "YES"
                                                                                     Dim lDialog As RDfChartDialog = CType(iForm, RDfChartDialog)
                                                                                     lDialog.ocxChartControl.SetProperty("GlobalSettings", "ColorPalette", lButton)
-                                                                                    CType(lDialog.Controls.Find(lButton, True).Single, Button).PerformClick()
+                                                                                    If lButton = "Close" Then lDialog.Close() Else CType(lDialog.Controls.Find(lButton, True).Single, Button).PerformClick()
                                                                                 End Sub)
                                                                      ClickMenu(lChart.getContextMenu, "Edit Chart")
-                                                                     lSeen.Add(lChart.ChartXML.Contains("cmdFinish") & " " & lChart.ChartXML.Contains("cmdCancel") & " " & com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay)
+                                                                     lSeen.Add(lChart.ChartXML.Contains(lButton) & " " & com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay.StartsWith("QUESTION"))
                                                                  Next
                                                              End Sub, "NO")
-        Assert.Equal({"True False ", "True False "}, lSeen)
+        Assert.Equal({"True False", "False False", "True True"}, lSeen)
     End Sub
 
     <Fact>

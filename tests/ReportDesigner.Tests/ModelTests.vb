@@ -40,6 +40,8 @@ Public Class ModelTests
         DesignerSession.WhileShown(Sub() lDesigner.Run("KM_ENTERPRISEREPORTING", ""),
                                    Sub(iController)
                                        iController.RDControl.InsertSection("static")
+                                       ' the new section renamed, as its property page names it
+                                       iController.Report.Blocks.Values.Cast(Of RDBlock).Single(Function(iBlock) iBlock.BlockType = "static").Name = "Title TD"
                                        lSaved = Layout(iController.Report)
                                        ' The save dialog is modal: the file name is typed into it and Save pressed.
                                        DesignerSession.WhenDialog(Sub(lForm)
@@ -57,6 +59,7 @@ Public Class ModelTests
             Assert.True(File.Exists(Path.Combine(lFolder, "sales" & lSuffix & ".xml")), lSuffix)
         Next
         Assert.Contains("Total", lSaved)
+        Assert.Contains("Title TD static", lSaved)
         Assert.Equal(lSaved, lOpened)
     End Sub
 
