@@ -783,6 +783,24 @@ Public Class RDBlock : Inherits RDbElement
         End Get
     End Property
 
+    ''' <summary>
+    ''' After rows or columns were added or removed: lets the coordinates follow (a change notice
+    ''' without redraw), then brings the merges of the block's row patterns in line with them. A
+    ''' pattern spanning several rows is updated once, and with events suppressed, so a single
+    ''' redraw by the caller follows.
+    ''' </summary>
+    Friend Sub UpdateMergeInformation()
+        RDReportCommon.OnElementChanged(RDCommon.RedrawMode.None, Me, Nothing)
+        Dim lRowPatterns As New RDRowpatterns
+        For Each lRow As RDRow In GetRows.Values
+            If Not lRowPatterns.ContainsValue(lRow.GetRowPattern) Then lRowPatterns.Add(lRow.GetRowPattern)
+        Next
+        Dim lWasSuppressed As Boolean = RDCommon.SuppressEvents
+        RDCommon.SuppressEvents = True
+        lRowPatterns.UpdateMergeInformation()
+        RDCommon.SuppressEvents = lWasSuppressed
+    End Sub
+
     Public Overrides ReadOnly Property GetChildCollection() As IRD_Elements
         Get
             ' Dynamic blocks expose their groups directly; other types delegate to the section. An

@@ -569,7 +569,7 @@ Partial Public Class RDRowpattern
         ' The row is removed by its PositionInCollection, so that value must match its key in the
         ' collection.
         pRow_Coll.Remove(iRdRow.PositionInCollection)
-        UpdateMergesOfBlock()
+        GetCorrespondingBlock.UpdateMergeInformation()
 
         'Instantiate Command Pattern
         Dim iCommand As New RDCommand.DeleteRow(iRdRow)

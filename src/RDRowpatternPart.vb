@@ -303,22 +303,6 @@ Partial Public Class RDRowpattern
     End Sub
 
     ''' <summary>
-    ''' After rows were added or removed: lets the coordinates follow (a change notice without
-    ''' redraw), then brings the merges of every row pattern of the block in line with them.
-    ''' </summary>
-    Private Sub UpdateMergesOfBlock()
-        Dim lSuppress As Boolean = SuppressEvents
-        OnElementChanged(RedrawMode.None, GetCorrespondingBlock, Nothing)
-        Dim lRowPatterns As New RDRowpatterns
-        For Each lRow As RDRow In GetCorrespondingBlock.GetRows.Values
-            If Not lRowPatterns.ContainsValue(lRow.GetRowPattern) Then lRowPatterns.Add(lRow.GetRowPattern)
-        Next
-        SuppressEvents = True
-        lRowPatterns.UpdateMergeInformation()
-        SuppressEvents = lSuppress
-    End Sub
-
-    ''' <summary>
     ''' Asks for a number of rows and a direction and inserts that many rows above or below
     ''' position iPos, each a copy of iRowToCopy.
     ''' </summary>
@@ -343,7 +327,7 @@ Partial Public Class RDRowpattern
             InsertRow(iRow, iRowToCopy, lForm.Direction, lPos)
         Next
         SuppressEvents = lSuppress
-        UpdateMergesOfBlock()
+        GetCorrespondingBlock.UpdateMergeInformation()
         OnElementChanged(RedrawMode.All, GetCorrespondingBlock, Nothing)
     End Sub
 
