@@ -897,8 +897,9 @@ Namespace Syncfusion.Windows.Forms.Grid
             Dim lPoint As Point = PointToClient(CType(sender, Control).PointToScreen(e.Location))
             mHostedClick = (ModifierKeys And (Keys.Control Or Keys.Shift)) = Keys.None
             Dim lRow, lCol As Integer
-            Dim lOnlySelected As Boolean = mHostedClick AndAlso mModel.Selections.Count = 1 AndAlso PointToRowCol(lPoint, lRow, lCol) AndAlso RangeAt(lRow, lCol) IsNot Nothing AndAlso mModel.Selections.Ranges(0).Info = RangeAt(lRow, lCol).Info
-            If Not lOnlySelected Then OnMouseDown(New MouseEventArgs(e.Button, 1, lPoint.X, lPoint.Y, e.Delta))
+            Dim lRange As GridRangeInfo = If(PointToRowCol(lPoint, lRow, lCol), RangeAt(lRow, lCol), Nothing)
+            Dim lOnlySelected As Boolean = lRange IsNot Nothing AndAlso mModel.Selections.Count = 1 AndAlso mModel.Selections.Ranges(0).Info = lRange.Info
+            If Not (mHostedClick AndAlso lOnlySelected) Then OnMouseDown(New MouseEventArgs(e.Button, 1, lPoint.X, lPoint.Y, e.Delta))
             mHostedClick = False
             mSelecting = False
         End Sub

@@ -179,7 +179,7 @@ Public Class CellsTests
                                                                  For Each lAlign As RDCellStyle.eHAlignVal In {RDCellStyle.eHAlignVal.Center, RDCellStyle.eHAlignVal.Right}
                                                                      SelectInPage(lLabel.Cell).FormatSetAlignment(lAlign)
                                                                      ' a click on the label that shows the cell in the grid
-                                                                     GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lLabel.Controls.Find("pctContent", True).Single(), {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                                                                     EditTests.PressPicture(lLabel, 5, 5)
                                                                      Dim lPreview As RDFormatCatalogCell = Descendants(lLabel.FindForm).OfType(Of RDFormatCatalogCell).Single(Function(iPreview) iPreview.Parent.Name = "pnlFormatContent")
                                                                      lShown.Add(lPreview.Format.HorizontalAlign.ToString)
                                                                  Next
@@ -217,7 +217,7 @@ Public Class CellsTests
                                                                  Dim lLabels As List(Of RDHierCellLabel) = Descendants(iController.RDControl).OfType(Of RDHierCellLabel).Take(2).ToList
                                                                  ' a click on the first cell's picture, then on the second's
                                                                  For Each lLabel As RDHierCellLabel In lLabels
-                                                                     EditTests.Raise(lLabel.Controls.Find("pctContent", True).Single(), "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                                                                     EditTests.PressPicture(lLabel, 5, 5)
                                                                  Next
                                                                  lBars.AddRange(lLabels.Select(Function(iLabel) iLabel.Controls.OfType(Of RDCellButtonBar).Count))
                                                              End Sub)
@@ -233,7 +233,7 @@ Public Class CellsTests
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
                                                                  Dim lLabel As RDHierCellLabel = Descendants(iController.RDControl).OfType(Of RDHierCellLabel).First(Function(iLabel) iLabel.Cell.Components.Count = 1)
                                                                  ' a click on the cell's field; Delete goes to the control the click focused, as the window hands a key
-                                                                 EditTests.Raise(lLabel.Controls.Find("pctContent", True).Single(), "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 20, lLabel.Height \ 2, 0))
+                                                                 EditTests.PressPicture(lLabel, 20, lLabel.Height \ 2)
                                                                  Dim lFocused As Control = Descendants(lLabel).Single(Function(iControl) iControl.Focused)
                                                                  ' a second press on the selected field keeps it the selection
                                                                  EditTests.Raise(lFocused, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))

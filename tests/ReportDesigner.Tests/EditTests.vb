@@ -33,6 +33,11 @@ Public Class EditTests
         GetType(Control).GetMethod(iMethod, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(iControl, New Object() {iArgs})
     End Sub
 
+    ''' <summary>Presses the left button on iLabel's cell picture at (iX, iY).</summary>
+    Friend Shared Sub PressPicture(ByVal iLabel As RDHierCellLabel, ByVal iX As Integer, ByVal iY As Integer)
+        Raise(iLabel.Controls.Find("pctContent", True).Single(), "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, iX, iY, 0))
+    End Sub
+
     ''' <summary>Presses the left button at iFrom, moves it to iTo and lets it go.</summary>
     Private Shared Sub Drag(ByVal iGrid As Control, ByVal iFrom As Point, ByVal iTo As Point)
         Raise(iGrid, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, iFrom.X, iFrom.Y, 0))

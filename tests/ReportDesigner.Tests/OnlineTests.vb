@@ -56,9 +56,9 @@ Public Class OnlineTests
                                        ' two cells and a field clicked, which changes nothing
                                        Dim lLabels As List(Of RDHierCellLabel) = DesignerSession.Descendants(iController.RDControl).OfType(Of RDHierCellLabel).Take(2).ToList
                                        For Each lLabel As RDHierCellLabel In lLabels
-                                           EditTests.Raise(lLabel.Controls.Find("pctContent", True).Single(), "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+                                           EditTests.PressPicture(lLabel, 1, 1)
                                        Next
-                                       EditTests.Raise(lLabels(1).Controls.Find("pctContent", True).Single(), "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 20, lLabels(1).Height \ 2, 0))
+                                       EditTests.PressPicture(lLabels(1), 20, lLabels(1).Height \ 2)
                                        ' Report > Close; a question whether to save would be cancelled and keep the report
                                        com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "CANCEL"
                                        iController.RDControl.startNewReport()
