@@ -648,7 +648,22 @@ Public Class RDColumn
 
         ' now we changed the complete document ...
         If Not RDCommon.SuppressEvents Then
-            GetCorrespondingBlock.UpdateMergeInformation()
+            RDReportCommon.OnElementChanged(RDCommon.RedrawMode.None, GetCorrespondingBlock, Nothing)
+
+            'Update Rowpatterns
+            Dim lRowpatterns As New RDRowpatterns
+            'Update RowPatternsCollection
+            Dim lRows As RDRows = GetCorrespondingBlock.GetRows
+            For Each lRow As RDRow In lRows.Values
+                If Not lRowpatterns.ContainsValue(lRow.GetRowPattern) Then
+                    lRowpatterns.Add(lRow.GetRowPattern)
+                End If
+            Next
+            lLastSuppressEvents = RDCommon.SuppressEvents
+            RDCommon.SuppressEvents = True
+            ' Merge recalculation runs with events suppressed, so a single redraw follows.
+            lRowpatterns.UpdateMergeInformation()
+            RDCommon.SuppressEvents = lLastSuppressEvents
 
             RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Data Or RDCommon.RedrawMode.Grid, GetCorrespondingBlock, Nothing)
         End If
@@ -749,12 +764,29 @@ Public Class RDColumn
 
     ''' <summary>
     ''' This restores the SuppressEvents value saved by the caller, so every caller that sets
-    ''' the flag must pass its saved value here.
+    ''' the flag must pass its saved value here. The parameter is then reused to save and
+    ''' restore the flag again around UpdateMergeInformation.
     ''' </summary>
     Private Sub UpdateMergesAndFireChange(ByVal lLastSuppressEvents As Boolean)
         RDCommon.SuppressEvents = lLastSuppressEvents
 
-        GetCorrespondingBlock.UpdateMergeInformation()
+        RDReportCommon.OnElementChanged(RDCommon.RedrawMode.None, GetCorrespondingBlock, Nothing)
+
+        'Update Rowpatterns
+        Dim lRowpatterns As New RDRowpatterns
+        'Update RowPatternsCollection
+        Dim lRows As RDRows = GetCorrespondingBlock.GetRows
+        ' Each distinct row pattern is collected once, so its merge information is recomputed
+        ' once even when many rows share it.
+        For Each lRow As RDRow In lRows.Values
+            If Not lRowpatterns.ContainsValue(lRow.GetRowPattern) Then
+                lRowpatterns.Add(lRow.GetRowPattern)
+            End If
+        Next
+        lLastSuppressEvents = RDCommon.SuppressEvents
+        RDCommon.SuppressEvents = True
+        lRowpatterns.UpdateMergeInformation()
+        RDCommon.SuppressEvents = lLastSuppressEvents
 
         RDReportCommon.OnElementChanged(RDCommon.RedrawMode.Data Or RDCommon.RedrawMode.Selection, GetCorrespondingBlock, Nothing)
     End Sub

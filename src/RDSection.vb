@@ -924,7 +924,20 @@ Public Class RDSection
 
         ' A change notice without redraw comes first. The full redraw follows only after the merge
         ' information is rebuilt.
-        Me.GetCorrespondingBlock.UpdateMergeInformation()
+        RDReportCommon.OnElementChanged(RDCommon.RedrawMode.None, Me.GetCorrespondingBlock, Nothing)
+
+        ' A pattern spanning several rows appears once per row, so patterns are collected without
+        ' duplicates before merge information is updated for the whole block.
+        Dim lRowPatterns As New RDRowpatterns
+        Dim lRows As RDRows = Me.GetCorrespondingBlock.GetRows
+        Dim lRow As RDRow
+        For Each lRow In lRows.Values
+            If Not lRowPatterns.ContainsValue(lRow.GetRowPattern) Then lRowPatterns.Add(lRow.GetRowPattern)
+        Next
+        lWasSuppressed = RDCommon.SuppressEvents
+        RDCommon.SuppressEvents = True
+        lRowPatterns.UpdateMergeInformation()
+        RDCommon.SuppressEvents = lWasSuppressed
 
         ' Update merge information
         RDReportCommon.OnElementChanged(RDCommon.RedrawMode.All, Me.GetCorrespondingBlock, Nothing)
@@ -1602,7 +1615,20 @@ Public Class RDSection
 
         ' Update merge information for all block
         ' A Report element has been changed
-        Me.GetCorrespondingBlock.UpdateMergeInformation()
+        RDReportCommon.OnElementChanged(RDCommon.RedrawMode.None, Me.GetCorrespondingBlock, Nothing)
+
+        ' Patterns are collected without duplicates from all block rows, as in
+        ' ContextMenuCreateRule, before merge information is rebuilt.
+        Dim lRowPatterns As New RDRowpatterns
+        Dim lRows As RDRows = Me.GetCorrespondingBlock.GetRows
+        Dim lRow As RDRow
+        For Each lRow In lRows.Values
+            If Not lRowPatterns.ContainsValue(lRow.GetRowPattern) Then lRowPatterns.Add(lRow.GetRowPattern)
+        Next
+        lWasSuppressed = RDCommon.SuppressEvents
+        RDCommon.SuppressEvents = True
+        lRowPatterns.UpdateMergeInformation()
+        RDCommon.SuppressEvents = lWasSuppressed
         ' A Report element has been changed
         RDReportCommon.OnElementChanged(RDCommon.RedrawMode.All, Me.GetCorrespondingBlock, Nothing)
     End Sub

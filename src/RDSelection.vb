@@ -1399,6 +1399,7 @@ Public Class RDSelection
 
         Dim ltxt As String
         Dim lRetval As Microsoft.VisualBasic.MsgBoxResult
+        Dim lNewRowPattern As RDRowpatterns
         Dim lsuppressevents As Boolean
         Dim lrowpattern As RDRowpattern
         Dim lmerge As Boolean
@@ -1457,7 +1458,22 @@ Public Class RDSelection
             RDCommon.SuppressEvents = lsuppressevents
             ' One change notification is raised after all deletions instead of one per row or
             ' column.
-            Me.GetCorrespondingBlock.UpdateMergeInformation()
+            RDReportCommon.OnElementChanged(RDCommon.RedrawMode.None, Me.GetCorrespondingBlock)
+
+            'Update merge information
+            lNewRowPattern = New RDRowpatterns
+            Dim lblockrow As RDRow
+            For Each lblockrow In Me.GetCorrespondingBlock.GetRows.Values
+                ' Each distinct row pattern is added once, so merge information is recomputed once
+                ' per pattern after the deletion.
+                If Not lNewRowPattern.ContainsValue(lblockrow.GetRowPattern) Then
+                    lNewRowPattern.Add(lblockrow.GetRowPattern)
+                End If
+            Next
+            lsuppressevents = RDCommon.SuppressEvents
+            RDCommon.SuppressEvents = True
+            lNewRowPattern.UpdateMergeInformation()
+            RDCommon.SuppressEvents = lsuppressevents
 
 
             ' If the range's own row or column count matches the stored list, the whole report is
