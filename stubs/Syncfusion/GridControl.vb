@@ -693,7 +693,7 @@ Namespace Syncfusion.Windows.Forms.Grid
 #Region "Mouse"
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
             MyBase.OnMouseDown(e)
-            If CanFocus AndAlso Not mHostedClick Then Focus()
+            If CanFocus Then Focus()
             Dim lArgs As New Syncfusion.Windows.Forms.CancelMouseEventArgs(e)
             RaiseEvent GridControlMouseDown(Me, lArgs)
             If lArgs.Cancel Then Return
@@ -889,8 +889,8 @@ Namespace Syncfusion.Windows.Forms.Grid
         End Sub
 
         ''' <summary>
-        ''' A click on a hosted control selects in the grid as a click on its cell would, before the control's own
-        ''' handlers run; a plain click leaves the focus to them, and on the cell that alone is selected changes nothing.
+        ''' A click on a hosted control focuses and selects in the grid as a click on its cell would, before the control's
+        ''' own handlers run (they may take the focus then); a plain click on the cell that alone is selected changes nothing.
         ''' </summary>
         Private Sub Hosted_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
             If mAllowSelection = GridSelectionFlags.None Then Return
@@ -904,10 +904,10 @@ Namespace Syncfusion.Windows.Forms.Grid
             mSelecting = False
         End Sub
 
-        ''' <summary>A key pressed in a hosted control is raised first as the grid's KeyDown; a key handled there goes no further.</summary>
+        ''' <summary>A key pressed in a hosted control goes first up to the form (the menu's shortcuts), then is raised as the grid's KeyDown; a key handled there goes no further.</summary>
         Protected Overrides Function ProcessKeyPreview(ByRef m As Message) As Boolean
-            If (m.Msg = &H100 OrElse m.Msg = &H104) AndAlso ProcessKeyEventArgs(m) Then Return True
-            Return MyBase.ProcessKeyPreview(m)
+            If MyBase.ProcessKeyPreview(m) Then Return True
+            Return (m.Msg = &H100 OrElse m.Msg = &H104) AndAlso ProcessKeyEventArgs(m)
         End Function
 #End Region
 

@@ -230,21 +230,34 @@ Public Class CellsTests
         Dim lSaid As String = Nothing
         Dim lLeft As Integer = -1
         Dim lSelected As Object = Nothing
+        Dim lPasted As Integer = -1
+        ' a key as the window hands it to iControl; Ctrl rides in the key's value, as no key is held here
+        Dim lKey As Action(Of Control, Keys) = Sub(iControl, iKeys) GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(iControl, {System.Windows.Forms.Message.Create(iControl.Handle, &H100, New IntPtr(iKeys), IntPtr.Zero)})
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
+                                                                 iController.RDControl.InsertSection("static")
                                                                  Dim lLabel As RDHierCellLabel = Descendants(iController.RDControl).OfType(Of RDHierCellLabel).First(Function(iLabel) iLabel.Cell.Components.Count = 1)
-                                                                 ' a click on the cell's field; Delete goes to the control the click focused, as the window hands a key
+                                                                 Dim lEmpty As RDHierCellLabel = Descendants(iController.RDControl).OfType(Of RDHierCellLabel).First(Function(iLabel) iLabel.Cell.Components.Count = 0)
+                                                                 ' a click on the cell's field; keys go to the control the click focused, as the window hands a key
                                                                  EditTests.PressPicture(lLabel, 20, lLabel.Height \ 2)
                                                                  Dim lFocused As Control = Descendants(lLabel).Single(Function(iControl) iControl.Focused)
+                                                                 ' the menu's shortcuts act first: Ctrl+C on the field, Ctrl+V on an empty cell pastes it there
+                                                                 lKey(lFocused, Keys.Control Or Keys.C)
+                                                                 EditTests.PressPicture(lEmpty, 20, lEmpty.Height \ 2)
+                                                                 lKey(Descendants(iController.RDControl).Single(Function(iControl) iControl.Focused), Keys.Control Or Keys.V)
+                                                                 lPasted = lEmpty.Cell.Components.Count
+                                                                 EditTests.PressPicture(lLabel, 20, lLabel.Height \ 2)
+                                                                 lFocused = Descendants(lLabel).Single(Function(iControl) iControl.Focused)
                                                                  ' a second press on the selected field keeps it the selection
                                                                  EditTests.Raise(lFocused, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
                                                                  lSelected = iController.RDControl.MainDocument.CurrentSelection.RDElement
                                                                  com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
                                                                  com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "YES"
-                                                                 GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lFocused, {System.Windows.Forms.Message.Create(lFocused.Handle, &H100, New IntPtr(Keys.Delete), IntPtr.Zero)})
+                                                                 lKey(lFocused, Keys.Delete)
                                                                  lSaid = com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay
                                                                  lLeft = lLabel.Cell.Components.Count
                                                                  com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
                                                              End Sub)
+        Assert.Equal(1, lPasted)
         Assert.IsAssignableFrom(Of RDCellComponent)(lSelected)
         Assert.Contains("Do you want to delete selected element?", lSaid)
         Assert.Equal(0, lLeft)
