@@ -34,7 +34,6 @@ Namespace Syncfusion.Windows.Forms.Grid
         Private mPressedRow As Integer = -1
         Private mPressedCol As Integer = -1
         Private mUserSelecting As Boolean
-        Private mHostedClick As Boolean
 #End Region
 
 #Region "Events"
@@ -895,12 +894,11 @@ Namespace Syncfusion.Windows.Forms.Grid
         Private Sub Hosted_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
             If mAllowSelection = GridSelectionFlags.None Then Return
             Dim lPoint As Point = PointToClient(CType(sender, Control).PointToScreen(e.Location))
-            mHostedClick = (ModifierKeys And (Keys.Control Or Keys.Shift)) = Keys.None
+            Dim lPlainClick As Boolean = (ModifierKeys And (Keys.Control Or Keys.Shift)) = Keys.None
             Dim lRow, lCol As Integer
             Dim lRange As GridRangeInfo = If(PointToRowCol(lPoint, lRow, lCol), RangeAt(lRow, lCol), Nothing)
             Dim lOnlySelected As Boolean = lRange IsNot Nothing AndAlso mModel.Selections.Count = 1 AndAlso mModel.Selections.Ranges(0).Info = lRange.Info
-            If Not (mHostedClick AndAlso lOnlySelected) Then OnMouseDown(New MouseEventArgs(e.Button, 1, lPoint.X, lPoint.Y, e.Delta))
-            mHostedClick = False
+            If Not (lPlainClick AndAlso lOnlySelected) Then OnMouseDown(New MouseEventArgs(e.Button, 1, lPoint.X, lPoint.Y, e.Delta))
             mSelecting = False
         End Sub
 
