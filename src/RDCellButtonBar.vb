@@ -296,6 +296,7 @@ Partial Public Class RDCellButtonBar
             ' when the drag has ended. The dragged data is the field's RDCellComponent.
             _mouseDown = False
             mDragging = True
+            RDReportCommon.DragSource = RDReportCommon.eDragSource.Grid
             Me.DoDragDrop(CastField(sender).Tag, System.Windows.Forms.DragDropEffects.Copy Or System.Windows.Forms.DragDropEffects.Move)
             mDragging = False
             RDReportCommon.DragSource = RDReportCommon.eDragSource.Grid
@@ -527,10 +528,10 @@ Partial Public Class RDCellButtonBar
             ' Keys the text editing above did not consume act on the selected field.
             If Not e.Handled Then
                 If e.KeyCode = Keys.Delete Then
-                    ' CurrentSelectedField is Shared, so this may be a field of another bar. It is
-                    ' cleared only when a field raises Leave.
+                    ' CurrentSelectedField is Shared and cleared only when a field raises Leave, so
+                    ' only a field of this cell is deleted.
                     Dim i = CurrentSelectedField
-                    If i Is Nothing Then Exit Sub
+                    If i Is Nothing OrElse Not pCell.Components.ContainsValue(i.Tag) Then Exit Sub
 
                     ' Holding Shift skips the confirmation.
                     If (Control.ModifierKeys And Keys.Shift) <> Keys.Shift Then

@@ -231,6 +231,7 @@ Public Class CellsTests
         Dim lLeft As Integer = -1
         Dim lSelected As Object = Nothing
         Dim lPasted As Integer = -1
+        Dim lKept As Integer = -1
         ' a key as the window hands it to iControl; Ctrl rides in the key's value, as no key is held here
         Dim lKey As Action(Of Control, Keys) = Sub(iControl, iKeys) GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(iControl, {System.Windows.Forms.Message.Create(iControl.Handle, &H100, New IntPtr(iKeys), IntPtr.Zero)})
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
@@ -255,12 +256,17 @@ Public Class CellsTests
                                                                  lKey(lFocused, Keys.Delete)
                                                                  lSaid = com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay
                                                                  lLeft = lLabel.Cell.Components.Count
+                                                                 ' then a cell selected by its edge, no field selected: Delete deletes nothing
+                                                                 EditTests.PressPicture(lEmpty, 2, lEmpty.Height \ 2)
+                                                                 lKey(Descendants(iController.RDControl).Single(Function(iControl) iControl.Focused), Keys.Delete)
+                                                                 lKept = lEmpty.Cell.Components.Count
                                                                  com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
                                                              End Sub)
         Assert.Equal(1, lPasted)
         Assert.IsAssignableFrom(Of RDCellComponent)(lSelected)
         Assert.Contains("Do you want to delete selected element?", lSaid)
         Assert.Equal(0, lLeft)
+        Assert.Equal(1, lKept)
     End Sub
 
 End Class
