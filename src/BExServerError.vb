@@ -55,7 +55,7 @@ Public Class BExServerError
                 Case analyzer.api.BExMessage.MessageType.I
                     lState = 1
                 Case analyzer.api.BExMessage.MessageType.A
-                    lState = 1
+                    lState = 2
                 Case analyzer.api.BExMessage.MessageType.S
                     lState = 3
                 Case analyzer.api.BExMessage.MessageType.X
