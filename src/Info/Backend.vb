@@ -191,7 +191,7 @@ Public Class Message
     Else
       lReturnValue = MsgBox(lMessage, MsgBoxStyle.Exclamation, lTitle)
     End If
-    If (RDCommon.Trace.Recorder.RecordTrace) Then Log.Trace.Unit.SomethingToSay = "ERROR: " & lTitle & "-" & lMessage
+    If (RDCommon.Trace.Recorder.RecordTrace) Then Log.Trace.Unit.SomethingToSay = "WARNING: " & lTitle & "-" & lMessage
     Return lReturnValue
   End Function
 
@@ -203,7 +203,7 @@ Public Class Message
     Else
       lReturnValue = MsgBox(lMessage, MsgBoxStyle.Information, lTitle)
     End If
-    If (RDCommon.Trace.Recorder.RecordTrace) Then Log.Trace.Unit.SomethingToSay = "ERROR: " & lTitle & "-" & lMessage
+    If (RDCommon.Trace.Recorder.RecordTrace) Then Log.Trace.Unit.SomethingToSay = "INFO: " & lTitle & "-" & lMessage
     Return lReturnValue
   End Function
 
@@ -223,7 +223,7 @@ Public Class Message
     If (RDCommon.Trace.Recorder.RecordTrace) Then
       ' The returned value is stored so a recorded session can be replayed as scripted input.
       RDCommon.Trace.Recorder.AddTraceInfo(lReturnValue)
-      Log.Trace.Unit.SomethingToSay = "INPUT: " & lTitle & "-" & lMessage & "-" & Log.Trace.Unit.InputString
+      Log.Trace.Unit.SomethingToSay = "INPUT: " & lTitle & "-" & lMessage & "-" & lReturnValue
     End If
     Return lReturnValue
   End Function
