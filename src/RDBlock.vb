@@ -1340,11 +1340,11 @@ Public Class RDBlock : Inherits RDbElement
         Log.Debug.Assert(Not iElement Is Nothing, "RDSelection is Nothing", "")
         Dim lOuterRange As New RDRange(Me)
         Dim lSize As Size = iElement.Size
-        ' The bounds check uses the unclamped start. For example, start Left 0 with width 5 gives
-        ' 0+5-1 = 4, which passes against a block whose right edge is 5. The range built below
+        ' The bounds check uses the start raised to at least 1. For example, start Left 0 with width
+        ' 5 gives 1+5-1 = 5, which fits a block whose right edge is 5. The range built below
         ' then spans columns 1 to 5.
-        If iStartingCoordinates.Left + lSize.Width - 1 > lOuterRange.GetCoordinates.Right OrElse _
-           iStartingCoordinates.Top + lSize.Height - 1 > lOuterRange.GetCoordinates.Bottom Then
+        If Math.Max(iStartingCoordinates.Left, 1) + lSize.Width - 1 > lOuterRange.GetCoordinates.Right OrElse _
+           Math.Max(iStartingCoordinates.Top, 1) + lSize.Height - 1 > lOuterRange.GetCoordinates.Bottom Then
 
             Return Nothing
         Else
