@@ -652,7 +652,7 @@ Public Class RDCellStyle
                 Case RDCellStyle.eVAlignVal.Bottom
                     tDescription &= RDCommon.GetTextFromBW("450", "Bottom") ' "Bottom"
                 Case RDCellStyle.eVAlignVal.Middle
-                    tDescription &= RDCommon.GetTextFromBW("337", "Middle") '"Middle"
+                    tDescription &= RDCommon.GetTextFromBW("340", "Middle") '"Middle"
                 Case RDCellStyle.eVAlignVal.Top
                     tDescription &= RDCommon.GetTextFromBW("449", "Top") ' "Top"
                 Case Else
