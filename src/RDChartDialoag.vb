@@ -43,6 +43,7 @@ Public Class RDChartDialoag
             AxChartControl2.SetCustomizing(lCustomizingXml)
         End If
         AxChartControl2.RaiseWizard()
+        Me.cmdBack.Enabled = False
     End Sub
 
     Private Sub cmdNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNext.Click
