@@ -678,6 +678,7 @@ Public Class RDColumn
     End Sub
 
     Private Sub InsertColumns(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim bLastSuppressEvents As Boolean = RDCommon.SuppressEvents
         Try
             Dim frm As New frmInsertRowsCols
             frm.InsertionType = frmInsertRowsCols.eInsertionType.Columns
@@ -692,7 +693,7 @@ Public Class RDColumn
             End If
             If DialogResult = System.Windows.Forms.DialogResult.OK Then
                 If RDCommon.Trace.Recorder.RecordTrace Then RDCommon.Trace.Recorder.AddTraceInfo(frm.NumberOfRowsCols & "\" & frm.Direction.ToString)
-                Dim bLastSuppressEvents As Boolean = RDCommon.SuppressEvents
+                bLastSuppressEvents = RDCommon.SuppressEvents
                 RDCommon.SuppressEvents = True
                 ' These initial values are always overwritten by the form before they are
                 ' used.
@@ -725,16 +726,17 @@ Public Class RDColumn
             End If
         Catch exc As Exception
             Log.Trace.Exception(exc, Nothing)
+            RDCommon.SuppressEvents = bLastSuppressEvents
         End Try
     End Sub
 
 
     Private Sub InsertColumnLocal(ByVal iDirection As RDReportCommon.InsertDirection)
+        Dim bLastSuppressEvents As Boolean = RDCommon.SuppressEvents
         Try
             RDReportCommon.OnStartProcessing()
             RDReportCommon.OnCurrentOperationChanged(RDCommon.GetTextFromBW("006", "Insert Column", "", "", "", ""), 0)
 
-            Dim bLastSuppressEvents As Boolean = RDCommon.SuppressEvents
             RDCommon.SuppressEvents = True
 
             InsertColumn(iDirection)
@@ -748,6 +750,7 @@ Public Class RDColumn
 
         Catch exc As Exception
             Log.Trace.Exception(exc, Nothing)
+            RDCommon.SuppressEvents = bLastSuppressEvents
         End Try
     End Sub
 
