@@ -23,10 +23,9 @@ Friend Class RDgGlobal
 
     Public Shared ReadOnly Property SPS() As Integer
         Get
-            ' Mid is 1-based, so this reads only the fifth character as a single digit. Versions
-            ' shorter than five characters, including the default "40", give an empty string, and
-            ' CInt throws.
-            SPS = CInt(Mid(pServerVersion, 5, 1))
+            ' Mid is 1-based, so this reads the digits from the fifth character on. Versions
+            ' shorter than five characters, including the default "40", give 0.
+            SPS = CInt(Val(Mid(pServerVersion, 5)))
         End Get
     End Property
 
@@ -79,8 +78,10 @@ Class RDColRowHandleArray
         ' Only the last handle is removed, so the Tags of the remaining handles stay contiguous.
         ' On an empty list nothing happens.
         If Me.Count > 0 Then
-            HostPanel.Controls.Remove(Me.Item(Count - 1))
+            Dim lHandle As Button = Me.Item(Count - 1)
+            HostPanel.Controls.Remove(lHandle)
             List.RemoveAt(Count - 1)
+            lHandle.Dispose()
         End If
     End Sub
 
@@ -315,8 +316,12 @@ Public Class RDBorder2
     End Property
 
     Public Sub Deserialize(ByVal iNode As XmlElement)
-        ' Only Color is read. Type and Weight keep their current values.
-        Dim lNode As XmlNode = iNode.SelectSingleNode("Color")
+        ' Type and Weight are read when present; otherwise they keep their current values.
+        Dim lNode As XmlNode = iNode.SelectSingleNode("Type")
+        If lNode IsNot Nothing Then pType = CInt(lNode.InnerText)
+        lNode = iNode.SelectSingleNode("Weight")
+        If lNode IsNot Nothing Then pWeight = CInt(lNode.InnerText)
+        lNode = iNode.SelectSingleNode("Color")
         pColor = RDReportCommon.ColorFromXmlNode(lNode)
     End Sub
 
