@@ -264,6 +264,8 @@ Public Class RDControl
 
   Public Sub OnElementChanged(ByVal iRedrawmode As RDCommon.RedrawMode, ByVal iElement As IRD_Element, _
                            ByVal iCommand As RDCommandObject)
+    Dim lSuppressEvents As Boolean = RDCommon.SuppressEvents
+    Dim lLayoutSuspended As Boolean = False
     Try
 
       If Me.IsDisposed Then
@@ -273,7 +275,6 @@ Public Class RDControl
       ' SuppressEvents stays True for the whole redraw so that handlers triggered by the view
       ' updates, such as tree AfterSelect, resizes and the formats grid, do nothing. Any new early
       ' exit before the restore below must also restore the saved value.
-      Dim lSuppressEvents As Boolean = RDCommon.SuppressEvents
       RDCommon.SuppressEvents = True
 
       If TypeOf iElement Is RDCell Then
@@ -347,6 +348,7 @@ Public Class RDControl
       End If
 
       Me.SuspendLayout()
+      lLayoutSuspended = True
 
 
       If (iRedrawmode And RDCommon.RedrawMode.Grid) = RDCommon.RedrawMode.Grid Then
@@ -379,6 +381,7 @@ Public Class RDControl
       ' end lower model part
       ' ************************************************************************
       Me.ResumeLayout()
+      lLayoutSuspended = False
 
 
       ' Listeners receive Nothing for a general redraw, or the element that changed.
@@ -390,6 +393,10 @@ Public Class RDControl
 
 
     Catch lExc As Exception
+      RDCommon.SuppressEvents = lSuppressEvents
+      If lLayoutSuspended Then
+        Me.ResumeLayout()
+      End If
       Log.Debug.Exception(lExc, Nothing)
     End Try
   End Sub
@@ -2139,6 +2146,7 @@ Public Class RDControl
 
     End If
 
+    lForm.Dispose()
   End Sub
 
   Public Sub EditDescription()
