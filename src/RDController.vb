@@ -254,9 +254,9 @@ Public Class RDController
         lTheme = userSelectedTheme IsNot Nothing
 
         'C Styles
-        If Not CheckThemeConsistency(userSelectedTheme.Styles(BExTheme.BExStyle.C_Style)) OrElse _
+        If lTheme AndAlso (Not CheckThemeConsistency(userSelectedTheme.Styles(BExTheme.BExStyle.C_Style)) OrElse _
              Not CheckThemeConsistency(userSelectedTheme.Styles(BExTheme.BExStyle.O_Style)) OrElse _
-              Not CheckThemeConsistency(userSelectedTheme.Styles(BExTheme.BExStyle.MR_Left_Style)) Then
+              Not CheckThemeConsistency(userSelectedTheme.Styles(BExTheme.BExStyle.MR_Left_Style))) Then
             ' If any of the three styles has no font, no theme is applied to any default style.
             ' OrElse stops at the first such style, so only one error is shown.
             lTheme = False
@@ -519,10 +519,12 @@ Public Class RDController
                                     RDCommon.GetTextFromBW("211", "Select Dataprovider", "", "", "", ""), lMessages)
                 Catch rExc As Exception
                     Log.Trace.Exception(rExc, "Open Save Services Failure")
+                    SetMouseCursor(False)
                     Return False
                 End Try
 
                 Call RDReportCommon.Controller.RDControl.Refresh()
+                SetMouseCursor(False)
                 If lResult IsNot Nothing Then
                     If lResult.SelectedObjectInfo.ObjTechName = "" Then
                         Call Message.Error(RDCommon.GetTextFromBW("211", "Insert Dataprovider", "", "", "", ""), RDCommon.GetTextFromBW("704", "Technical name missing.", "", "", "", ""))
@@ -1092,16 +1094,19 @@ Public Class RDController
                 Else
                     Message.Error("Authority Check", RDCommon.GetTextFromBW("701", "Error when loading report", "", "", "", ""))
                 End If
+                SetMouseCursor(False)
                 Exit Sub
             Else
                 ' Opening requires change authorization as well, because the report is then
                 ' enqueued for changing.
                 If lEPAR.DISPLAY_AUTH <> "X" Then
                     Message.Error("Error", RDCommon.GetTextFromBW("705", "No 'Display' Authorization for Report:", "", "", "", "") & " " & iReport)
+                    SetMouseCursor(False)
                     Exit Sub
                 End If
                 If lEPAR.CHANGE_AUTH <> "X" Then
                     Message.Error("Error", RDCommon.GetTextFromBW("706", "No 'Change' Authorization for Report:", "", "", "", "") & " " & iReport)
+                    SetMouseCursor(False)
                     Exit Sub
                 End If
             End If
@@ -1123,6 +1128,7 @@ Public Class RDController
                     Message.Error("Error", RDCommon.GetTextFromBW("701", "Error when loading report", "", "", "", ""))
                 End If
                 CreateReport(Nothing, True)
+                SetMouseCursor(False)
                 Exit Sub
             End If
 
@@ -1134,6 +1140,7 @@ Public Class RDController
             Report.IsNew = False
             ReleaseLock(iReport)
             CreateReport(Nothing, True)
+            SetMouseCursor(False)
             Exit Sub
         End Try
 
@@ -1141,6 +1148,7 @@ Public Class RDController
             Report.IsNew = False
             ReleaseLock(iReport)
             CreateReport(Nothing, True)
+            SetMouseCursor(False)
             Exit Sub
         End If
 
@@ -1718,6 +1726,7 @@ Public Class RDController
                 Exit Function
             End If
         Catch rExc As Exception
+            SetMouseCursor(False)
             Log.Debug.Exception(rExc, "Error when saving report")
             Return False
         End Try
