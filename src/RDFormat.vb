@@ -158,9 +158,9 @@ Public Class RDFormat
             Return True
         End Get
         Set(ByVal Value As Boolean)
-            ' be default
-            If Me.HasCellStyle Then Me.CellStyle.isDefaultFormat = True
-            If Me.HasTextStyle Then Me.TextStyle.isDefaultFormat = True
+            ' set default flag
+            If Me.HasCellStyle Then Me.CellStyle.isDefaultFormat = Value
+            If Me.HasTextStyle Then Me.TextStyle.isDefaultFormat = Value
         End Set
     End Property
 
@@ -734,6 +734,7 @@ Public Class RDFormat
             ' are not applied.
             If fEditor.Run Then
                 fEditor.ApplyChanges()
+                Return True
             End If
         Else
             Log.Debug.Fail("Nothing")
