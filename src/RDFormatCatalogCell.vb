@@ -45,6 +45,8 @@ Partial Public Class RDFormatCatalogCell
     Private mOldWidth As Integer = -1
     Private mOldHeight As Integer = -1
 
+    Private mToolTip As System.Windows.Forms.ToolTip = Nothing
+
 #Region "properties / constructor"
 
     Public Sub New()
@@ -198,8 +200,8 @@ Partial Public Class RDFormatCatalogCell
 #Region "public functions"
 
     Public Sub RenderContent()
+        Dim lOldSuppressEventsState As Boolean = RDCommon.SuppressEvents
         Try
-            Dim lOldSuppressEventsState As Boolean = RDCommon.SuppressEvents
             ' The previous value is kept and put back at the end, so a caller that had already set
             ' SuppressEvents keeps its own setting.
             RDCommon.SuppressEvents = True
@@ -241,6 +243,11 @@ Partial Public Class RDFormatCatalogCell
             End If
 
             ' eventing
+            RemoveHandler pnlComponent.MouseEnter, AddressOf RDFormatCatalogCell_MouseEnter
+            RemoveHandler pnlComponent.MouseLeave, AddressOf RDFormatCatalogCell_MouseLeave
+            RemoveHandler pnlComponent.MouseDown, AddressOf RDFormatCatalogCell_MouseDown
+            RemoveHandler pnlComponent.MouseUp, AddressOf RDFormatCatalogCell_MouseUp
+            RemoveHandler pnlComponent.MouseMove, AddressOf RDFormatCatalogCell_MouseMove
             AddHandler pnlComponent.MouseEnter, AddressOf RDFormatCatalogCell_MouseEnter ' new style
             AddHandler pnlComponent.MouseLeave, AddressOf RDFormatCatalogCell_MouseLeave
             AddHandler pnlComponent.MouseDown, AddressOf RDFormatCatalogCell_MouseDown
@@ -291,7 +298,11 @@ Partial Public Class RDFormatCatalogCell
                 End If
             End If
             If Me.mShowToolTip Then
+                If mToolTip IsNot Nothing Then
+                    mToolTip.Dispose()
+                End If
                 Dim tmpToolTip As New System.Windows.Forms.ToolTip
+                mToolTip = tmpToolTip
                 ' In milliseconds: 1,000,000 ms is about 16.7 minutes, so the tip stays up while
                 ' the pointer rests on the cell.
                 tmpToolTip.AutoPopDelay = 1000000
@@ -301,10 +312,10 @@ Partial Public Class RDFormatCatalogCell
                 FillToolTip(Me, tmpToolTip, tmptTooltip)
             End If
 
-            RDCommon.SuppressEvents = lOldSuppressEventsState
-
         Catch ex As Exception
             com.sap.bi.et.common.appl.Log.Debug.Exception(ex, Nothing)
+        Finally
+            RDCommon.SuppressEvents = lOldSuppressEventsState
         End Try
 
     End Sub
@@ -682,27 +693,27 @@ Partial Public Class RDFormatCatalogCell
         Select Case iOrientation
             Case RDReportCommon.eBorderOrientation.Top
                 If lFormat.CellStyle.BorderStyleTop <> RDCellStyle.eBorderStyle.None Then
-                    lFormat.SetBorder(iOrientation, False)
+                    lFormat.SetBorder(iOrientation, iStyle = RDCellStyle.eBorderStyle.None)
                 Else
-                    lFormat.SetBorder(iOrientation, False)
+                    lFormat.SetBorder(iOrientation, iStyle = RDCellStyle.eBorderStyle.None)
                 End If
             Case RDReportCommon.eBorderOrientation.Bottom
                 If lFormat.CellStyle.BorderStyleBottom <> RDCellStyle.eBorderStyle.None Then
-                    lFormat.SetBorder(iOrientation, False)
+                    lFormat.SetBorder(iOrientation, iStyle = RDCellStyle.eBorderStyle.None)
                 Else
-                    lFormat.SetBorder(iOrientation, False)
+                    lFormat.SetBorder(iOrientation, iStyle = RDCellStyle.eBorderStyle.None)
                 End If
             Case RDReportCommon.eBorderOrientation.Left
                 If lFormat.CellStyle.BorderStyleLead <> RDCellStyle.eBorderStyle.None Then
-                    lFormat.SetBorder(iOrientation, False)
+                    lFormat.SetBorder(iOrientation, iStyle = RDCellStyle.eBorderStyle.None)
                 Else
-                    lFormat.SetBorder(iOrientation, False)
+                    lFormat.SetBorder(iOrientation, iStyle = RDCellStyle.eBorderStyle.None)
                 End If
             Case RDReportCommon.eBorderOrientation.Right
                 If lFormat.CellStyle.BorderStyleTrail <> RDCellStyle.eBorderStyle.None Then
-                    lFormat.SetBorder(iOrientation, False)
+                    lFormat.SetBorder(iOrientation, iStyle = RDCellStyle.eBorderStyle.None)
                 Else
-                    lFormat.SetBorder(iOrientation, False)
+                    lFormat.SetBorder(iOrientation, iStyle = RDCellStyle.eBorderStyle.None)
                 End If
             ' All and None fan out to the four sides by calling this method again. Each side call
             ' runs the guard and its own OnElementChanged, so one such request redraws five times.
