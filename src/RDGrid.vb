@@ -401,7 +401,11 @@ Public Class RDGrid
         Log.Push(Log.Level.Moderate, "Grid Cell Double Click Click on " & e.ColIndex & " x " & e.RowIndex, Nothing)
         ' Grid row and column indexes are used directly as 1-based indexes into Rows and the row's
         ' cells.
-        RDReportCommon.cRDCell(RDReportCommon.cRDRow(Rows.Item(e.RowIndex)).getCells.Item(e.ColIndex)).RaiseEventDoubleClick()
+        Try
+            RDReportCommon.cRDCell(RDReportCommon.cRDRow(Rows.Item(e.RowIndex)).getCells.Item(e.ColIndex)).RaiseEventDoubleClick()
+        Catch eCellDoubleClick As Exception
+            Log.Debug.Exception(eCellDoubleClick, Nothing)
+        End Try
     End Sub
 
 #End Region
@@ -1478,6 +1482,9 @@ Public Class RDGrid
             ' The label cache is only recreated on an initial build. Otherwise existing
             ' RDHierCellLabel controls are reused by cell Guid, and their event handlers stay
             ' attached.
+            If Not mControlListHash Is Nothing Then
+                RemoveAllControlsOnGrid()
+            End If
             mControlListHash = New Hashtable
         End If
         ' Positions are always rebuilt, because rows and columns can shift between updates even
