@@ -8,6 +8,7 @@ Partial Class RDGridDyn
                 components.Dispose()
             End If
         End If
+        MyBase.Dispose(disposing)
     End Sub
 
     'Required by the Windows Form Designer
