@@ -267,6 +267,7 @@ Public Class RDGridDyn
 
         'Checks always to row 1 of Row Level rows. For this coll usually you have to choose row = 1
         'So at the moment there is only a problem for the section "Frame" - where row = 2 should be
+        Dim lSuppressEvents As Boolean = RDCommon.SuppressEvents
         Try
             '' F4759217: Wrong Handling with "one page report"
             ' updated next block
@@ -285,7 +286,6 @@ Public Class RDGridDyn
 
             ' we disable “ElementSelected” Event --> after refresh the Grid in method UpdateView is called ElementSelected 
             ' which would lead to a “deadlock” among two methods
-            Dim lSuppressEvents As Boolean = RDCommon.SuppressEvents
             RDCommon.SuppressEvents = True
 
             'gets the first leftmost Row from the RowPatern 1...
@@ -333,6 +333,7 @@ Public Class RDGridDyn
         Catch ex As Exception
             ' Click errors are logged and swallowed so the designer keeps running.
             Log.Debug.Exception(ex, Nothing)
+            RDCommon.SuppressEvents = lSuppressEvents
         End Try
 
     End Sub
