@@ -110,6 +110,7 @@ Public Class RDGroup
             mGroup = New RDGroup(Me)
             CType(mGroup, RDGroup).CreateFromQuery(Level + 1)
             pDetails.Add(mGroup)
+            GetCorrespondingBlock.Groups.Add(mGroup.Guid, mGroup)
         Else
             ConstructDimension()
         End If
@@ -141,7 +142,7 @@ Public Class RDGroup
             End If
         Else
             mGroup = New RDGroup(Me)
-            CType(mGroup, RDGroup).CreateFromQuery(Level + 1, , mNextLevelDim.HierarchyActive)
+            CType(mGroup, RDGroup).CreateFromQuery(Level + 1, , Not mNextLevelDim Is Nothing AndAlso mNextLevelDim.HierarchyActive)
             pDetails.Add(mGroup)
             GetCorrespondingBlock.Groups.Add(mGroup.Guid, mGroup)
         End If
