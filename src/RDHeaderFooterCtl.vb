@@ -48,6 +48,10 @@ Public Class RDHeaderFooterCtl
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
         AddHandler RDGridGlobals.ComponentClicked, AddressOf RDComponentClicked
+        MyBase.OnLoad(e)
+    End Sub
+    Private Sub RDHeaderFooterCtl_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Disposed
+        RemoveHandler RDGridGlobals.ComponentClicked, AddressOf RDComponentClicked
     End Sub
     Public Sub AdjustSpacerLeft(ByVal iWidth As Integer)
         Me.SuspendLayout()
@@ -60,7 +64,7 @@ Public Class RDHeaderFooterCtl
     Public Sub InsertHeaderFooter()
         Me.mnuCreateRowPattern_Click(Nothing, Nothing)
     End Sub
-    Private Sub RDComponentClicked(ByVal iComp As RDCellComponent)
+    Private Sub RDComponentClicked(ByVal iComp As IRD_Element)
 
     End Sub
     ''' <summary>
