@@ -423,6 +423,7 @@ Public Class RDPage
     Public Sub ClearOtherGrids(ByVal iReport As RDReport, ByVal iObject As IRD_Element, ByVal iRemove As Boolean)
         Me.SuspendLayout()
         If iObject Is Nothing Then
+            Me.ResumeLayout()
             Exit Sub
         End If
         Dim mControl As Control
@@ -613,6 +614,7 @@ Public Class RDPage
                 RemoveHandler CType(mControl, RDGridDyn).RdGrid1.Enter, AddressOf pGrid_GotFocus
                 mControl.Hide()
                 Me.Controls.Remove(mControl)
+                mControl.Dispose()
                 mControl = Nothing
             ElseIf TypeOf mControl Is RDGridStatic Then
                 CType(mControl, RDGridStatic).RDGrid1.RemoveAllControlsOnGrid()
@@ -622,6 +624,7 @@ Public Class RDPage
                 RemoveHandler CType(mControl, RDGridStatic).RDGrid1.Enter, AddressOf pGrid_GotFocus
                 mControl.Hide()
                 Me.Controls.Remove(mControl)
+                mControl.Dispose()
                 mControl = Nothing
             End If
             mIntCount = mIntCount - 1
