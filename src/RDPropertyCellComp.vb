@@ -130,8 +130,11 @@ Public Class RDPropertyCellComp
                 ' Without this guard, setting the height would run nmcHeight_ValueChanged, which
                 ' would rescale the width again.
                 InitializingJustNow = True
-                nmcHeight.Value = nmcHeight.Value * CType(ratio, Decimal)
-                InitializingJustNow = False
+                Try
+                    nmcHeight.Value = nmcHeight.Value * CType(ratio, Decimal)
+                Finally
+                    InitializingJustNow = False
+                End Try
                 cmpnt.ImageHeight = CInt(nmcHeight.Value)
             End If
             RDReportCommon.OnElementChanged(RDCommon.RedrawMode.RedrawElement, pRDbElement, Nothing)
@@ -149,8 +152,11 @@ Public Class RDPropertyCellComp
             cmpnt.ImageHeight = CInt(nmcHeight.Value)
             If chkKeepRatio.Checked Then
                 InitializingJustNow = True
-                nmcWidth.Value = nmcWidth.Value * CType(ratio, Decimal)
-                InitializingJustNow = False
+                Try
+                    nmcWidth.Value = nmcWidth.Value * CType(ratio, Decimal)
+                Finally
+                    InitializingJustNow = False
+                End Try
                 cmpnt.ImageWidth = CInt(nmcWidth.Value)
             End If
             RDReportCommon.OnElementChanged(RDCommon.RedrawMode.RedrawElement, pRDbElement, Nothing)
