@@ -183,7 +183,11 @@ Partial Public Class RDPropertyCellCompText
 
     Private Sub txtText_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) _
     Handles txtTextLocal.KeyPress, _
-            txtTextInput.KeyPress
+            txtTextInput.KeyPress, _
+            txtKeyLocal.KeyPress, _
+            txtKeyCentral.KeyPress, _
+            txtKeyBW3x.KeyPress, _
+            txtABAPReport.KeyPress
 
         ' Clears the flag set on Enter, so only the one Enter keystroke is swallowed.
         If mDoNotProcessPress Then
@@ -210,8 +214,8 @@ Partial Public Class RDPropertyCellCompText
 
         If e.KeyCode = Keys.Enter Then
             txtKey_Leave(sender, e)
-            ' The flag is cleared only by KeyPress of the two text boxes, so until then their
-            ' Leave handler does not save.
+            ' The flag is cleared by the KeyPress that follows in this key box, so the Enter
+            ' character is swallowed.
             mDoNotProcessPress = True
             e.Handled = True
         End If
@@ -250,7 +254,8 @@ Partial Public Class RDPropertyCellCompText
                 SetComboBoxText(lText)
                 SaveComponentText()
             Case RDCellComponent.eCustomTextType.ProgramText
-                If pComp.LangTextABAPReport.Key.Equals(txtKeyBW3x.Text) Then Exit Sub
+                If pComp.LangTextABAPReport.Key.Equals(txtKeyBW3x.Text) AndAlso _
+                   pComp.LangTextABAPReport.ReportName.Equals(txtABAPReport.Text) Then Exit Sub
                 ' The program text is fetched only when both key and program name are filled in.
                 If txtKeyBW3x.Text <> "" AndAlso txtABAPReport.Text <> "" Then
                     btnGetBW3xText_Click(Nothing, Nothing)
