@@ -192,8 +192,11 @@ Public Class RDPropertyChartComp
                 ' ImageWidth is already written at this point. If the scaled height falls outside
                 ' the control's range (Maximum 100000), the setter throws and only the width is
                 ' kept. CInt below rounds half to even.
-                Me.nmcHeight.Value *= CDec(iScalewidth)
-                InitializingJustNow = False
+                Try
+                    Me.nmcHeight.Value *= CDec(iScalewidth)
+                Finally
+                    InitializingJustNow = False
+                End Try
                 lRDCell.ImageHeight = CInt(Me.nmcHeight.Value)
             End If
             RDReportCommon.OnElementChanged(RDCommon.RedrawMode.opmNoRefreshCache, pRDbElement, Nothing)
@@ -219,8 +222,11 @@ Public Class RDPropertyChartComp
                 ' The flag suppresses nmcWidth_ValueChanged so the two handlers do not rescale
                 ' each other in a loop.
                 InitializingJustNow = True
-                Me.nmcWidth.Value *= CDec(iScaleHeight)
-                InitializingJustNow = False
+                Try
+                    Me.nmcWidth.Value *= CDec(iScaleHeight)
+                Finally
+                    InitializingJustNow = False
+                End Try
                 lRDCell.ImageWidth = CInt(Me.nmcWidth.Value)
             End If
             RDReportCommon.OnElementChanged(RDCommon.RedrawMode.opmNoRefreshCache, pRDbElement, Nothing)
