@@ -206,9 +206,15 @@ Public Class RDPropertyRDbElement
       End If
 
       ' The panel holds only one preview control at a time.
+      Do While Me.pnlFormatContent.Controls.Count > 0
+        Me.pnlFormatContent.Controls(0).Dispose()
+      Loop
       Me.pnlFormatContent.Controls.Clear()
       Me.pnlFormatContent.Controls.Add(formatCatalogCell)
     Else
+      Do While Me.pnlFormatContent.Controls.Count > 0
+        Me.pnlFormatContent.Controls(0).Dispose()
+      Loop
       Me.pnlFormatContent.Controls.Clear()
       Dim tmpLabel As System.Windows.Forms.Label = New System.Windows.Forms.Label
       tmpLabel.Text = RDCommon.GetTextFromBW("912", "Not Defined", "", "", "", "")
