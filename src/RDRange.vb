@@ -751,13 +751,13 @@ Public Class RDRange
             Dim lrdcolumns As New RDColumns
             llrcols = 1
             For lcolindex = llrcols To lnumbercols
-                lLastcolumn = New RDColumn(lcolstartcoord)
+                lLastcolumn = New RDColumn(lcolstartcoord + lcolindex - 1)
 
                 Dim lcc As Integer
 
                 For lcc = 1 To pCells.Count
                     lcell = cRDCell(pCells(lcc))
-                    If lcell.GetCoordinates.Left = llrcols Then
+                    If lcell.GetCoordinates.Left = lcolstartcoord + lcolindex - 1 Then
                         lLastcolumn.AddCell(lcell)
                     End If
                 Next
