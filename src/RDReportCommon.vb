@@ -389,10 +389,10 @@ Public Class RDReportCommon
     ''' <summary>BEx Report Designer: Representation dimension of type key figure(of a specific query)</summary>
     Friend Shared Property KeyFigDimension(ByVal iQuerID As String) As RDDimension
         Get
-            Return DirectCast(pQueries(iQuerID), RDQuery).KeyFigDimension
+            Return DirectCast(pQueries(CInt(iQuerID)), RDQuery).KeyFigDimension
         End Get
         Set(ByVal iValue As RDDimension)
-            DirectCast(pQueries(iQuerID), RDQuery).KeyFigDimension = iValue
+            DirectCast(pQueries(CInt(iQuerID)), RDQuery).KeyFigDimension = iValue
         End Set
     End Property
     ' Flatlist and groups switch
@@ -802,10 +802,10 @@ Public Class RDReportCommon
     ''' anything throws.
     ''' </summary>
     Public Shared Function CreateBlockAndGenerateCatalogBWFieldsAndFilterElementsForQuery(ByVal iQuery As RDQuery, ByVal iKeepBlockInCollections As Boolean) As RDBlock
+        Dim lSuppressed As Boolean = rdcommon.SuppressEvents()
         Try
             Dim lBlock As New RDBlock("dynamic")
 
-            Dim lSuppressed As Boolean = rdcommon.SuppressEvents()
             rdcommon.SuppressEvents() = True
             lBlock.CreateFromQuery(iQuery)
 
@@ -826,6 +826,7 @@ Public Class RDReportCommon
             Return lBlock
         Catch ex As Exception
             Log.Trace.Exception(ex, Nothing)
+            rdcommon.SuppressEvents() = lSuppressed
             Return Nothing
         End Try
     End Function
@@ -1308,6 +1309,7 @@ Public Class RDReportCommon
             ' Keyed by a running counter, so the values come back in component order. An expander
             ' image takes its own key before the text of the same field.
             Dim lComponentInfo As New SortedList
+            Dim lThumbnails As New ArrayList
             Dim lComponentInfo2 As ComponentInformation
             Dim lCount As Integer = 1
 
@@ -1354,6 +1356,7 @@ Public Class RDReportCommon
                         Log.Debug.Assert(lComponentInfo2.mImage.Width = lComponent.ImageWidth, "width mismatch", "")
                         Log.Debug.Assert(lComponentInfo2.mImage.Height = lComponent.ImageHeight, "height mismatch", "")
                         lComponentInfo.Add(lCount, lComponentInfo2)
+                        lThumbnails.Add(lComponentInfo2.mImage)
                     Case RDCellComponent.eComponentType.ExpanderImage
                         lComponentInfo.Add(lCount, ComponentInfoExpanderImage())
                     Case Else
@@ -1465,7 +1468,7 @@ Public Class RDReportCommon
             g.FillRectangle(lBrush, lWidth0, lHeight0, lWidth1 - lWidth0, lStyle.PaddingTop)
             g.FillRectangle(lBrush, lWidth0, lHeight0, lStyle.PaddingLead, lHeight1 - lHeight0)
             g.FillRectangle(lBrush, lRight, lHeight0, lStyle.PaddingTrail, lHeight1 - lHeight0)
-            g.FillRectangle(lBrush, lWidth0, lHeight1, lWidth1 - lWidth0, lStyle.PaddingBottom)
+            g.FillRectangle(lBrush, lWidth0, lHeight1 - lStyle.PaddingBottom, lWidth1 - lWidth0, lStyle.PaddingBottom)
 
             ' At verbose trace level every rendered cell is also written as a PNG named after its
             ' coordinates into the bw folder under the temp path. The folder must exist for the
@@ -1486,6 +1489,12 @@ Public Class RDReportCommon
             If Not mImageCache.Contains(lKey) Then
                 mImageCache.Add(lKey, lBitmap)
             End If
+
+            For Each lThumb As Image In lThumbnails
+                lThumb.Dispose()
+            Next
+            lBrush.Dispose()
+            g.Dispose()
 
             Return lBitmap
 
@@ -1534,16 +1543,16 @@ Public Class RDReportCommon
         Dim lBrush As New SolidBrush(iFillColor)
 
         g.FillRectangle(lBrush, 0, 0, lBitmap.Width, lBitmap.Height)
-        lBrush = New SolidBrush(iLeftColor)
+        lBrush.Color = iLeftColor
         g.FillRectangle(lBrush, 0, 0, iSelectionWidth, lBitmap.Height)
         If iWithTopBottom Then
-            lBrush = New SolidBrush(iHorColor)
+            lBrush.Color = iHorColor
             g.FillRectangle(lBrush, 0, 0, lBitmap.Width, 2)
-            lBrush = New SolidBrush(iHorColor)
             g.FillRectangle(lBrush, 0, lBitmap.Height - 2, lBitmap.Width, 2)
-            lBrush = New SolidBrush(iHorColor)
             g.FillRectangle(lBrush, lBitmap.Width - 2, 0, 2, lBitmap.Height)
         End If
+        lBrush.Dispose()
+        g.Dispose()
         Return lBitmap
 
 
