@@ -389,9 +389,9 @@ Public Class RDResultSetContext
                     ColDimensions.Add(l_Dimension, l_Dimension.InfoObject)
                 Else
                     Log.Debug.Fail("ResultSetContext Deserialization: Dimension not found: " + node.InnerText, "")
-                    ' Leaves the sub at the first unknown dimension. Members, Rule, HierNode, the
-                    ' attribute, IsDataCell and the presentation then stay as they were.
-                    Exit Sub
+                    ' An unknown dimension is skipped. Members keyed to it are logged and skipped
+                    ' below.
+                    Continue For
                 End If 'Not l_Dimension Is Nothing
             Next 'node
 
