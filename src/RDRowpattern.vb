@@ -573,7 +573,7 @@ Partial Public Class RDRowpattern
 
         'Instantiate Command Pattern
         Dim iCommand As New RDCommand.DeleteRow(iRdRow)
-        Dim commandObject As New RDCommandObject(Me, "Delete Row", "DeleteRow", "ContextMenuInsertRowClick", iCommand.GetParams)
+        Dim commandObject As New RDCommandObject(Me, "Delete Row", "InsertRow", "DeleteRow", iCommand.GetParams)
         'compile Event args; the block, as the grid re-renders only the cells left in a row pattern
         OnElementChanged(Redrawmode.Both, GetCorrespondingBlock, commandObject)
     End Sub
