@@ -452,6 +452,7 @@ Public Class RDSection
             If lNewRowpattern.IsRule AndAlso lNewRowpattern.StructMember.Member = lBWMember.Member Then
                 Select Case MsgBox("xxx Do you want to overwrite Rule", MsgBoxStyle.OKCancel)
                     Case MsgBoxResult.Ok
+                        DeleteRowPattern(lNewRowpattern)
                         Exit For
                     Case Else
                         Exit Sub
@@ -488,7 +489,10 @@ Public Class RDSection
         RDCommon.SuppressEvents = True
         RDReportCommon.cRDRow(lNewRowpattern.GetRows.Item(1)).SetHeight(RDReportCommon.cRDRow(lCurrentRowPattern.GetRows.Item(1)).Height)
         RDCommon.SuppressEvents = False
-        RowPatterns.Add(Me.RowPatterns.Count + 1, lNewRowpattern)
+        Me.GetCorrespondingBlock.addRowPattern(lNewRowpattern)
+        lNewRowpattern.SetPositionInCollection(RowPatterns.Count + 1)
+        AddHandler lNewRowpattern.DeleteRowPattern, AddressOf DeleteRowPattern
+        RowPatterns.Add(lNewRowpattern)
 
         ' Both views are redrawn so that the new rule shows in the grid and the tree.
         RDReportCommon.OnElementChanged(RDCommon.Redrawmode.Both, Nothing, Nothing)
