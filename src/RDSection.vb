@@ -1070,7 +1070,7 @@ Public Class RDSection
                         lRowMember = New RDMember(iDimension, lName, lSelectedValue.ValueLowInt)
 
                         If RDCommon.Trace.Recorder.RecordTrace Then
-                            RDCommon.Trace.Recorder.AddTraceInfo(lSelectedValue.ValueLowInt & "\" & lName)
+                            RDCommon.Trace.Recorder.AddTraceInfo(lName & "\" & lSelectedValue.ValueLowInt)
                         End If
 
                         Return lRowMember
