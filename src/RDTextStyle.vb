@@ -228,6 +228,7 @@ Partial Public Class RDTextStyle
                 Else
                     lFont = New System.Drawing.Font(Me.FontFamily, iSize, lStyle)
                 End If
+                lFont.Dispose()
                 Return Nothing
             Catch e As Exception
                 Return e
@@ -248,24 +249,28 @@ Partial Public Class RDTextStyle
                 'Check Regular style
                 Try
                     lFont = New System.Drawing.Font(Me.FontFamily, Me.FontSize)
+                    lFont.Dispose()
                     lStrRet &= " '" & RDCommon.GetTextFromBW("310", "Regular", "", "", "", "") & "'"
                 Catch ex As Exception
                 End Try
                 'Check Bold style
                 Try
                     lFont = New System.Drawing.Font(Me.FontFamily, Me.FontSize, System.Drawing.FontStyle.Bold)
+                    lFont.Dispose()
                     lStrRet &= " '" & RDCommon.GetTextFromBW("333", "Bold", "", "", "", "") & "'"
                 Catch ex As Exception
                 End Try
                 'Check Italic style
                 Try
                     lFont = New System.Drawing.Font(Me.FontFamily, Me.FontSize, System.Drawing.FontStyle.Italic)
+                    lFont.Dispose()
                     lStrRet &= " '" & RDCommon.GetTextFromBW("334", "Italic", "", "", "", "") & "'"
                 Catch ex As Exception
                 End Try
                 'Check Bold Italic style
                 Try
                     lFont = New System.Drawing.Font(Me.FontFamily, Me.FontSize, System.Drawing.FontStyle.Italic Or System.Drawing.FontStyle.Bold)
+                    lFont.Dispose()
                     lStrRet &= " '" & RDCommon.GetTextFromBW("333", "Bold", "", "", "", "") & " " & RDCommon.GetTextFromBW("334", "Italic", "", "", "", "") & "'"
                 Catch ex As Exception
                 End Try
@@ -303,6 +308,7 @@ Partial Public Class RDTextStyle
         'Check Regular style
         Try
             lFont = New System.Drawing.Font(Me.FontFamily, lFontSize)
+            lFont.Dispose()
             lRegular = True
             lstrStyles &= " '" & RDCommon.GetTextFromBW("310", "Regular", "", "", "", "") & "'"
         Catch ex As Exception
@@ -310,6 +316,7 @@ Partial Public Class RDTextStyle
         'Check Bold style
         Try
             lFont = New System.Drawing.Font(Me.FontFamily, lFontSize, System.Drawing.FontStyle.Bold)
+            lFont.Dispose()
             lBold = True
             lstrStyles &= " '" & RDCommon.GetTextFromBW("333", "Bold", "", "", "", "") & "'"
         Catch ex As Exception
@@ -317,6 +324,7 @@ Partial Public Class RDTextStyle
         'Check Italic style
         Try
             lFont = New System.Drawing.Font(Me.FontFamily, lFontSize, System.Drawing.FontStyle.Italic)
+            lFont.Dispose()
             lItalic = True
             lstrStyles &= " '" & RDCommon.GetTextFromBW("334", "Italic", "", "", "", "") & "'"
         Catch ex As Exception
@@ -324,6 +332,7 @@ Partial Public Class RDTextStyle
         'Check Bold Italic style
         Try
             lFont = New System.Drawing.Font(Me.FontFamily, lFontSize, System.Drawing.FontStyle.Italic Or System.Drawing.FontStyle.Bold)
+            lFont.Dispose()
             lBoldItalic = True
             lstrStyles &= " '" & RDCommon.GetTextFromBW("333", "Bold", "", "", "", "") & " " & RDCommon.GetTextFromBW("334", "Italic", "", "", "", "") & "'"
         Catch ex As Exception
@@ -1196,39 +1205,39 @@ Partial Public Class RDTextStyle
         Me.pTextColor = RDReportCommon.ColorFromHTML(iNode.SelectSingleNode("TextColor").InnerText)
         Me.pBackgroundColor = RDReportCommon.ColorFromHTML(iNode.SelectSingleNode("BackgroundColor").InnerText)
         Me.pWrapping = iNode.SelectSingleNode("Wrapping").InnerText = "True"
-        ' A missing UD attribute counts as user defined.
-        If iNode.SelectSingleNode("FontFamily").Attributes.GetNamedItem("UD") IsNot Nothing Then
-            Me.UserDefinedFontFamily = iNode.SelectSingleNode("FontFamily").Attributes.GetNamedItem("UD").Value = "True"
+        ' A missing RD attribute counts as user defined.
+        If iNode.SelectSingleNode("FontFamily").Attributes.GetNamedItem("RD") IsNot Nothing Then
+            Me.UserDefinedFontFamily = iNode.SelectSingleNode("FontFamily").Attributes.GetNamedItem("RD").Value = "True"
         Else
             Me.UserDefinedFontFamily = True
         End If
-        If iNode.SelectSingleNode("FontSize").Attributes.GetNamedItem("UD") IsNot Nothing Then
-            Me.UserDefinedFontSize = iNode.SelectSingleNode("FontSize").Attributes.GetNamedItem("UD").Value = "True"
+        If iNode.SelectSingleNode("FontSize").Attributes.GetNamedItem("RD") IsNot Nothing Then
+            Me.UserDefinedFontSize = iNode.SelectSingleNode("FontSize").Attributes.GetNamedItem("RD").Value = "True"
         Else
             Me.UserDefinedFontSize = True
         End If
-        If iNode.SelectSingleNode("FontStyle").Attributes.GetNamedItem("UD") IsNot Nothing Then
-            Me.UserDefinedFontStyle = iNode.SelectSingleNode("FontStyle").Attributes.GetNamedItem("UD").Value = "True"
+        If iNode.SelectSingleNode("FontStyle").Attributes.GetNamedItem("RD") IsNot Nothing Then
+            Me.UserDefinedFontStyle = iNode.SelectSingleNode("FontStyle").Attributes.GetNamedItem("RD").Value = "True"
         Else
             Me.UserDefinedFontStyle = True
         End If
-        If iNode.SelectSingleNode("FontWeight").Attributes.GetNamedItem("UD") IsNot Nothing Then
-            Me.UserDefinedFontWeight = iNode.SelectSingleNode("FontWeight").Attributes.GetNamedItem("UD").Value = "True"
+        If iNode.SelectSingleNode("FontWeight").Attributes.GetNamedItem("RD") IsNot Nothing Then
+            Me.UserDefinedFontWeight = iNode.SelectSingleNode("FontWeight").Attributes.GetNamedItem("RD").Value = "True"
         Else
             Me.UserDefinedFontWeight = True
         End If
-        If iNode.SelectSingleNode("TextColor").Attributes.GetNamedItem("UD") IsNot Nothing Then
-            Me.UserDefinedTextColor = iNode.SelectSingleNode("TextColor").Attributes.GetNamedItem("UD").Value = "True"
+        If iNode.SelectSingleNode("TextColor").Attributes.GetNamedItem("RD") IsNot Nothing Then
+            Me.UserDefinedTextColor = iNode.SelectSingleNode("TextColor").Attributes.GetNamedItem("RD").Value = "True"
         Else
             Me.UserDefinedTextColor = True
         End If
-        If iNode.SelectSingleNode("BackgroundColor").Attributes.GetNamedItem("UD") IsNot Nothing Then
-            Me.UserDefinedBackgroundColor = iNode.SelectSingleNode("BackgroundColor").Attributes.GetNamedItem("UD").Value = "True"
+        If iNode.SelectSingleNode("BackgroundColor").Attributes.GetNamedItem("RD") IsNot Nothing Then
+            Me.UserDefinedBackgroundColor = iNode.SelectSingleNode("BackgroundColor").Attributes.GetNamedItem("RD").Value = "True"
         Else
             Me.UserDefinedBackgroundColor = True
         End If
-        If iNode.SelectSingleNode("Wrapping").Attributes.GetNamedItem("UD") IsNot Nothing Then
-            Me.UserDefinedWrapping = iNode.SelectSingleNode("Wrapping").Attributes.GetNamedItem("UD").Value = "True"
+        If iNode.SelectSingleNode("Wrapping").Attributes.GetNamedItem("RD") IsNot Nothing Then
+            Me.UserDefinedWrapping = iNode.SelectSingleNode("Wrapping").Attributes.GetNamedItem("RD").Value = "True"
         Else
             Me.UserDefinedWrapping = True
         End If
