@@ -46,6 +46,7 @@ Public Class RDThreadController
     Private mInterruptOnElementChanged As Boolean = False
     Private mSuspendOnElementChanged As Boolean = False
     Private mInterruptOnElementChangedConfirmed As Boolean = False
+    Private mInterruptOnElementChangedBackgroundConfirmed As Boolean = False
     Private mElementInformationStack As New ArrayList
     Private mElementInformationStackBackground As New ArrayList
 
@@ -140,6 +141,7 @@ Public Class RDThreadController
     End Sub
 
     Private Sub RunPropertiesUpdate()
+        Try
         Do
             If mGoOnProperties And Not mSuspendProperties Then
                 mGoOnProperties = False
@@ -154,6 +156,11 @@ Public Class RDThreadController
                 Thread.Sleep(50)
             End If
         Loop
+        Catch ex As Exception
+            If Not mInterruptProperties Then
+                Log.Debug.Exception(ex, "Main exception in Properties Thread")
+            End If
+        End Try
         mInterruptPropertiesConfirmed = True
     End Sub
 
@@ -194,8 +201,8 @@ Public Class RDThreadController
                 If mInterruptTrees Then Exit Do
                 Thread.Sleep(50)
             End If
-            mInterruptTreesConfirmed = True
         Loop
+        mInterruptTreesConfirmed = True
     End Sub
 
     Public WriteOnly Property DelegForUpdateTrees() As DelegUpdateTrees
@@ -215,6 +222,7 @@ Public Class RDThreadController
     Public Sub InitOnElementChangedThread()
         mInterruptOnElementChanged = False
         mInterruptOnElementChangedConfirmed = False
+        mInterruptOnElementChangedBackgroundConfirmed = False
         mOnElementChangedThread = New Thread(AddressOf RunOnElementChanged1)
         mOnElementChangedThread.Name = "ReportDesigner OnElementChanged 1"
         mOnElementChangedThread.IsBackground = True
@@ -299,7 +307,7 @@ Public Class RDThreadController
             If mInterruptOnElementChanged Then Exit Do
             Thread.Sleep(50)
         Loop
-        mInterruptOnElementChangedConfirmed = True
+        mInterruptOnElementChangedBackgroundConfirmed = True
     End Sub
 
     Public WriteOnly Property DelegForOnElementChanged() As DelegOnElementChanged
@@ -374,7 +382,7 @@ Public Class RDThreadController
             stopped = stopped And mInterruptFormatsConfirmed
         End If
         If Not mOnElementChangedThread Is Nothing Then
-            stopped = stopped And mInterruptOnElementChangedConfirmed
+            stopped = stopped And mInterruptOnElementChangedConfirmed And mInterruptOnElementChangedBackgroundConfirmed
         End If
     End Function
 
