@@ -79,7 +79,7 @@ Partial Public Class RDTree : Inherits TreeViewAdv
     Private Sub TreeToStringRecursive(ByVal lNode As TreeNodeAdv, ByRef lTreeString As String)
         ' The replacements keep the text from breaking the tags. For example, "A<B & C>"
         ' becomes "A[B and C]".
-        lTreeString &= "<NODE TEXT=""" & lNode.Text.Replace("<", "[").Replace(">", "]").Replace("&", "and") & """ >" & vbNewLine
+        lTreeString &= "<NODE TEXT=""" & lNode.Text.Replace("<", "[").Replace(">", "]").Replace("&", "and").Replace("""", "'") & """ >" & vbNewLine
 
         Dim lObject As TreeNodeAdv
         For Each lObject In lNode.Nodes
@@ -112,7 +112,7 @@ Partial Public Class RDTree : Inherits TreeViewAdv
     ''' <param name="lTreeString"></param>
     ''' <remarks></remarks>
     Private Sub ContextMenuToStringRecursive(ByVal lNode As TreeNodeAdv, ByRef lTreeString As String)
-        lTreeString &= "<NODE TEXT=""" & lNode.Text.Replace("<", "[").Replace(">", "]").Replace("&", "and") & """ >" & vbNewLine
+        lTreeString &= "<NODE TEXT=""" & lNode.Text.Replace("<", "[").Replace(">", "]").Replace("&", "and").Replace("""", "'") & """ >" & vbNewLine
         ' A node without a Tag gets a context menu entry only when its text is "root".
         If lNode.Tag Is Nothing Then 'it is Report node
             If lNode.Text = "root" Then
@@ -182,11 +182,12 @@ Partial Public Class RDTree : Inherits TreeViewAdv
         Catch ex As Exception
             ' Building the message reads lCoordinates(lLevel) again. If that read fails too
             ' (missing level or Nothing array), the message shows "N/A" instead.
+            Dim lValue As String = "N/A"
             Try
-                Throw New Exception("Provided index for node on level " & lLevel & " is not correct. Value: " & lCoordinates(lLevel))
+                lValue = lCoordinates(lLevel)
             Catch ex1 As Exception
-                Throw New Exception("Provided index for node on level " & lLevel & " is not correct. Value: N/A")
             End Try
+            Throw New Exception("Provided index for node on level " & lLevel & " is not correct. Value: " & lValue)
         End Try
 
         Dim lCounter As Integer = 1
