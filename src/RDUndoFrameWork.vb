@@ -87,13 +87,14 @@ Public Class RDUndoFrameWork
             For i = 0 To iIndex
                 MoveAction(iFromStack, iToStack, False)
             Next
-            RDCommon.SuppressEvents = lSave
-            RDReportCommon.OnUndoStackChanged()
-            RDReportCommon.OnElementChanged(RDCommon.RedrawMode.RedrawAll, Nothing, Nothing)
 
         Catch e As Exception
             ' Clears the flag so that later AddUndo calls record again.
             pUndoing = False
+        Finally
+            RDCommon.SuppressEvents = lSave
+            RDReportCommon.OnUndoStackChanged()
+            RDReportCommon.OnElementChanged(RDCommon.RedrawMode.RedrawAll, Nothing, Nothing)
         End Try
 
     End Sub
