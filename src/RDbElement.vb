@@ -223,6 +223,12 @@ Public MustInherit Class RDbElement
 				Else
 					'get format from parent
 					Dim lFormat As RDFormat = Me.MasterFormat
+					If lFormat Is Nothing Then
+						lFormat = New RDFormat
+						lFormat.CellStyle = RDReportCommon.DefaultDetailCellStyle.Clone(False)
+						lFormat.TextStyle = RDReportCommon.DefaultDetailTextStyle.Clone
+						lFormat.OwnerElement = Me
+					End If
 					' Leaf elements mark their format so that a parent's loop above accepts it
 					' as coming from a cell or a component.
 					If TypeOf Me Is RDCell Then
@@ -1147,6 +1153,10 @@ Public MustInherit Class RDbElement
 				If iClone Then
 					'When a style is only used temporary. do a clone and work with the clone
 					lTextStyle = lTextStyle.Clone
+					Dim lTextStyleAttr As Xml.XmlNode = lChildNode1.Attributes.GetNamedItem("TextStyle")
+					If lTextStyleAttr IsNot Nothing Then
+						lTextStyleAttr.Value = lTextStyle.Guid
+					End If
 				End If
 
 				RDReportCommon.RDFormats.AddFormat(lTextStyle)
