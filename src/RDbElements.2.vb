@@ -14,6 +14,7 @@ Public Class RDCells
 
 
             ' The first row is every cell sharing the Top of item 1.
+            If Me(1) Is Nothing Then Return 0
             lTop = RDReportCommon.cRDCell(Me(1)).GetCoordinates.Top
             For Each lRDCell In Values
                 ' Stops at the first different Top, so first-row cells after it are not counted.
