@@ -328,8 +328,9 @@ Partial Public Class RDbFormatDialog
         If Me.mChangingPropertiesAll Then ' we do not want InitializeUI to take over all values
             Return
         End If
-        ' Clears mInitializing at the end whatever its value was on entry, so a caller that
-        ' raised the flag finds it False once this returns.
+        ' Puts back the caller's mInitializing value at the end, so a caller that raised the
+        ' flag still finds it raised once this returns.
+        Dim tInitializing As Boolean = Me.mInitializing
         Me.mInitializing = True
         Try
 
@@ -402,7 +403,7 @@ Width_OK:
         Catch ex As Exception
             Log.Debug.Exception(ex)
         End Try
-        Me.mInitializing = False
+        Me.mInitializing = tInitializing
     End Sub
 
     ''' <summary>
