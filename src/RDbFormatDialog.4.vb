@@ -489,10 +489,9 @@ Partial Public Class RDbFormatDialog
     Private Sub cmbBorderStyleAll_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbBorderStyleAll.SelectedIndexChanged
         If mInitializing Then Return
 
-        ' Only None and Solid (indices 0 and 1) are pushed to the four sides. Index 2 leaves the
-        ' sides unchanged without a log entry. Any other index, such as 3, is logged as not
-        ' supported.
-        If cmbBorderStyleAll.SelectedIndex < 2 Then
+        ' Every style in the list (None, Solid and, from SP10 on, Dashed and Dotted) is pushed to
+        ' the four sides. An index beyond the list is logged as not supported.
+        If cmbBorderStyleAll.SelectedIndex < cmbBorderStyleAll.Items.Count Then
             ' Each SelectedIndex assignment below that changes a side raises that side's
             ' SelectedIndexChanged handler. That handler calls SetBorderStyles for the side and
             ' then SetBorderAllProperties while this flag is True.
