@@ -276,16 +276,17 @@ Public Class RDbReportDesigner
 #Region "IDispose"
     Public Sub Dispose() Implements System.IDisposable.Dispose
 
+        Dim suppressEvents As Boolean = RDCommon.SuppressEvents
         Try
-            Dim suppressEvents As Boolean = RDCommon.SuppressEvents
             ' Events are suppressed while the window is torn down, and the previous setting is
             ' restored afterwards. Any exception is swallowed, including the one raised when
             ' initialization failed and MainWindow is Nothing.
             RDCommon.SuppressEvents = True
             mApplicationData.MainWindow.MainStatusBar.Terminate()
             mApplicationData.MainWindow.Dispose()
-            RDCommon.SuppressEvents = suppressEvents
         Catch ex As Exception
+        Finally
+            RDCommon.SuppressEvents = suppressEvents
         End Try
     End Sub
 
