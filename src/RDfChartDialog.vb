@@ -122,6 +122,7 @@ Partial Public Class RDfChartDialog
                 eventArgs.Cancel = True
                 Return
             End If
+            mDeliberateClosing = True
             appl.Log.Push("ChartFormN:Form_QueryUnload Hide")
             Close()
         End If
