@@ -52,7 +52,7 @@ Partial Public Class RDfHierarchyFormatting
     Private pInfoObject As RDDimension
     ''' <summary>
     ''' The Closing handler reads this flag, so the close box and Alt+F4 cannot dismiss the
-    ''' dialog. OK is the only way out.
+    ''' dialog. OK is the only way out for the user.
     ''' </summary>
     Private OkButtonClicked As Boolean = False
 #End Region
@@ -82,7 +82,8 @@ Partial Public Class RDfHierarchyFormatting
     End Sub
 
     Private Sub RDfHierarchyFormatting_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        If Not OkButtonClicked Then
+        Dim closingArgs As Windows.Forms.FormClosingEventArgs = TryCast(e, Windows.Forms.FormClosingEventArgs)
+        If Not OkButtonClicked AndAlso (closingArgs Is Nothing OrElse closingArgs.CloseReason = Windows.Forms.CloseReason.UserClosing) Then
             e.Cancel = True
         End If
     End Sub
