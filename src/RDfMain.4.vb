@@ -54,7 +54,7 @@ Partial Public Class RDfMain
 
         loReport = Me.RDControl.Controller.Report
         ' A report that has not been saved yet cannot be deleted.
-        cmdDeleteReport.Enabled = Not loReport.IsNew
+        cmdDeleteReport.Enabled = loReport IsNot Nothing AndAlso Not loReport.IsNew
 
         cmdCheckDataprovider.Enabled = False
 
@@ -150,7 +150,7 @@ Partial Public Class RDfMain
 
         ' This runs after both branches and overrides the earlier settings, so column alignment is
         ' on whenever the report has more than one block, whatever is selected.
-        If Me.RDControl.Controller.Report.Blocks.Count > 1 Then
+        If loReport IsNot Nothing AndAlso loReport.Blocks.Count > 1 Then
             cmdColumnAlign.Enabled = True
         Else
             cmdColumnAlign.Enabled = False
@@ -398,9 +398,9 @@ Partial Public Class RDfMain
                     Else
                         lCutCopy = "COPY | "
                     End If
-                    ' The clipboard text uses the block position of the current element and the
-                    ' coordinates of the stored selection.
-                    mStatusBarCopyCut.Content = lCutCopy & iElement.GetCorrespondingBlock.PositionInCollection & " | " & RDCommon.TranslateSelection(RDClipBoard.StoredSelection.GetCoordinates())
+                    ' The clipboard text uses the block position and the coordinates of the
+                    ' stored selection.
+                    mStatusBarCopyCut.Content = lCutCopy & RDClipBoard.StoredSelection.GetCorrespondingBlock.PositionInCollection & " | " & RDCommon.TranslateSelection(RDClipBoard.StoredSelection.GetCoordinates())
                 End If
 
             End If
@@ -606,6 +606,9 @@ Partial Public Class RDfMain
     ''' </summary>
     Private Sub DropDownBorder_Selected(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBorders.Selected
         Try
+            If cmdBorders.PopupControlContainer IsNot Nothing Then
+                cmdBorders.PopupControlContainer.Dispose()
+            End If
             Dim loControlContainer As New Syncfusion.Windows.Forms.PopupControlContainer
             Dim loEditBorderCtl As New EditBorderCtl
 
