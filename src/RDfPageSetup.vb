@@ -280,6 +280,7 @@ Public Class RDfPageSetup
             Dim newSetup As New RDReportCommon.RDPageSetup
             With newSetup
                 .Name = CType(Me.cmbPaperSize.SelectedItem, RDReportCommon.RDPageSetup).Name
+                .Unit = mCurrentUnit
 
                 .Height = RecalculateValueInPixel(Me.numHeight.Value)
                 .Width = RecalculateValueInPixel(Me.numWidth.Value)
