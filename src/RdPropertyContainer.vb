@@ -99,9 +99,17 @@ Public Class RdPropertyContainer
         ' Disposes the Controls-List and all containing controls and removes the pPropertyControl if exists.
         Log.Debug.Assert(Me.Controls.Count = 1 OrElse (Me.Controls.Count = 0 AndAlso pPropertyControl Is Nothing), _
             "Assuming that only one panel is in the controls. Dispose implemented only for one panel!", "")
-        ' Clear only detaches the children. Only pPropertyControl and its descendants are disposed
+        ' Clear only detaches the children. The detached children and their descendants are disposed
         ' below.
+        Dim lOldControls(Me.Controls.Count - 1) As Control
+        Me.Controls.CopyTo(lOldControls, 0)
         Me.Controls.Clear()
+        For Each lOld As Control In lOldControls
+            If Not lOld Is pPropertyControl Then
+                ClearControlsRecursive(lOld)
+                lOld.Dispose()
+            End If
+        Next
         If Not pPropertyControl Is Nothing Then
             ClearControlsRecursive(pPropertyControl)
             pPropertyControl.Dispose()
