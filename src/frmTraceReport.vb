@@ -173,7 +173,7 @@ Public Class frmTraceReport
             lFileContR = BExFileServices.FileToStringFN(lFileB)
 
             ' This check stops a repeat check-in from adding a second run line for the same trace.
-            If lFileContR.IndexOf(mTraceFile & ".trc") > -1 Then
+            If lFileContR.IndexOf("-trace """ & mTraceFolder & "\" & mTraceFile & ".trc""") > -1 Then
                 'already updated ! 
             Else
                 Call BExFileServices.ExecuteBatchFN("p4", "edit """ & lFileB & """", True, 5000)
