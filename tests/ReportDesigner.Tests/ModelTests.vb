@@ -52,6 +52,8 @@ Public Class ModelTests
                                    End Sub, "NO")
         DesignerSession.WhileShown(Sub() Call New RDbReportDesigner().Run(True),
                                    Sub(iController)
+                                       ' as Open does offline: the designer's report is dropped before the file is read
+                                       iController.InitReport()
                                        iController.RDControl.loadReportFromFile(Path.Combine(lFolder, "sales_RD.xml"))
                                        lOpened = Layout(iController.Report)
                                    End Sub, "NO")
