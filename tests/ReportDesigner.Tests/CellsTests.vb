@@ -113,10 +113,14 @@ Public Class CellsTests
                                                                  lControl.FormatSetBorder(RDReportCommon.eBorderOrientation.All)
                                                                  Dim lFormat As RDFormat = lCell.FormatForToolbarCommands
                                                                  lSeen.Add(lFormat.FontFamily & " " & lFormat.FontSize & " " & lFormat.HorizontalAlign.ToString & " " & lFormat.CellStyle.BorderStyleTop.ToString & " " & Shown(lCell))
+                                                                 ' a bottom padding leaves the bottom border drawn
+                                                                 lCell.Format.DefineBorder(RDReportCommon.eBorderOrientation.Bottom, RDCellStyle.eBorderStyle.Solid, 1, System.Drawing.Color.Black, 2)
+                                                                 Dim lPicture As System.Drawing.Bitmap = CType(RDReportCommon.RenderImageForCell(lCell), System.Drawing.Bitmap)
+                                                                 lSeen.Add(System.Drawing.Color.FromArgb(lPicture.GetPixel(lPicture.Width \ 2, lPicture.Height - 1).ToArgb).Name)
                                                                  lControl.SwitchTheme("Ocean")
                                                                  lSeen.Add(RDReportCommon.DefaultDetailTextStyle.FontFamily & " " & Cell(1, 1, 2).Components(1).VisibleFormat.TextStyle.FontFamily)
                                                              End Sub)
-        Assert.Equal({"True", "Courier New 14 Right Solid True", "Verdana Verdana"}, lSeen)
+        Assert.Equal({"True", "Courier New 14 Right Solid True", "ff000000", "Verdana Verdana"}, lSeen)
     End Sub
 
     <Fact>

@@ -202,6 +202,7 @@ Public Class ModelTests
                                            Dim lPaper As ComboBox = DirectCast(lForm.Controls.Find("cmbPaperSize", True)(0), ComboBox)
                                            lPaper.SelectedIndex = 1
                                            DirectCast(lForm.Controls.Find("cbLandscape", True)(0), CheckBox).Checked = True
+                                           DirectCast(lForm.Controls.Find("cmbUnit", True)(0), ComboBox).SelectedIndex = 1
                                            DirectCast(lForm.Controls.Find("btnOK", True)(0), Button).PerformClick()
                                        End Sub)
                                        iController.RDControl.ShowPageSetup()
@@ -209,6 +210,7 @@ Public Class ModelTests
                                    End Sub, "NO")
         Assert.Equal(RDReportCommon.eOrientation.Landscape, lSetup.PageOrientation)
         Assert.Equal({1056D, 816D}, {lSetup.Width, lSetup.Height})
+        Assert.Equal(RDReportCommon.eUnit.inch, lSetup.Unit)
         Assert.Equal("Top", lTopLabel)
     End Sub
 
