@@ -37,6 +37,7 @@ Public Class ModelTests
         Dim lDesigner As New RDbReportDesigner
         Dim lSaved As String = Nothing
         Dim lOpened As String = Nothing
+        Dim lDataCells As New List(Of Integer)
         DesignerSession.WhileShown(Sub() lDesigner.Run("KM_ENTERPRISEREPORTING", ""),
                                    Sub(iController)
                                        iController.RDControl.InsertSection("static")
@@ -52,10 +53,16 @@ Public Class ModelTests
                                    End Sub, "NO")
         DesignerSession.WhileShown(Sub() Call New RDbReportDesigner().Run(True),
                                    Sub(iController)
+                                       ' a column dimension the query no longer has, before the key figures of a data cell
+                                       Dim lFile As String = Path.Combine(lFolder, "sales_RD.xml")
+                                       Dim lXml As String = File.ReadAllText(lFile)
+                                       File.WriteAllText(lFile, lXml.Insert(lXml.IndexOf("<Dimension>KEYFIGURES</Dimension>"), "<Dimension>ZGONE</Dimension>"))
+                                       lDataCells.Add(RegularExpressions.Regex.Matches(lXml, "<IsDataCell>True").Count)
                                        ' as Open does offline: the designer's report is dropped before the file is read
                                        iController.InitReport()
-                                       iController.RDControl.loadReportFromFile(Path.Combine(lFolder, "sales_RD.xml"))
+                                       iController.RDControl.loadReportFromFile(lFile)
                                        lOpened = Layout(iController.Report)
+                                       lDataCells.Add(RegularExpressions.Regex.Matches(iController.SerializeReport.OuterXml, "<IsDataCell>True").Count)
                                    End Sub, "NO")
         For Each lSuffix As String In {"_RD", "_RD_CUT", "_RI", "_RI_CUT"}
             Assert.True(File.Exists(Path.Combine(lFolder, "sales" & lSuffix & ".xml")), lSuffix)
@@ -63,6 +70,7 @@ Public Class ModelTests
         Assert.Contains("Total", lSaved)
         Assert.Contains("Title TD static", lSaved)
         Assert.Equal(lSaved, lOpened)
+        Assert.Equal(lDataCells(0), lDataCells(1))
     End Sub
 
     Private Shared Function BlockTypes(ByVal iReport As RDReport) As String
