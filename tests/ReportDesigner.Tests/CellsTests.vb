@@ -127,6 +127,7 @@ Public Class CellsTests
     Public Sub CopiedCellIsPastedIntoAnother()
         Dim lDesigner As New RDbReportDesigner
         Dim lCounts As New List(Of Integer)
+        Dim lSaid As String = Nothing
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
                                                                  Dim lSource As RDCell = Cell(1, 1, 1)
                                                                  Dim lTarget As RDCell = Cell(1, 1, 2)
@@ -135,9 +136,18 @@ Public Class CellsTests
                                                                  lCounts.Add(lTarget.Components.Count)
                                                                  SelectInPage(lTarget).Paste()
                                                                  lCounts.Add(lTarget.Components.Count)
-                                                             End Sub)
+                                                                 ' a column of two rows has no room in a section of one row
+                                                                 iController.RDControl.InsertSection("static")
+                                                                 iController.RDControl.InsertSection("static")
+                                                                 com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "1\Below"
+                                                                 ClickMenu(RDReportCommon.cRDRow(Cell(2, 1, 1).Parent).getContextMenu, "Insert Rows")
+                                                                 SelectInPage(CType(RDReportCommon.cRDBlock(iController.Report.Blocks(2)).GetColumns(1), IRD_Element)).Copy()
+                                                                 SelectInPage(CType(RDReportCommon.cRDBlock(iController.Report.Blocks(3)).GetColumns(1), IRD_Element)).Paste()
+                                                                 lSaid = com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay
+                                                             End Sub, "")
         Assert.Equal(1, lCounts(0))
         Assert.Equal(1 + 2, lCounts(1))
+        Assert.Equal("ERROR: -Could not select adequate area for paste operation.", lSaid)
     End Sub
 
     <Fact>
