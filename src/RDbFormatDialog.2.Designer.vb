@@ -1,4 +1,0 @@
-Partial Class RDbFormatDialog
-    Inherits System.Windows.Forms.UserControl
-
-End Class
