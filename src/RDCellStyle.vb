@@ -2037,179 +2037,179 @@ Public Class RDCellStyle
             'menu level 1: Cell Format
             pContextMenuItem.Text = RDCommon.GetTextFromBW("451", "Cell Format") ' "Cell Format"
 
-            Dim tmnuAl As Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem
+            Dim lSubMenu As Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem
             'menu level 2: Background color
-            Dim anel2 As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-            anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem()
-            anel2.Text = RDCommon.GetTextFromBW("360", "Background Color...") ' "Background Color..."
-            anel2.ImageList = RDCommon.GlobalImageList
-            anel2.ImageIndex = 143
-            AddHandler anel2.Click, AddressOf Me.contextMenuSetBackground
-            pContextMenuItem.Items.Add(anel2)
+            Dim lMenuItem As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+            lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem()
+            lMenuItem.Text = RDCommon.GetTextFromBW("360", "Background Color...") ' "Background Color..."
+            lMenuItem.ImageList = RDCommon.GlobalImageList
+            lMenuItem.ImageIndex = 143
+            AddHandler lMenuItem.Click, AddressOf Me.contextMenuSetBackground
+            pContextMenuItem.Items.Add(lMenuItem)
 
             'menu level 2: Horizontal Alignment
-            tmnuAl = New Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem
-            tmnuAl.Text = RDCommon.GetTextFromBW("364", "Horizontal Alignment") '"Horizontal Alignment"
+            lSubMenu = New Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem
+            lSubMenu.Text = RDCommon.GetTextFromBW("364", "Horizontal Alignment") '"Horizontal Alignment"
 
             'menu level 3: Left
-            anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-            anel2.Text = RDCommon.GetTextFromBW("336", "Left") ' "Left"
-            anel2.ImageList = RDCommon.GlobalImageList
-            anel2.ImageIndex = 140
-            AddHandler anel2.Click, AddressOf Me.contextMenuHorizontalAlignemntLeft
+            lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+            lMenuItem.Text = RDCommon.GetTextFromBW("336", "Left") ' "Left"
+            lMenuItem.ImageList = RDCommon.GlobalImageList
+            lMenuItem.ImageIndex = 140
+            AddHandler lMenuItem.Click, AddressOf Me.contextMenuHorizontalAlignemntLeft
             ' This item is checked only for eHAlignVal.Left. A style on the constructor default
             ' BeginOfLine checks the Begin Of Line item instead.
-            anel2.Checked = (Me.HorizontalAlign = eHAlignVal.Left)
-            tmnuAl.Items.Add(anel2)
+            lMenuItem.Checked = (Me.HorizontalAlign = eHAlignVal.Left)
+            lSubMenu.Items.Add(lMenuItem)
 
             'menu level 3: Center
-            anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-            anel2.Text = RDCommon.GetTextFromBW("337", "Center") '"Center"
-            anel2.ImageList = RDCommon.GlobalImageList
-            anel2.ImageIndex = 141
-            AddHandler anel2.Click, AddressOf Me.contextMenuHorizontalAlignemntCenter
-            anel2.Checked = (Me.HorizontalAlign = eHAlignVal.Center)
-            tmnuAl.Items.Add(anel2)
+            lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+            lMenuItem.Text = RDCommon.GetTextFromBW("337", "Center") '"Center"
+            lMenuItem.ImageList = RDCommon.GlobalImageList
+            lMenuItem.ImageIndex = 141
+            AddHandler lMenuItem.Click, AddressOf Me.contextMenuHorizontalAlignemntCenter
+            lMenuItem.Checked = (Me.HorizontalAlign = eHAlignVal.Center)
+            lSubMenu.Items.Add(lMenuItem)
 
             'menu level 3: Right
-            anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-            anel2.Text = RDCommon.GetTextFromBW("338", "Right") ' "Right"
-            anel2.ImageList = RDCommon.GlobalImageList
-            anel2.ImageIndex = 142
-            AddHandler anel2.Click, AddressOf Me.contextMenuHorizontalAlignemntRight
-            anel2.Checked = (Me.HorizontalAlign = eHAlignVal.Right)
-            tmnuAl.Items.Add(anel2)
+            lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+            lMenuItem.Text = RDCommon.GetTextFromBW("338", "Right") ' "Right"
+            lMenuItem.ImageList = RDCommon.GlobalImageList
+            lMenuItem.ImageIndex = 142
+            AddHandler lMenuItem.Click, AddressOf Me.contextMenuHorizontalAlignemntRight
+            lMenuItem.Checked = (Me.HorizontalAlign = eHAlignVal.Right)
+            lSubMenu.Items.Add(lMenuItem)
 
             'menu level 3: insert separator 
-            tmnuAl.Items.Add(New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem("-"))
+            lSubMenu.Items.Add(New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem("-"))
 
             'menu level 3: Begin Of Line
-            anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+            lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
             ' The Begin Of Line and End Of Line items have no image, unlike the other alignment
             ' items.
-            anel2.Text = RDCommon.GetTextFromBW("366", "Begin Of Line") ' "Begin Of Line"
-            AddHandler anel2.Click, AddressOf Me.contextMenuHorizontalAlignemntBeginOfLine
-            anel2.Checked = (Me.HorizontalAlign = eHAlignVal.BeginOfLine)
-            tmnuAl.Items.Add(anel2)
+            lMenuItem.Text = RDCommon.GetTextFromBW("366", "Begin Of Line") ' "Begin Of Line"
+            AddHandler lMenuItem.Click, AddressOf Me.contextMenuHorizontalAlignemntBeginOfLine
+            lMenuItem.Checked = (Me.HorizontalAlign = eHAlignVal.BeginOfLine)
+            lSubMenu.Items.Add(lMenuItem)
 
             'menu level 3: End Of Line
-            anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-            anel2.Text = RDCommon.GetTextFromBW("367", "End Of Line") ' "End Of Line"
-            AddHandler anel2.Click, AddressOf Me.contextMenuHorizontalAlignemntEndOfLine
-            anel2.Checked = (Me.HorizontalAlign = eHAlignVal.EndOfLine)
-            tmnuAl.Items.Add(anel2)
+            lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+            lMenuItem.Text = RDCommon.GetTextFromBW("367", "End Of Line") ' "End Of Line"
+            AddHandler lMenuItem.Click, AddressOf Me.contextMenuHorizontalAlignemntEndOfLine
+            lMenuItem.Checked = (Me.HorizontalAlign = eHAlignVal.EndOfLine)
+            lSubMenu.Items.Add(lMenuItem)
 
             'attach horizontal align menu to context menu
-            pContextMenuItem.Items.Add(tmnuAl)
+            pContextMenuItem.Items.Add(lSubMenu)
 
             'menu level 2: Vertical Alignment
-            tmnuAl = New Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem
-            tmnuAl.Text = RDCommon.GetTextFromBW("365", "Vertical Alignment") '"Vertical Alignment"
+            lSubMenu = New Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem
+            lSubMenu.Text = RDCommon.GetTextFromBW("365", "Vertical Alignment") '"Vertical Alignment"
 
             'menu level 3: Top
-            anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-            anel2.Text = RDCommon.GetTextFromBW("339", "Top") ' "Top"
-            anel2.ImageList = RDCommon.GlobalImageList
-            anel2.ImageIndex = 146
-            AddHandler anel2.Click, AddressOf Me.contextMenuVerticalAlignemntTop
-            anel2.Checked = (Me.VerticalAlign = eVAlignVal.Top)
-            tmnuAl.Items.Add(anel2)
+            lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+            lMenuItem.Text = RDCommon.GetTextFromBW("339", "Top") ' "Top"
+            lMenuItem.ImageList = RDCommon.GlobalImageList
+            lMenuItem.ImageIndex = 146
+            AddHandler lMenuItem.Click, AddressOf Me.contextMenuVerticalAlignemntTop
+            lMenuItem.Checked = (Me.VerticalAlign = eVAlignVal.Top)
+            lSubMenu.Items.Add(lMenuItem)
 
             'menu level 3: Middle
-            anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-            anel2.Text = RDCommon.GetTextFromBW("340", "Middle") ' "Middle"
-            anel2.ImageList = RDCommon.GlobalImageList
-            anel2.ImageIndex = 147
-            AddHandler anel2.Click, AddressOf Me.contextMenuVerticalAlignemntMiddle
-            anel2.Checked = (Me.VerticalAlign = eVAlignVal.Middle)
-            tmnuAl.Items.Add(anel2)
+            lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+            lMenuItem.Text = RDCommon.GetTextFromBW("340", "Middle") ' "Middle"
+            lMenuItem.ImageList = RDCommon.GlobalImageList
+            lMenuItem.ImageIndex = 147
+            AddHandler lMenuItem.Click, AddressOf Me.contextMenuVerticalAlignemntMiddle
+            lMenuItem.Checked = (Me.VerticalAlign = eVAlignVal.Middle)
+            lSubMenu.Items.Add(lMenuItem)
 
             'menu level 3: Bottom
-            anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-            anel2.Text = RDCommon.GetTextFromBW("341", "Bottom") ' "Bottom"
-            anel2.ImageList = RDCommon.GlobalImageList
-            anel2.ImageIndex = 145
-            AddHandler anel2.Click, AddressOf Me.contextMenuVerticalAlignemntBottom
-            anel2.Checked = (Me.VerticalAlign = eVAlignVal.Bottom)
-            tmnuAl.Items.Add(anel2)
+            lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+            lMenuItem.Text = RDCommon.GetTextFromBW("341", "Bottom") ' "Bottom"
+            lMenuItem.ImageList = RDCommon.GlobalImageList
+            lMenuItem.ImageIndex = 145
+            AddHandler lMenuItem.Click, AddressOf Me.contextMenuVerticalAlignemntBottom
+            lMenuItem.Checked = (Me.VerticalAlign = eVAlignVal.Bottom)
+            lSubMenu.Items.Add(lMenuItem)
 
             'attach vertical align menu to context menu
-            pContextMenuItem.Items.Add(tmnuAl)
+            pContextMenuItem.Items.Add(lSubMenu)
 
             'menu level 2: Outer Borders
             If Me.OwnerElementCreatedManually = False AndAlso Me.OwnerElement IsNot Nothing AndAlso Me.OwnerElement.CanBorder Then
-                tmnuAl = New Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem
-                tmnuAl.Text = RDCommon.GetTextFromBW("344", "Outer Borders") '"Outer Borders"
+                lSubMenu = New Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem
+                lSubMenu.Text = RDCommon.GetTextFromBW("344", "Outer Borders") '"Outer Borders"
 
 
                 'menu level 3: Top
-                anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-                anel2.Text = RDCommon.GetTextFromBW("350", "Top") ' "Top"
-                anel2.ImageList = RDCommon.GlobalImageList
-                anel2.ImageIndex = 154
-                AddHandler anel2.Click, AddressOf Me.contextMenuOuterBordersTop
+                lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+                lMenuItem.Text = RDCommon.GetTextFromBW("350", "Top") ' "Top"
+                lMenuItem.ImageList = RDCommon.GlobalImageList
+                lMenuItem.ImageIndex = 154
+                AddHandler lMenuItem.Click, AddressOf Me.contextMenuOuterBordersTop
 
-                tmnuAl.Items.Add(anel2)
+                lSubMenu.Items.Add(lMenuItem)
 
                 'menu level 3: Bottom
-                anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-                anel2.Text = RDCommon.GetTextFromBW("349", "Bottom") ' "Bottom"
-                anel2.ImageList = RDCommon.GlobalImageList
-                anel2.ImageIndex = 148
-                AddHandler anel2.Click, AddressOf Me.contextMenuOuterBordersBottom
+                lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+                lMenuItem.Text = RDCommon.GetTextFromBW("349", "Bottom") ' "Bottom"
+                lMenuItem.ImageList = RDCommon.GlobalImageList
+                lMenuItem.ImageIndex = 148
+                AddHandler lMenuItem.Click, AddressOf Me.contextMenuOuterBordersBottom
 
-                tmnuAl.Items.Add(anel2)
+                lSubMenu.Items.Add(lMenuItem)
 
                 'menu level 3: Left
-                anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-                anel2.Text = RDCommon.GetTextFromBW("348", "Left") ' "Left"
-                anel2.ImageList = RDCommon.GlobalImageList
-                anel2.ImageIndex = 150
-                AddHandler anel2.Click, AddressOf Me.contextMenuOuterBordersLeft
+                lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+                lMenuItem.Text = RDCommon.GetTextFromBW("348", "Left") ' "Left"
+                lMenuItem.ImageList = RDCommon.GlobalImageList
+                lMenuItem.ImageIndex = 150
+                AddHandler lMenuItem.Click, AddressOf Me.contextMenuOuterBordersLeft
 
-                tmnuAl.Items.Add(anel2)
+                lSubMenu.Items.Add(lMenuItem)
 
                 'menu level 3: Right
-                anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-                anel2.Text = RDCommon.GetTextFromBW("347", "Right") ' "Right"
-                anel2.ImageList = RDCommon.GlobalImageList
-                anel2.ImageIndex = 153
-                AddHandler anel2.Click, AddressOf Me.contextMenuOuterBordersRight
+                lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+                lMenuItem.Text = RDCommon.GetTextFromBW("347", "Right") ' "Right"
+                lMenuItem.ImageList = RDCommon.GlobalImageList
+                lMenuItem.ImageIndex = 153
+                AddHandler lMenuItem.Click, AddressOf Me.contextMenuOuterBordersRight
 
-                tmnuAl.Items.Add(anel2)
+                lSubMenu.Items.Add(lMenuItem)
 
                 'menu level 3: All
-                anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-                anel2.Text = RDCommon.GetTextFromBW("346", "All") ' "All"
-                anel2.ImageList = RDCommon.GlobalImageList
-                anel2.ImageIndex = 152
-                AddHandler anel2.Click, AddressOf Me.contextMenuOuterBordersAll
-                tmnuAl.Items.Add(anel2)
+                lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+                lMenuItem.Text = RDCommon.GetTextFromBW("346", "All") ' "All"
+                lMenuItem.ImageList = RDCommon.GlobalImageList
+                lMenuItem.ImageIndex = 152
+                AddHandler lMenuItem.Click, AddressOf Me.contextMenuOuterBordersAll
+                lSubMenu.Items.Add(lMenuItem)
 
                 'menu level 3: None
-                anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-                anel2.Text = RDCommon.GetTextFromBW("345", "None") ' "None"
-                anel2.ImageList = RDCommon.GlobalImageList
-                anel2.ImageIndex = 151
-                AddHandler anel2.Click, AddressOf Me.contextMenuOuterBordersNone
-                tmnuAl.Items.Add(anel2)
+                lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+                lMenuItem.Text = RDCommon.GetTextFromBW("345", "None") ' "None"
+                lMenuItem.ImageList = RDCommon.GlobalImageList
+                lMenuItem.ImageIndex = 151
+                AddHandler lMenuItem.Click, AddressOf Me.contextMenuOuterBordersNone
+                lSubMenu.Items.Add(lMenuItem)
 
                 'attach border menu to context menu
-                pContextMenuItem.Items.Add(tmnuAl)
+                pContextMenuItem.Items.Add(lSubMenu)
             End If
 
 
             'menu level 2: Wrap
-            anel2 = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
-            anel2.Text = RDCommon.GetTextFromBW("369", "Field Wrapping") ' "Field Wrapping"
+            lMenuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+            lMenuItem.Text = RDCommon.GetTextFromBW("369", "Field Wrapping") ' "Field Wrapping"
             ' The check mark is taken from Wrapping while the menu is being built.
             If Me.Wrapping = True Then
-                anel2.Checked = True
+                lMenuItem.Checked = True
             Else
-                anel2.Checked = False
+                lMenuItem.Checked = False
             End If
-            AddHandler anel2.Click, AddressOf Me.contextMenuWrappingCell
-            pContextMenuItem.Items.Add(anel2)
+            AddHandler lMenuItem.Click, AddressOf Me.contextMenuWrappingCell
+            pContextMenuItem.Items.Add(lMenuItem)
 
             ' Add DefinedItems
             pContextMenu.ParentBarItem.Items.Add(pContextMenuItem)
