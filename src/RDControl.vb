@@ -1015,53 +1015,53 @@ Public Class RDControl
       mHashtableForMergedFormats = New SortedList
       mHashtableForDefaultFormats = New SortedList
 
-      Dim lStyleCellearly As New SortedList
+      Dim lMergedFormatKeyByCellStyle As New SortedList
       ' Header
-      Dim lHashValue As RDFormat = New RDFormat(RDReportCommon.DefaultHeadCellStyle.Clone(False), RDReportCommon.DefaultHeadTextStyle.Clone)
+      Dim lDefaultFormat As RDFormat = New RDFormat(RDReportCommon.DefaultHeadCellStyle.Clone(False), RDReportCommon.DefaultHeadTextStyle.Clone)
       ' Each default entry is keyed by its ToString and also holds the live default styles through
       ' AddFormat. Cells that share the default cell style are attached to this entry, not added
       ' as separate formats.
-      lHashValue.AddFormat(New RDFormat(RDReportCommon.DefaultHeadCellStyle, RDReportCommon.DefaultHeadTextStyle))
-      If Not mHashtableForDefaultFormats.ContainsKey(lHashValue.ToString) Then
-        mHashtableForDefaultFormats.Add(lHashValue.ToString, lHashValue)
+      lDefaultFormat.AddFormat(New RDFormat(RDReportCommon.DefaultHeadCellStyle, RDReportCommon.DefaultHeadTextStyle))
+      If Not mHashtableForDefaultFormats.ContainsKey(lDefaultFormat.ToString) Then
+        mHashtableForDefaultFormats.Add(lDefaultFormat.ToString, lDefaultFormat)
       End If
-      If Not mHashtableForMergedFormats.ContainsKey(lHashValue.ToString) Then
-        mHashtableForMergedFormats.Add(lHashValue.ToString, lHashValue)
+      If Not mHashtableForMergedFormats.ContainsKey(lDefaultFormat.ToString) Then
+        mHashtableForMergedFormats.Add(lDefaultFormat.ToString, lDefaultFormat)
       End If
 
-      ' lStyleCellearly maps a cell style's string to the key of the merged format that first used
+      ' lMergedFormatKeyByCellStyle maps a cell style's string to the key of the merged format that first used
       ' it. This is how later cells with the same cell style find their entry.
-      If Not lStyleCellearly.ContainsKey(RDReportCommon.DefaultHeadCellStyle.ToString) Then
-        lStyleCellearly.Add(RDReportCommon.DefaultHeadCellStyle.ToString, lHashValue.ToString)
+      If Not lMergedFormatKeyByCellStyle.ContainsKey(RDReportCommon.DefaultHeadCellStyle.ToString) Then
+        lMergedFormatKeyByCellStyle.Add(RDReportCommon.DefaultHeadCellStyle.ToString, lDefaultFormat.ToString)
       End If
 
       ' Detail
-      lHashValue = New RDFormat(RDReportCommon.DefaultDetailCellStyle.Clone(False), RDReportCommon.DefaultDetailTextStyle.Clone)
-      lHashValue.AddFormat(New RDFormat(RDReportCommon.DefaultDetailCellStyle, RDReportCommon.DefaultDetailTextStyle))
-      If Not mHashtableForDefaultFormats.ContainsKey(lHashValue.ToString) Then
-        mHashtableForDefaultFormats.Add(lHashValue.ToString, lHashValue)
+      lDefaultFormat = New RDFormat(RDReportCommon.DefaultDetailCellStyle.Clone(False), RDReportCommon.DefaultDetailTextStyle.Clone)
+      lDefaultFormat.AddFormat(New RDFormat(RDReportCommon.DefaultDetailCellStyle, RDReportCommon.DefaultDetailTextStyle))
+      If Not mHashtableForDefaultFormats.ContainsKey(lDefaultFormat.ToString) Then
+        mHashtableForDefaultFormats.Add(lDefaultFormat.ToString, lDefaultFormat)
       End If
-      If Not mHashtableForMergedFormats.ContainsKey(lHashValue.ToString) Then
-        mHashtableForMergedFormats.Add(lHashValue.ToString, lHashValue)
+      If Not mHashtableForMergedFormats.ContainsKey(lDefaultFormat.ToString) Then
+        mHashtableForMergedFormats.Add(lDefaultFormat.ToString, lDefaultFormat)
       End If
 
-      If Not lStyleCellearly.ContainsKey(RDReportCommon.DefaultDetailCellStyle.ToString) Then
-        lStyleCellearly.Add(RDReportCommon.DefaultDetailCellStyle.ToString, lHashValue.ToString)
+      If Not lMergedFormatKeyByCellStyle.ContainsKey(RDReportCommon.DefaultDetailCellStyle.ToString) Then
+        lMergedFormatKeyByCellStyle.Add(RDReportCommon.DefaultDetailCellStyle.ToString, lDefaultFormat.ToString)
       End If
 
 
       ' Result
-      lHashValue = New RDFormat(RDReportCommon.DefaultFootCellStyle.Clone(False), RDReportCommon.DefaultFootTextStyle.Clone)
-      lHashValue.AddFormat(New RDFormat(RDReportCommon.DefaultFootCellStyle, RDReportCommon.DefaultFootTextStyle))
-      If Not mHashtableForDefaultFormats.ContainsKey(lHashValue.ToString) Then
-        mHashtableForDefaultFormats.Add(lHashValue.ToString, lHashValue)
+      lDefaultFormat = New RDFormat(RDReportCommon.DefaultFootCellStyle.Clone(False), RDReportCommon.DefaultFootTextStyle.Clone)
+      lDefaultFormat.AddFormat(New RDFormat(RDReportCommon.DefaultFootCellStyle, RDReportCommon.DefaultFootTextStyle))
+      If Not mHashtableForDefaultFormats.ContainsKey(lDefaultFormat.ToString) Then
+        mHashtableForDefaultFormats.Add(lDefaultFormat.ToString, lDefaultFormat)
       End If
-      If Not mHashtableForMergedFormats.ContainsKey(lHashValue.ToString) Then
-        mHashtableForMergedFormats.Add(lHashValue.ToString, lHashValue)
+      If Not mHashtableForMergedFormats.ContainsKey(lDefaultFormat.ToString) Then
+        mHashtableForMergedFormats.Add(lDefaultFormat.ToString, lDefaultFormat)
       End If
 
-      If Not lStyleCellearly.ContainsKey(RDReportCommon.DefaultFootCellStyle.ToString) Then
-        lStyleCellearly.Add(RDReportCommon.DefaultFootCellStyle.ToString, lHashValue.ToString)
+      If Not lMergedFormatKeyByCellStyle.ContainsKey(RDReportCommon.DefaultFootCellStyle.ToString) Then
+        lMergedFormatKeyByCellStyle.Add(RDReportCommon.DefaultFootCellStyle.ToString, lDefaultFormat.ToString)
       End If
 
       'raise event for TaskList to create the section node
@@ -1105,8 +1105,8 @@ Public Class RDControl
             iFormat = lCell.ToolbarFormat(False)
 
 
-            Dim lStyleCellear As String = iFormat.CellStyle.ToString
-            Dim lStyleTextear As String
+            Dim lCellStyleKey As String = iFormat.CellStyle.ToString
+            Dim lTextStyleKey As String
             Dim lReportingCellAdded As Boolean = False
             Dim lNewFormat As RDFormat
 
@@ -1123,17 +1123,17 @@ Public Class RDControl
               ' If the cell style was already seen, the cell joins that existing entry. A new
               ' entry is only created for a new cell style, and its text style is not editable
               ' from the catalog.
-              If lStyleCellearly.ContainsKey(lStyleCellear) Then
-                CType(mHashtableForMergedFormats.Item(lStyleCellearly.Item(lStyleCellear)), RDFormat).AddFormat(New RDFormat(iFormat.CellStyle, Nothing))
-                CType(mHashtableForMergedFormats.Item(lStyleCellearly.Item(lStyleCellear)), RDFormat).AddElementGuid(lCell.Guid)
+              If lMergedFormatKeyByCellStyle.ContainsKey(lCellStyleKey) Then
+                CType(mHashtableForMergedFormats.Item(lMergedFormatKeyByCellStyle.Item(lCellStyleKey)), RDFormat).AddFormat(New RDFormat(iFormat.CellStyle, Nothing))
+                CType(mHashtableForMergedFormats.Item(lMergedFormatKeyByCellStyle.Item(lCellStyleKey)), RDFormat).AddElementGuid(lCell.Guid)
               Else
                 lNewFormat.CanEditTextStyle = False
                 lNewFormat.AddElementGuid(lCell.Guid)
                 mHashtableForMergedFormats.Add(lHashValue1, lNewFormat)
 
                 ' Cell-Style
-                If Not lStyleCellearly.ContainsKey(lStyleCellear) Then
-                  lStyleCellearly.Add(lStyleCellear, lHashValue1)
+                If Not lMergedFormatKeyByCellStyle.ContainsKey(lCellStyleKey) Then
+                  lMergedFormatKeyByCellStyle.Add(lCellStyleKey, lHashValue1)
                 End If
               End If
 
@@ -1158,9 +1158,9 @@ Public Class RDControl
                     lNewFormat = CType(lComponent, RDCellComponent).ToolbarFormat(False)
 
                     If lNewFormat.HasTextStyle Then
-                      lStyleTextear = lNewFormat.TextStyle.ToString
+                      lTextStyleKey = lNewFormat.TextStyle.ToString
 
-                      If lStyleTextear IsNot Nothing Then
+                      If lTextStyleKey IsNot Nothing Then
                         lNewFormat1 = New RDFormat(iFormat.CellStyle.Clone(False), lNewFormat.TextStyle.Clone)
                         lHashValue2 = lNewFormat1.ToString
 
@@ -1173,8 +1173,8 @@ Public Class RDControl
                           mHashtableForMergedFormats.Add(lHashValue2, lNewFormat1)
 
                           ' Cell-Style
-                          If Not lStyleCellearly.ContainsKey(lStyleCellear) Then
-                            lStyleCellearly.Add(lStyleCellear, lHashValue2)
+                          If Not lMergedFormatKeyByCellStyle.ContainsKey(lCellStyleKey) Then
+                            lMergedFormatKeyByCellStyle.Add(lCellStyleKey, lHashValue2)
                           End If
                         Else
                           ' DefaultFormat Acts like SpecificFormat admin time (start of report)
