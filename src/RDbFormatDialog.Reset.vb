@@ -134,10 +134,10 @@ Partial Public Class RDbFormatDialog
                 ' preview
                 Log.Trace.Assert(Me.Format.OwnerElement IsNot Nothing, "No information provided")
 
-                Dim tIsSignphonePreviewSize As Boolean = True
+                Dim tIsFixedPreviewSize As Boolean = True
 
                 ' set width and settings (for now fixed values)
-                If tIsSignphonePreviewSize Then
+                If tIsFixedPreviewSize Then
                     ' The combo text mirrors the box size so the two show the same value.
                     Me.pnlPreviewOuter.Width = 280
                     Me.cmbPreviewWidth.Text = "280"
@@ -153,7 +153,7 @@ Partial Public Class RDbFormatDialog
                 Me.pnlPreviewOuter.Left = CType((Me.pnlPreviewContent.Width - Me.pnlPreviewOuter.Width) / 2, Integer)
 
                 ' set height and settings (for now fixed values)
-                If tIsSignphonePreviewSize Then
+                If tIsFixedPreviewSize Then
                     Me.pnlPreviewOuter.Height = 60
                     Me.cmbPreviewHeight.Text = "60"
                 ElseIf TypeOf Me.Format.OwnerElement Is RDCell Or TypeOf Me.Format.OwnerElement Is RDRow Then
