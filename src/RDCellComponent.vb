@@ -2674,7 +2674,7 @@ Public Class RDCellComponent
     ''' </summary>
     Public Overrides Function Clone(Optional ByVal iWithSubObjects As Boolean = False) As IRD_Element
 
-        Dim TurnValue As New RDCellComponent(RDReportCommon.cRDCell(Me.Parent))
+        Dim lClone As New RDCellComponent(RDReportCommon.cRDCell(Me.Parent))
         'This function was developes for copy and paste and for all other actions 
         ' with a reportcomponent there must be a other function
         RDReportCommon.SerializeXMLDocument = New Xml.XmlDocument
@@ -2686,13 +2686,13 @@ Public Class RDCellComponent
 
         ' Deserialize registers images, charts and custom texts as common components; Copy takes
         ' the clone out again.
-        TurnValue.Deserialize(lnewComponent, True, RDReportCommon.cRDCell(Me.Parent))
+        lClone.Deserialize(lnewComponent, True, RDReportCommon.cRDCell(Me.Parent))
 
 
-        TurnValue.IsCatalogField = Me.IsCatalogField
+        lClone.IsCatalogField = Me.IsCatalogField
 
 
-        Return TurnValue
+        Return lClone
 
     End Function
 
