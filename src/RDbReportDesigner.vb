@@ -215,7 +215,7 @@ Public Class RDbReportDesigner
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub getCookies()
-        Dim RDquery As RDQuery
+        Dim lQuery As RDQuery
         Dim dataSourceList As System.Collections.ArrayList = New System.Collections.ArrayList
         Dim idx As Integer
         ' This is the list saved in BeforeCloseReport. It is Nothing if no report was ever
@@ -224,21 +224,21 @@ Public Class RDbReportDesigner
         If Not AllQueries Is Nothing Then
             ' iterate over all queries in designer
             For idx = 1 To AllQueries.Count
-                Dim DoubleSource As com.sap.bi.et.wad.hosted.IMultiDataProviderHostedForm.DataSource = New com.sap.bi.et.wad.hosted.IMultiDataProviderHostedForm.DataSource
+                Dim lDataSource As com.sap.bi.et.wad.hosted.IMultiDataProviderHostedForm.DataSource = New com.sap.bi.et.wad.hosted.IMultiDataProviderHostedForm.DataSource
                 If AllQueries.Contains(idx) Then
-                    RDquery = DirectCast(AllQueries.Item(idx), RDQuery)
+                    lQuery = DirectCast(AllQueries.Item(idx), RDQuery)
                     ' set data provider type
-                    If RDquery.IsQueryView Then
-                        DoubleSource.DPType = com.sap.bi.et.wad.hosted.IMultiDataProviderHostedForm.DataSource.EnumDPType.QueryView
+                    If lQuery.IsQueryView Then
+                        lDataSource.DPType = com.sap.bi.et.wad.hosted.IMultiDataProviderHostedForm.DataSource.EnumDPType.QueryView
                     Else
-                        DoubleSource.DPType = com.sap.bi.et.wad.hosted.IMultiDataProviderHostedForm.DataSource.EnumDPType.Query
+                        lDataSource.DPType = com.sap.bi.et.wad.hosted.IMultiDataProviderHostedForm.DataSource.EnumDPType.Query
                     End If
-                    ' fill elements of DoubleSource
-                    DoubleSource.TechName = RDquery.QueryName
-                    DoubleSource.Text = RDquery.QueryText
-                    DoubleSource.Cookie = RDquery.WADCookie
+                    ' fill elements of lDataSource
+                    lDataSource.TechName = lQuery.QueryName
+                    lDataSource.Text = lQuery.QueryText
+                    lDataSource.Cookie = lQuery.WADCookie
                     ' add current query to the result list
-                    dataSourceList.Add(DoubleSource)
+                    dataSourceList.Add(lDataSource)
                 End If
             Next
         End If
@@ -252,7 +252,7 @@ Public Class RDbReportDesigner
     ''' </summary>
     Private Sub setCookies()
         Dim queryCounter As Integer
-        Dim RDquery As RDQuery
+        Dim lQuery As RDQuery
 
         ' If no mapping was set, Length throws here, and RunFromWAD catches and traces the
         ' exception.
@@ -262,10 +262,10 @@ Public Class RDbReportDesigner
             If queryCounter >= nrQueries Then Exit For
             If AllQueries.GetValue(queryCounter) Is Nothing Then Continue For
 
-            RDquery = RDReportCommon.getFromQueryCollection(queryCounter + 1)
+            lQuery = RDReportCommon.getFromQueryCollection(queryCounter + 1)
             If DirectCast(AllQueries.GetValue(queryCounter), com.sap.bi.et.wad.hosted.IMultiDataProviderHostedForm.DataSource).TechName Is Nothing Then Continue For
 
-            RDquery.WADCookie = DirectCast(AllQueries.GetValue(queryCounter), com.sap.bi.et.wad.hosted.IMultiDataProviderHostedForm.DataSource).Cookie
+            lQuery.WADCookie = DirectCast(AllQueries.GetValue(queryCounter), com.sap.bi.et.wad.hosted.IMultiDataProviderHostedForm.DataSource).Cookie
         Next
 
     End Sub
