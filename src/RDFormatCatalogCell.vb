@@ -261,9 +261,9 @@ Partial Public Class RDFormatCatalogCell
             lTempCell.OwnFormat.IsTemporary = True
 
             'get text from format catalog
-            Dim palceholderComp As New RDCellComponent(lTempCell)
-            palceholderComp.CreateTextField() ' Bug 753413
-            lTempCell.InsertField(palceholderComp)
+            Dim placeholderComp As New RDCellComponent(lTempCell)
+            placeholderComp.CreateTextField() ' Bug 753413
+            lTempCell.InsertField(placeholderComp)
 
             'Bug 736662 - Format Painter: the preview cell is behind the real cell
             lTempCell.Width = Me.pnlComponent.Width

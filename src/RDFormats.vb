@@ -34,10 +34,10 @@ Public Class RDFormats
                     Me.Add(iFormat.Guid, lCellStyle)
                 Else
                     'Format is listed
-                    Dim lFormata As IRD_Format
-                    lFormata = CType(Me.Item(iFormat.Guid), IRD_Format)
+                    Dim lExistingFormat As IRD_Format
+                    lExistingFormat = CType(Me.Item(iFormat.Guid), IRD_Format)
                     'Log if its not a default format
-                    If Not lFormata.isDefaultFormat Then
+                    If Not lExistingFormat.isDefaultFormat Then
                         Log.Debug.Fail("Not default format is used twice!", "")
                     End If
                 End If
@@ -46,9 +46,9 @@ Public Class RDFormats
                     lTextStyle = CType(iFormat, RDTextStyle)
                     Me.Add(iFormat.Guid, lTextStyle)
                 Else
-                    Dim lFormata As IRD_Format
-                    lFormata = CType(Me.Item(iFormat.Guid), IRD_Format)
-                    If Not lFormata.isDefaultFormat Then
+                    Dim lExistingFormat As IRD_Format
+                    lExistingFormat = CType(Me.Item(iFormat.Guid), IRD_Format)
+                    If Not lExistingFormat.isDefaultFormat Then
                         Log.Debug.Fail("Not default format is used twice!", "")
                     End If
 
@@ -61,9 +61,9 @@ Public Class RDFormats
                     If Not Me.ContainsKey(cRDFormat(iFormat).CellStyle.Guid) Then
                         Me.Add(cRDFormat(iFormat).CellStyle.Guid, cRDFormat(iFormat).CellStyle)
                     Else
-                        Dim lFormata As IRD_Format
-                        lFormata = CType(Me.Item(cRDFormat(iFormat).CellStyle.Guid), IRD_Format)
-                        If Not lFormata.isDefaultFormat Then
+                        Dim lExistingFormat As IRD_Format
+                        lExistingFormat = CType(Me.Item(cRDFormat(iFormat).CellStyle.Guid), IRD_Format)
+                        If Not lExistingFormat.isDefaultFormat Then
                             Log.Debug.Fail("Not default format is used twice!", "")
                         End If
 
@@ -73,9 +73,9 @@ Public Class RDFormats
                     If Not Me.ContainsKey(cRDFormat(iFormat).TextStyle.Guid) Then
                         Me.Add(cRDFormat(iFormat).TextStyle.Guid, cRDFormat(iFormat).TextStyle)
                     Else
-                        Dim lFormata As IRD_Format
-                        lFormata = CType(Me.Item(cRDFormat(iFormat).TextStyle.Guid), IRD_Format)
-                        If Not lFormata.isDefaultFormat Then
+                        Dim lExistingFormat As IRD_Format
+                        lExistingFormat = CType(Me.Item(cRDFormat(iFormat).TextStyle.Guid), IRD_Format)
+                        If Not lExistingFormat.isDefaultFormat Then
                             Log.Debug.Fail("Not default format is used twice!", "")
                         End If
                     End If
@@ -105,9 +105,9 @@ Public Class RDFormats
             'Delete only if not default format
             If TypeOf (iFormat) Is RDCellStyle Then
                 If ContainsKey(cRDCellStyle(iFormat).Guid) Then
-                    Dim lFormata As IRD_Format
-                    lFormata = CType(Me.Item(cRDCellStyle(iFormat).Guid), IRD_Format)
-                    If Not lFormata.isDefaultFormat Then
+                    Dim lExistingFormat As IRD_Format
+                    lExistingFormat = CType(Me.Item(cRDCellStyle(iFormat).Guid), IRD_Format)
+                    If Not lExistingFormat.isDefaultFormat Then
                         Remove(iFormat.Guid)
                     Else
                         Log.Debug.Fail("Default format cannot be removed!", "")
@@ -118,9 +118,9 @@ Public Class RDFormats
                 End If
             ElseIf TypeOf (iFormat) Is RDTextStyle Then
                 If ContainsKey(cRDTextStyle(iFormat).Guid) Then
-                    Dim lFormata As IRD_Format
-                    lFormata = CType(Me.Item(cRDTextStyle(iFormat).Guid), IRD_Format)
-                    If Not lFormata.isDefaultFormat Then
+                    Dim lExistingFormat As IRD_Format
+                    lExistingFormat = CType(Me.Item(cRDTextStyle(iFormat).Guid), IRD_Format)
+                    If Not lExistingFormat.isDefaultFormat Then
                         Remove(iFormat.Guid)
                     Else
                         Log.Debug.Fail("Default format cannot be removed!", "")
@@ -133,9 +133,9 @@ Public Class RDFormats
                 ' kept while a non-default text style of the same RDFormat is still removed.
                 If cRDFormat(iFormat).HasCellStyle Then
                     If ContainsKey(cRDFormat(iFormat).CellStyle.Guid) Then
-                        Dim lFormata As IRD_Format
-                        lFormata = CType(Me.Item(cRDFormat(iFormat).CellStyle.Guid), IRD_Format)
-                        If Not lFormata.isDefaultFormat Then
+                        Dim lExistingFormat As IRD_Format
+                        lExistingFormat = CType(Me.Item(cRDFormat(iFormat).CellStyle.Guid), IRD_Format)
+                        If Not lExistingFormat.isDefaultFormat Then
                             Remove(cRDFormat(iFormat).CellStyle.Guid)
                         Else
                             Log.Debug.Fail("Default format cannot be removed!", "")
@@ -146,9 +146,9 @@ Public Class RDFormats
                 End If
                 If cRDFormat(iFormat).HasTextStyle Then
                     If ContainsKey(cRDFormat(iFormat).TextStyle.Guid) Then
-                        Dim lFormata As IRD_Format
-                        lFormata = CType(Me.Item(cRDFormat(iFormat).TextStyle.Guid), IRD_Format)
-                        If Not lFormata.isDefaultFormat Then
+                        Dim lExistingFormat As IRD_Format
+                        lExistingFormat = CType(Me.Item(cRDFormat(iFormat).TextStyle.Guid), IRD_Format)
+                        If Not lExistingFormat.isDefaultFormat Then
                             Remove(cRDFormat(iFormat).TextStyle.Guid)
                         Else
                             Log.Debug.Fail("Default format cannot be removed!", "")

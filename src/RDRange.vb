@@ -919,7 +919,7 @@ Public Class RDRange
     End Property
 
     Public Overrides Function Clone(Optional ByVal iWithSubObjects As Boolean = False) As IRD_Element
-        Dim lNewRanbge As RDRange
+        Dim lNewRange As RDRange
         Dim lCells As New RDCells
         Dim lEntry As DictionaryEntry
         Dim lCell As RDCell
@@ -931,8 +931,8 @@ Public Class RDRange
             lNewCell = cRDCell(lCell.Clone(iWithSubObjects))
             lCells.Add(lNewCell)
         Next
-        lNewRanbge = New RDRange(GetCoordinates, lCells, Width, Height)
-        Return lNewRanbge
+        lNewRange = New RDRange(GetCoordinates, lCells, Width, Height)
+        Return lNewRange
     End Function
 
     Public Overrides ReadOnly Property ChangePosition() As Boolean

@@ -833,10 +833,10 @@ Public Class RDSection
             ' Items are moved one at a time from the format menu. Taking index 0 after each
             ' removal empties that menu without skipping items.
             Do While lFormatContextMenu.ParentBarItem.Items.Count > 0
-                Dim lTempntem As BarItem
-                lTempntem = lFormatContextMenu.ParentBarItem.Items.Item(0)
-                lFormatContextMenu.ParentBarItem.Items.Remove(lTempntem)
-                Me.pContextMenu.ParentBarItem.Items.Add(lTempntem)
+                Dim lItem As BarItem
+                lItem = lFormatContextMenu.ParentBarItem.Items.Item(0)
+                lFormatContextMenu.ParentBarItem.Items.Remove(lItem)
+                Me.pContextMenu.ParentBarItem.Items.Add(lItem)
 
             Loop
         End If
