@@ -262,10 +262,10 @@ Partial Public Class RDFormatCatalogCell
 
             'get text from format catalog
             Dim placeholderComp As New RDCellComponent(lTempCell)
-            placeholderComp.CreateTextField() ' Bug 753413
+            placeholderComp.CreateTextField()
             lTempCell.InsertField(placeholderComp)
 
-            'Bug 736662 - Format Painter: the preview cell is behind the real cell
+            ' Format Painter: the preview cell is behind the real cell
             lTempCell.Width = Me.pnlComponent.Width
             lTempCell.Height = Me.pnlComponent.Height
 

@@ -247,7 +247,6 @@ Public Class RDGrid
                 ' a master merged over rows 2-3 and columns 4-6 gives Top=2, Left=4, Bottom=2,
                 ' Right=4, so the selection resolves to that one cell.
                 If (Not blShouldProcess) AndAlso lCell.isMerged And lCell.MergeType = RDCell.eMergeType.Master AndAlso lCell.MergeCoordinates.Top = iRange.Top AndAlso lCell.MergeCoordinates.Bottom = iRange.Bottom AndAlso lCell.MergeCoordinates.Left = iRange.Left AndAlso lCell.MergeCoordinates.Right = iRange.Right Then
-                    'fix problem of OSS 1079867 2003
                     c.Right = lRange.Left
                     c.Bottom = lRange.Top
                     blShouldProcess = True
@@ -824,7 +823,7 @@ Public Class RDGrid
             Dim lChanged As Boolean = False
 
             Dim lColumn As RDColumn
-            'Bug#508 - check how many columns are selected and resize all selected columns
+            ' Check how many columns are selected and resize all selected columns
             Dim i As Integer
             For i = e.From To e.To
                 lColumn = New RDColumn(Rows, i)
@@ -920,7 +919,7 @@ Public Class RDGrid
             Dim lChanged As Boolean = False
 
             Dim lRow As RDRow
-            'Bug#508 - check how many rows are selected and resize all selected rows
+            ' Check how many rows are selected and resize all selected rows
             Dim i As Integer
             For i = e.From To e.To
                 lRow = Rows.Item(i)

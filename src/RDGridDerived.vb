@@ -18,7 +18,7 @@ Public Class RDGridDerived
         RaiseEvent DerivedDragOver(drgevent)
     End Sub
 
-    ' F4065930 Change occours by doubkle click - doesn't fire event ClickRowCelChanged
+    ' Change occours by doubkle click - doesn't fire event ClickRowCelChanged
     'in other places have you two tipes of events click and treeclick by try of debugging
     'I found in the grid control (In this case, GridControl2) that has you two different
     'methods the one call in order "onmouseclick" and the other is "ontreeclick", can

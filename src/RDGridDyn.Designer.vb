@@ -15,7 +15,7 @@ Partial Class RDGridDyn
     Private components As System.ComponentModel.IContainer
 
     Friend WithEvents RdGrid1 As RDGrid
-    '' F4515034: "Group Levels" column alignment is incorrectly shown 
+    '' "Group Levels" column alignment is incorrectly shown
     Friend WithEvents sgrdGrpLvlVis As Syncfusion.Windows.Forms.Grid.GridControl
 
     <System.Diagnostics.DebuggerStepThrough()> _

@@ -25,7 +25,7 @@ Public Class RDGridDyn
 
         sgrdGrpLvlVis.FloatCellsMode = GridFloatCellsMode.OnDemandCalculation
 
-        ' F4481517: [Layout] Scroll bar in "group grid" is shown but not active.
+        ' [Layout] Scroll bar in "group grid" is shown but not active.
         RdGrid1.GridControl1.VScrollBar.Enabled = False
         ' Both scrollbars stay off because UpdateView sizes the control to the full row height sum
         ' instead of scrolling.
@@ -193,7 +193,7 @@ Public Class RDGridDyn
 
         sgrdGrpLvlVis.ReadOnly = True
 
-        'F4251218: Wrong behavior of the Layout/GroupLevels/Width
+        ' Wrong behavior of the Layout/GroupLevels/Width
         'bring to standard withs
         For lCounter1 = 1 To sgrdGrpLvlVis.ColCount
             ' A fixed 30 px per column, so 3 levels make a 90 px side grid.
@@ -221,7 +221,6 @@ Public Class RDGridDyn
 
     End Sub
 
-    'F4251218
     Private Function GetNoOfGrpLevels() As Integer
 
         Dim lRowPatt As RDRowpattern
@@ -262,14 +261,13 @@ Public Class RDGridDyn
         RdGrid1.GridControl1.RowHeights(e.From) = sgrdGrpLvlVis.RowHeights(e.From)
     End Sub
 
-    '' F4603643
     Private Sub sgrdGrpLvlVis_CellMouseDown(ByVal sender As Object, ByVal e As Syncfusion.Windows.Forms.Grid.GridCellMouseEventArgs) Handles sgrdGrpLvlVis.CellMouseDown
 
         'Checks always to row 1 of Row Level rows. For this coll usually you have to choose row = 1
         'So at the moment there is only a problem for the section "Frame" - where row = 2 should be
         Dim lSuppressEvents As Boolean = RDCommon.SuppressEvents
         Try
-            '' F4759217: Wrong Handling with "one page report"
+            '' Wrong Handling with "one page report"
             ' updated next block
             If e.RowIndex = 0 Or e.ColIndex = 0 Then
                 ' Row 0 and column 0 are header cells and select nothing.
@@ -280,7 +278,7 @@ Public Class RDGridDyn
             Dim lRowPattern As RDRowpattern
             Dim lRow As RDRow
 
-            ' F4696818: Click in group grid selects wrong rowpattern
+            ' Click in group grid selects wrong rowpattern
             Dim lSelectedRowPattern As IRD_Element
             Dim lElement As IRD_Element = Nothing
 
@@ -289,7 +287,7 @@ Public Class RDGridDyn
             RDCommon.SuppressEvents = True
 
             'gets the first leftmost Row from the RowPatern 1...
-            'F4472633 Set selection with arrow keys
+            ' Set selection with arrow keys
             Dim lHashElements As Hashtable = RDGridRepository.GetRDbElement(e.RowIndex, 1, _
                                                                             e.RowIndex, _
                                                                              (RDReportCommon.cRDRow(pBlock.GetRows.Item(1))).getCells.Count)
@@ -304,7 +302,7 @@ Public Class RDGridDyn
 
                     'now lookup which section corresponds to clicked Group Levels column = get its name
                     'lElement contains the clicked Group Levels
-                    'F4472633 Set selection with arrow keys
+                    ' Set selection with arrow keys
                     lElement = GetSectionFromGrpLvlVis(RDReportCommon.cRDRow(lSelectedRowPattern), e.RowIndex, e.ColIndex)
 
                     'now look up the clicked section/row combination and we shall have our cell
@@ -321,15 +319,14 @@ Public Class RDGridDyn
             Next
 
             'clicking in the group level column should select the section element in the second grid
-            'F4472633 Set selection with arrow keys - with GroupName instead GroupNo
+            ' Set selection with arrow keys - with GroupName instead GroupNo
             RDCommon.SuppressEvents = lSuppressEvents
             ' The event is raised after the flag is restored, and only when a group or row pattern
             ' was found.
             If Not lElement Is Nothing Then
-                RaiseEvent ElementSelected(New RDSelection(lElement))   '' F4896160
+                RaiseEvent ElementSelected(New RDSelection(lElement))
             End If
 
-            '' A1005196
         Catch ex As Exception
             ' Click errors are logged and swallowed so the designer keeps running.
             Log.Debug.Exception(ex, Nothing)
@@ -338,8 +335,7 @@ Public Class RDGridDyn
 
     End Sub
 
-    '' F4472633 Set selection with arrow keys
-    '' F4523798  !!!
+    '' Set selection with arrow keys
     '' Hier muss berücksichtigt werden, daß auch mehrere Zellen eine "row"
     '' hinzufügen können. Deshalb muß der zweite Parameter "iColNo" genutzt werden
     '' um die gewünschte Section zu finden.
@@ -380,7 +376,7 @@ Public Class RDGridDyn
 
 #End Region
 
-    '' F4955782 Indent at group and double grid
+    '' Indent at group and double grid
     Public Sub SetIndent(ByVal iWidth As Integer)
 
         sgrdGrpLvlVis.Width = iWidth

@@ -39,7 +39,7 @@ Public Class RDGridStatic
         End Get
     End Property
 
-    '' F4233010 underlines in Page report do not vanish
+    '' Underlines in Page report do not vanish
     '' outsourced from layout - can be called from dyn or static part
     Public Sub AdjustSpacerLeft(ByVal iWidth As Integer)
 
@@ -89,7 +89,7 @@ Public Class RDGridStatic
         If Not lRowPatt Is Nothing Then
             RDGrid1.UpdateView(iBlock, iInital)
         Else
-            'F4049689, this control should be hidden (editable area in the grid of the report header)
+            ' This control should be hidden (editable area in the grid of the report header)
             'component RDGridStatic, there is a grid with standard specification, but control grid  is maybe shown
             With RDGrid1.GridControl1
                 ' With no row pattern the grid is emptied: no rows, no columns, no headers and no
@@ -101,7 +101,7 @@ Public Class RDGridStatic
             End With
         End If
 
-        'F4758137 - page borders get invisible/ near the lower grids border
+        ' Page borders get invisible/ near the lower grids border
         Me.Height = RDGrid1.GridHeight + 1
     End Sub
 
