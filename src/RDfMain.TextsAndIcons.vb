@@ -153,7 +153,7 @@ Partial Public Class RDfMain
         ' cmdEditFormat is given the same shared list directly, so index 16 points into
         ' GlobalImageList like every other index here.
         Me.cmdEditFormat.ImageList = RDCommon.GlobalImageList
-        Me.cmdEditFormat.ImageIndex = 16
+        Me.cmdEditFormat.ImageIndex = RDCommon.ImageIndex.EditFormat
 
         ' Adds one entry per font family that FontFamily.Families returns, in that order. The
         ' names go into a new ListBox that replaces the one on cmdFont, so repeated calls do not
