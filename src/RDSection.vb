@@ -15,7 +15,6 @@ Imports Syncfusion.Collections
 Imports system.Environment
 Imports Syncfusion.Windows.Forms.Tools.XPMenus
 Imports Syncfusion.Windows.Forms
-Imports BExThemes
 
 Public Class RDSection
     Inherits RDbElement
