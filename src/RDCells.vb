@@ -20,8 +20,7 @@ Public Class RDCells
                 ' Stops at the first different Top, so first-row cells after it are not counted.
                 If lRDCell.GetCoordinates.Top = lTop Then
                     lWidth += lRDCell.Width
-                Else : GetTotalWidth = lWidth
-                    Return GetTotalWidth
+                Else : Return lWidth
                 End If
             Next
             Return lWidth

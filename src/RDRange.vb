@@ -613,10 +613,8 @@ Public Class RDRange
     End Sub
 
     Private Function StartCoord(ByVal iCoord As Integer) As Integer
-        Dim lTestCoord As Integer
         ' 0 or less becomes 1; 3 stays 3.
-        lTestCoord = Math.Max(iCoord, 1)
-        Return lTestCoord
+        Return Math.Max(iCoord, 1)
     End Function
 
     Public Overrides Property Name() As String

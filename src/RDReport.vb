@@ -56,9 +56,7 @@ Public Class RDReport
     ''' and as the fallback for a zero width or height on load.
     ''' </summary>
     Private Function DefaultPageSetup() As RDReportCommon.RDPageSetup
-        Dim pageSetup As New RDReportCommon.RDPageSetup
-        pageSetup = RDReportCommon.PageDinA4.Clone
-        Return pageSetup
+        Return RDReportCommon.PageDinA4.Clone
     End Function
 #End Region 'Constructor
 

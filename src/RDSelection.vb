@@ -57,7 +57,6 @@ Public Class RDSelection
         ' and Can properties below fall back to defaults for this case.
         If lGridSelection.Top = 0 And lGridSelection.Left = 0 Then ' Whole Grid (Documentation)
             If lRows.Count = 0 Then
-                Dim tempgrdC As New RDCommon.GridCordinates
                 mElement = Nothing
                 mType = myType.Range
             Else
