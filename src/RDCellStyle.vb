@@ -422,11 +422,11 @@ Public Class RDCellStyle
         tString &= "|" & pHorizontalAlign.ToString
         tString &= "|" & pVerticalAlign.ToString
         tString &= "|" & pWrapping.ToString
-        tString &= "|" & CStr(pBackgroundColor.ToString)
-        tString &= "|" & CStr(pBorderColorTop.ToString)
-        tString &= "|" & CStr(pBorderColorBottom.ToString)
-        tString &= "|" & CStr(pBorderColorLead.ToString)
-        tString &= "|" & CStr(pBorderColorTrail.ToString)
+        tString &= "|" & pBackgroundColor.ToString
+        tString &= "|" & pBorderColorTop.ToString
+        tString &= "|" & pBorderColorBottom.ToString
+        tString &= "|" & pBorderColorLead.ToString
+        tString &= "|" & pBorderColorTrail.ToString
         tString &= "|" & pBorderStyleTop.ToString
         tString &= "|" & pBorderStyleBottom.ToString
         tString &= "|" & pBorderStyleLead.ToString
