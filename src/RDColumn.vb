@@ -693,7 +693,6 @@ Public Class RDColumn
             End If
             If DialogResult = System.Windows.Forms.DialogResult.OK Then
                 If RDCommon.Trace.Recorder.RecordTrace Then RDCommon.Trace.Recorder.AddTraceInfo(frm.NumberOfRowsCols & "\" & frm.Direction.ToString)
-                bLastSuppressEvents = RDCommon.SuppressEvents
                 RDCommon.SuppressEvents = True
                 ' These initial values are always overwritten by the form before they are
                 ' used.

@@ -749,17 +749,17 @@ Public Class RDRange
             Dim lrdcolumns As New RDColumns
             llrcols = 1
             For lcolindex = llrcols To lnumbercols
-                lLastcolumn = New RDColumn(lcolstartcoord + lcolindex - 1)
+                Dim lColumnPosition As Integer = lcolstartcoord + lcolindex - 1
+                lLastcolumn = New RDColumn(lColumnPosition)
 
                 Dim lcc As Integer
 
                 For lcc = 1 To pCells.Count
                     lcell = cRDCell(pCells(lcc))
-                    If lcell.GetCoordinates.Left = lcolstartcoord + lcolindex - 1 Then
+                    If lcell.GetCoordinates.Left = lColumnPosition Then
                         lLastcolumn.AddCell(lcell)
                     End If
                 Next
-                llrcols += 1
                 lrdcolumns.Add(lLastcolumn)
             Next
 
