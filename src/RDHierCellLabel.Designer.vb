@@ -7,6 +7,8 @@ Partial Class RDHierCellLabel
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
+        ' The cell outlives its label when the page is built again, so the label stops listening to it.
+        If disposing Then Cell = Nothing
         MyBase.Dispose(disposing)
     End Sub
 

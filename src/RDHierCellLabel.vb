@@ -77,7 +77,8 @@ Public Class RDHierCellLabel
                 RemoveHandler pCell.EditText, AddressOf EditTextCell
             End If
             pCell = value
-            ' The new value must not be Nothing, because its events are subscribed right away.
+            ' Nothing, set when the label is disposed, only detaches it.
+            If pCell Is Nothing Then Exit Property
             AddHandler pCell.KeyDown, AddressOf ProcessEventKeyDown
             AddHandler pCell.CellSelected, AddressOf MyRaiseEventCellSelected
             AddHandler pCell.CellDeselected, AddressOf MyRaiseEventCellDeselected

@@ -228,14 +228,18 @@ Public Class CellsTests
         Dim lDesigner As New RDbReportDesigner
         Dim lBars As New List(Of Integer)
         DesignerSession.WhileShown(Sub() lDesigner.Run(True), Sub(iController)
+                                                                 ' a section inserted builds the page again: the cells get new labels, the old ones are disposed
+                                                                 Dim lOldLabels As List(Of RDHierCellLabel) = Descendants(iController.RDControl).OfType(Of RDHierCellLabel).ToList
+                                                                 iController.RDControl.InsertSection("static")
                                                                  Dim lLabels As List(Of RDHierCellLabel) = Descendants(iController.RDControl).OfType(Of RDHierCellLabel).Take(2).ToList
                                                                  ' a click on the first cell's picture, then on the second's
                                                                  For Each lLabel As RDHierCellLabel In lLabels
                                                                      EditTests.PressPicture(lLabel, 5, 5)
                                                                  Next
                                                                  lBars.AddRange(lLabels.Select(Function(iLabel) iLabel.Controls.OfType(Of RDCellButtonBar).Count))
+                                                                 lBars.Add(lOldLabels.Sum(Function(iLabel) iLabel.Controls.OfType(Of RDCellButtonBar).Count))
                                                              End Sub)
-        Assert.Equal({0, 1}, lBars)
+        Assert.Equal({0, 1, 0}, lBars)
     End Sub
 
     <Fact>
