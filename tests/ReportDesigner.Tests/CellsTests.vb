@@ -136,15 +136,17 @@ Public Class CellsTests
                                                                  lCounts.Add(lTarget.Components.Count)
                                                                  SelectInPage(lTarget).Paste()
                                                                  lCounts.Add(lTarget.Components.Count)
-                                                                 ' a column of two rows has no room in a section of one row
+                                                                 ' a column of two rows has no room in a section of one row; the offline query is read before the unit-test mode's answers are used
                                                                  iController.RDControl.InsertSection("static")
                                                                  iController.RDControl.InsertSection("static")
+                                                                 com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = True
                                                                  com.sap.bi.et.common.appl.Log.Trace.Unit.InputString = "1\Below"
                                                                  ClickMenu(RDReportCommon.cRDRow(Cell(2, 1, 1).Parent).getContextMenu, "Insert Rows")
                                                                  SelectInPage(CType(RDReportCommon.cRDBlock(iController.Report.Blocks(2)).GetColumns(1), IRD_Element)).Copy()
                                                                  SelectInPage(CType(RDReportCommon.cRDBlock(iController.Report.Blocks(3)).GetColumns(1), IRD_Element)).Paste()
                                                                  lSaid = com.sap.bi.et.common.appl.Log.Trace.Unit.SomethingToSay
-                                                             End Sub, "")
+                                                                 com.sap.bi.et.common.appl.Log.Trace.UnitTestsMode = False
+                                                             End Sub)
         Assert.Equal(1, lCounts(0))
         Assert.Equal(1 + 2, lCounts(1))
         Assert.Equal("ERROR: -Could not select adequate area for paste operation.", lSaid)
