@@ -606,10 +606,10 @@ Public Class RDReport
                         lMargin.SetAttribute("value", PageSetup.MarginBottom)
                         lMargin = .CreateElement("marginlead")
                         lDefaultPage.AppendChild(lMargin)
-                        lMargin.SetAttribute("value", PageSetup.MarginRight)
+                        lMargin.SetAttribute("value", PageSetup.MarginLeft)
                         lMargin = .CreateElement("margintrail")
                         lDefaultPage.AppendChild(lMargin)
-                        lMargin.SetAttribute("value", PageSetup.MarginLeft)
+                        lMargin.SetAttribute("value", PageSetup.MarginRight)
                     Case Else
                         Log.Trace.Fail("Unhandled RI XML Version", "")
                 End Select

@@ -322,11 +322,18 @@ Public Class ModelTests
                                            ' Page header and footer take no page breaks: their box is locked.
                                            If lAfter.Enabled Then lAfter.Checked = True
                                        Next
-                                       For Each lBand As Xml.XmlElement In iController.RI_XML_V2_0.GetElementsByTagName("band")
+                                       ' the left margin leads the page, the right one trails it
+                                       iController.Report.PageSetup.MarginLeft = 30
+                                       iController.Report.PageSetup.MarginRight = 70
+                                       Dim lXml As Xml.XmlDocument = iController.RI_XML_V2_0
+                                       For Each lBand As Xml.XmlElement In lXml.GetElementsByTagName("band")
                                            lBands.Add(lBand.GetAttribute("name") & " " & (lBand.SelectSingleNode("pagebreakafter/true") IsNot Nothing))
                                        Next
+                                       For Each lMargin As String In {"marginlead", "margintrail"}
+                                           lBands.Add(lMargin & " " & CType(lXml.GetElementsByTagName(lMargin)(0), Xml.XmlElement).GetAttribute("value"))
+                                       Next
                                    End Sub, "NO")
-        Assert.Equal({"PageHeader False", "Report Section True"}, lBands)
+        Assert.Equal({"PageHeader False", "Report Section True", "marginlead 30", "margintrail 70"}, lBands)
     End Sub
 
     <Fact>
