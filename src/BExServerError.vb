@@ -105,14 +105,14 @@ Public Class BExServerError
 #Region "Private Properties"
     Private Sub Init(ByVal iException As com.sap.bi.et.analyzer.api.BExApplication.BExConnectionLostException)
         pException = iException
-        lblConnectionClosed.Text = "ConnectionClosed"
-        lblDetailedDescription.Text = "DetailedDescription"
-        lblServerError.Text = "ServerError"
-        cmdOk.Text = "Ok"
-        clhType.Text = "Type"
-        clhMsgClass.Text = "MessageClass"
-        clhNumber.Text = "MessageNumber"
-        clhDescription.Text = "Description"
+        lblConnectionClosed.Text = Communication.BExTextPool.R3Text("ConnectionClosed", lblConnectionClosed.Text)
+        lblDetailedDescription.Text = Communication.BExTextPool.R3Text("DetailedDescription", lblDetailedDescription.Text)
+        lblServerError.Text = Communication.BExTextPool.R3Text("ServerError", lblServerError.Text)
+        cmdOk.Text = Communication.BExTextPool.R3Text("Ok", cmdOk.Text)
+        clhType.Text = Communication.BExTextPool.R3Text("Type", clhType.Text)
+        clhMsgClass.Text = Communication.BExTextPool.R3Text("MessageClass", clhMsgClass.Text)
+        clhNumber.Text = Communication.BExTextPool.R3Text("MessageNumber", clhNumber.Text)
+        clhDescription.Text = Communication.BExTextPool.R3Text("Description", clhDescription.Text)
         tbxErrorText.Text = iException.Message
 
         ' The list view and the text box occupy the same area, so only one of them is made

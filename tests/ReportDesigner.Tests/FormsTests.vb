@@ -29,6 +29,16 @@ Public Class FormsTests
     End Sub
 
     ''' <summary>
+    ''' The server error dialog shows its sentences, not their keys, and the exception's text.
+    ''' </summary>
+    <Fact>
+    Public Sub TheServerErrorDialogShowsItsTextsAndTheError()
+        Using lDialog As New BExServerError(New com.sap.bi.et.analyzer.api.BExApplication.BExConnectionLostException("Connection reset"))
+            Assert.Equal({"Due to this, the connection had to be closed.", "Connection reset"}, {"lblConnectionClosed", "tbxErrorText"}.Select(Function(iName) lDialog.Controls.Find(iName, True)(0).Text))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Opens the main window's menu iMenu and clicks its entry iText, as the user does.
     ''' </summary>
     Private Shared Sub ClickMenu(ByVal iMenu As String, ByVal iText As String)
