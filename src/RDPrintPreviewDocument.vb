@@ -129,8 +129,10 @@ Partial Public Class RDPrintPreviewDocument
         Else
             ' On the next page the row loop is skipped because pCurrentRow is past the last
             ' row. Only the page header and the report footer print there.
+            PrintPageFooter()
             e.HasMorePages = True
             pTop = DefaultPageSettings.Margins.Top
+            pCurrentPage = pCurrentPage + 1
             Exit Sub
             'if no then exit sub
         End If
@@ -154,8 +156,8 @@ Partial Public Class RDPrintPreviewDocument
 
         If Not iPageSettings Is Nothing Then
             Me.PageSettings = iPageSettings
-            Me.PageSettings.Margins = iPageSettings.Margins
-            Me.PageSettings.PaperSize = iPageSettings.PaperSize
+            DefaultPageSettings.Margins = iPageSettings.Margins
+            DefaultPageSettings.PaperSize = iPageSettings.PaperSize
         End If
         pReport = iRdReport
         pPageheader = iPageheader
@@ -354,10 +356,12 @@ Partial Public Class RDPrintPreviewDocument
                     ' This is the width left in the cell after the earlier components.
                     ' Example: a cell at 50 with width 200 and current left 120 leaves 130.
                     lRect1 = New System.Drawing.RectangleF(lCurrentLeft, iTop, (lRect.Width - lCurrentLeft + iLeft), lRect.Height)
+                    pGraphics.DrawString(lComponent.DisplayString, lComponent.Font, Brushes.Black, lRect1, sf)
                     lSize = pGraphics.MeasureString(lComponent.DisplayString, lComponent.Font, lRect1.Size, sf)
                     lCurrentLeft = lCurrentLeft + CInt(lSize.Width)
                 Case RDCellComponent.eComponentType.CustomText
                     lRect1 = New System.Drawing.RectangleF(lCurrentLeft, iTop, (lRect.Width - lCurrentLeft + iLeft), lRect.Height)
+                    pGraphics.DrawString(lComponent.DisplayString, lComponent.Font, Brushes.Black, lRect1, sf)
                     lSize = pGraphics.MeasureString(lComponent.DisplayString, lComponent.Font, lRect1.Size, sf)
                     lCurrentLeft = lCurrentLeft + CInt(lSize.Width)
                 Case RDCellComponent.eComponentType.Image, RDCellComponent.eComponentType.BWChart
@@ -368,9 +372,11 @@ Partial Public Class RDPrintPreviewDocument
         Next
     End Sub
     Private Sub RDPrintPreviewDocument_BeginPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles Me.BeginPrint
-        ' A fresh collection each run stops a repeated print or preview from adding the rows
-        ' twice.
+        ' A fresh collection and fresh counters each run stop a repeated print or preview from
+        ' adding the rows twice or going on from where the last run ended.
         pRows = New SortedList
+        pCurrentRow = 1
+        pCurrentPage = 1
         Me.DrawReport() ' the draw function is called once to gather the rows to be printed
         pSpaceForFooters = Me.CalculateSpaceForFooters()
         pSpaceForPageFooter = Me.CalculateSpaceForPageFooters()
