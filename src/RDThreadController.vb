@@ -193,6 +193,7 @@ Public Class RDThreadController
             If mGoOnTrees And Not mSuspendTrees Then
                 If RDCommon.SuppressEvents Then Log.Push(Log.Level.Warning, "Thread: Suppressed?", Nothing)
                 If Not mDelegUpdateTrees Is Nothing Then
+                    RDReportCommon.Controller.RDControl.Invoke(mDelegUpdateTrees)
                 Else
                     Log.Debug.Fail("Deleg Trees is Nothing", "")
                 End If
