@@ -510,6 +510,8 @@ Public Class RDSection
             Dim lSelDialog As New com.sap.bi.et.selector.BExSelectorDialog.SelUIDialog
             If iDimension.HierarchyActive = False Then
                 lSelContext = com.sap.bi.et.selector.api.SELContextFactory.GetDefaultContext(com.sap.bi.et.selector.api.SELTCaller.cCALLER_LISTOFVALUES, iDimension.InfoObject, iInfoCube)
+            Else
+                lSelContext = com.sap.bi.et.selector.api.SELContextFactory.GetDefaultContext(com.sap.bi.et.selector.api.SELTCaller.cCALLER_LISTOFVALUES, iDimension.InfoObject, iInfoCube, iDimension.Hiername, "", DateTime.MinValue, "", "")
             End If
             lSelContext.SelectorType = com.sap.bi.et.selector.api.SELTSelectorType.cSELECTOR_TYPE_VAR
             lSelContext.SelectionObject.ReadMode = com.sap.bi.et.selector.api.SELTReadMode.cREADMODE_ALL
